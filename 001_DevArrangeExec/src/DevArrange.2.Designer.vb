@@ -1,0 +1,53 @@
+Partial Class DevArrange
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents Panel_Base2 As Panel
+    Friend WithEvents Panel_DispScaling As Panel
+    Friend WithEvents Cmb_DispScaling As ComboBox
+    Friend WithEvents Pf_RFIDConnect As Button
+    Private WithEvents groupBox_information As GroupBox
+    Private WithEvents Lbl_Situation As Label
+    Private WithEvents Pf_RFIDRead As Button
+    Private WithEvents Lbl_RFIDNumber As Label
+    Friend WithEvents Pf_Remarks1 As Button
+    Friend WithEvents Pf_Remarks2 As Button
+    Friend WithEvents Pf_Remarks3 As Button
+    Friend WithEvents ルーム削除ToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents TextBox2 As TextBox
+    Friend WithEvents ContextMenuStrip4 As ContextMenuStrip
+    Friend WithEvents コメントクリアToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents コメントクリアToolStripMenuItem1 As ToolStripMenuItem
+    Friend WithEvents Pf_Clipboard As Button
+    Friend WithEvents Panel_Output As Panel
+    Friend WithEvents Pf_BuilJpegOutput As Button
+    Friend WithEvents Pf_BuilPrint As Button
+    Friend WithEvents Panel_process As Panel
+    Friend WithEvents Label3 As Label
+    Friend WithEvents Label4 As Label
+    Friend WithEvents TextBox3 As TextBox
+    Friend WithEvents ContextMenuStrip5 As ContextMenuStrip
+    Friend WithEvents ToolStripMenuItem8 As ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem11 As ToolStripMenuItem
+    Friend WithEvents Cmb_RemarksDisp As ComboBox
+    Friend WithEvents Panel_process2 As Panel
+    Friend WithEvents Pf_Repayment As Button
+    Friend WithEvents Pf_Lending As Button
+    Friend WithEvents Label2 As Label
+    Friend WithEvents TextBox4 As TextBox
+    Friend WithEvents TextBox5 As TextBox
+    Friend WithEvents TextBox6 As TextBox
+    Friend WithEvents TextBox7 As TextBox
+    Friend WithEvents Pf_Input As Button
+    Friend WithEvents 印刷ToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents ルーム複写ToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents ルームアイコン削除ToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents Pf_DeviceChange As Button
+    Friend WithEvents Pf_Undo As Button
+    Friend WithEvents ToolTip2 As ToolTip
+    Friend WithEvents 完全削除ToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents ReadOnly解除 As ToolStripMenuItem
+    Friend WithEvents 移動ToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents DepartTreeView As TreeView
+    Friend WithEvents Pf_Ok As Button
+    Friend WithEvents Pf_Cancel As Button
+End Class

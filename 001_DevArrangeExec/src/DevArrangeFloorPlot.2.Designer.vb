@@ -1,0 +1,54 @@
+Partial Class DevArrangeFloorPlot
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents Panel_button As System.Windows.Forms.Panel
+    Friend WithEvents PictureBox_Base As System.Windows.Forms.PictureBox
+    Friend WithEvents TextBox1 As System.Windows.Forms.TextBox
+    Friend WithEvents ToolTip1 As System.Windows.Forms.ToolTip
+    Friend WithEvents PictureBox_Split As System.Windows.Forms.PictureBox
+    Friend WithEvents Panel_Base2 As System.Windows.Forms.Panel
+    Friend WithEvents Cmb_DeviceChange As System.Windows.Forms.ComboBox
+    Friend WithEvents ToolTip2 As System.Windows.Forms.ToolTip
+    Friend WithEvents SaveFileDialog1 As System.Windows.Forms.SaveFileDialog
+    Friend WithEvents PrintDocument1 As System.Drawing.Printing.PrintDocument
+    Friend WithEvents pf_search As System.Windows.Forms.Button
+    Friend WithEvents Label_Diagram As System.Windows.Forms.Label
+    Friend WithEvents ContextMenuStrip1 As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents コメントクリアToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents コメントクリアToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 移動情報の更新ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ContextMenuStrip2 As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents 色設定ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 透過率設定ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem23 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem21 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Cmb_MATRIX00 As System.Windows.Forms.ComboBox
+    Friend WithEvents Cmb_MATRIX22 As System.Windows.Forms.ComboBox
+    Friend WithEvents Cmb_MATRIX11 As System.Windows.Forms.ComboBox
+    Friend WithEvents Panel_button2 As System.Windows.Forms.Panel
+    Friend WithEvents Cmb_MATRIX33 As System.Windows.Forms.ComboBox
+    Friend WithEvents Pf_SetBack As System.Windows.Forms.Button
+    Friend WithEvents Pf_MatrixOnly As System.Windows.Forms.Button
+    Friend WithEvents Pf_Color As System.Windows.Forms.Button
+    Friend WithEvents Panel_button3 As System.Windows.Forms.Panel
+    Friend WithEvents Check_Depart As System.Windows.Forms.CheckBox
+    Friend WithEvents Cmb_RemarksDisp As System.Windows.Forms.ComboBox
+    Friend WithEvents TextBox2 As System.Windows.Forms.TextBox
+    Friend WithEvents Label_GenData As System.Windows.Forms.Label
+    Friend WithEvents SelectionTreeView As System.Windows.Forms.TreeView
+    Friend WithEvents CmbLocation As System.Windows.Forms.ComboBox
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents Panel_button4 As System.Windows.Forms.Panel
+    Friend WithEvents Pf_Close As System.Windows.Forms.Button
+    Friend WithEvents ToolStripMenuItem9 As ToolStripSeparator
+    Friend WithEvents ToolStripMenuItem2 As ToolStripSeparator
+    Friend WithEvents ToolStripMenuItem22 As ToolStripSeparator
+    Friend WithEvents ToolStripMenuItem24 As ToolStripSeparator
+    Friend WithEvents ContextMenuStrip3 As ContextMenuStrip
+    Friend WithEvents ToolStripMenuItem1 As ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator1 As ToolStripSeparator
+    Friend WithEvents ToolStripMenuItem3 As ToolStripMenuItem
+    Friend WithEvents ContextMenuStrip4 As ContextMenuStrip
+    Friend WithEvents 画像を保存ToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents ContextMenuStrip5 As ContextMenuStrip
+End Class

@@ -1,0 +1,55 @@
+Partial Class DevArrangeFloorPreview
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents Panel_button As System.Windows.Forms.Panel
+    Friend WithEvents PictureBox_Base As System.Windows.Forms.PictureBox
+    Friend WithEvents TextBox1 As System.Windows.Forms.TextBox
+    Friend WithEvents ToolTip1 As System.Windows.Forms.ToolTip
+    Friend WithEvents PictureBox_Split As PictureBox
+    Friend WithEvents Panel_Base2 As System.Windows.Forms.Panel
+    Friend WithEvents ToolTip2 As System.Windows.Forms.ToolTip
+    Friend WithEvents SaveFileDialog1 As System.Windows.Forms.SaveFileDialog
+    Friend WithEvents PrintDocument1 As System.Drawing.Printing.PrintDocument
+    Friend WithEvents Pf_Floor As Button
+    Friend WithEvents Label_Diagram As Label
+    Friend WithEvents ContextMenuStrip1 As ContextMenuStrip
+    Friend WithEvents コメントクリアToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents コメントクリアToolStripMenuItem1 As ToolStripMenuItem
+    Friend WithEvents 移動情報の更新ToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents ContextMenuStrip2 As ContextMenuStrip
+    Friend WithEvents 色設定ToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents 透過率設定ToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem23 As ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem21 As ToolStripMenuItem
+    Friend WithEvents Cmb_MATRIX00 As ComboBox
+    Friend WithEvents Cmb_MATRIX22 As ComboBox
+    Friend WithEvents Cmb_MATRIX11 As ComboBox
+    Friend WithEvents Panel_button2 As Panel
+    Friend WithEvents Cmb_MATRIX33 As ComboBox
+    Friend WithEvents Pf_SetBack As Button
+    Friend WithEvents Pf_MatrixOnly As Button
+    Friend WithEvents Pf_Color As Button
+    Friend WithEvents Panel_button3 As Panel
+    Friend WithEvents Check_Depart As CheckBox
+    Friend WithEvents Cmb_RemarksDisp As ComboBox
+    Friend WithEvents TextBox2 As TextBox
+    Friend WithEvents Label1 As Label
+    Friend WithEvents Panel_button4 As Panel
+    Friend WithEvents Pf_Close As Button
+    Friend WithEvents ToolStripMenuItem9 As ToolStripSeparator
+    Friend WithEvents ToolStripMenuItem2 As ToolStripSeparator
+    Friend WithEvents ToolStripMenuItem22 As ToolStripSeparator
+    Friend WithEvents ToolStripMenuItem24 As ToolStripSeparator
+    Friend WithEvents ContextMenuStrip3 As ContextMenuStrip
+    Friend WithEvents ToolStripMenuItem1 As ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator1 As ToolStripSeparator
+    Friend WithEvents ToolStripMenuItem3 As ToolStripMenuItem
+    Friend WithEvents ContextMenuStrip4 As ContextMenuStrip
+    Friend WithEvents 画像を保存ToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents PictureBox_Remarks As PictureBox
+    Friend WithEvents Pf_Remarks3 As Button
+    Friend WithEvents Pf_Remarks2 As Button
+    Friend WithEvents Pf_Remarks1 As Button
+    Friend WithEvents TextBox5 As TextBox
+    Friend WithEvents Pf_RemarksClose As Button
+End Class

@@ -1,0 +1,55 @@
+Partial Class MeRentReturn
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents Pic36 As System.Windows.Forms.PictureBox
+    Friend WithEvents Pic8 As System.Windows.Forms.PictureBox
+    Friend WithEvents Pic35 As System.Windows.Forms.PictureBox
+    Friend WithEvents Pic9 As System.Windows.Forms.PictureBox
+    Friend WithEvents Pic34 As System.Windows.Forms.PictureBox
+    Friend WithEvents Pic10 As System.Windows.Forms.PictureBox
+    Friend WithEvents Pic33 As System.Windows.Forms.PictureBox
+    Friend WithEvents Pic11 As System.Windows.Forms.PictureBox
+    Friend WithEvents Pic32 As System.Windows.Forms.PictureBox
+    Friend WithEvents Pic12 As System.Windows.Forms.PictureBox
+    Friend WithEvents Pic31 As System.Windows.Forms.PictureBox
+    Friend WithEvents Pic13 As System.Windows.Forms.PictureBox
+    Friend WithEvents Pic30 As System.Windows.Forms.PictureBox
+    Friend WithEvents Pic14 As System.Windows.Forms.PictureBox
+    Friend WithEvents Pic29 As System.Windows.Forms.PictureBox
+    Friend WithEvents Pic15 As System.Windows.Forms.PictureBox
+    Friend WithEvents Pic28 As System.Windows.Forms.PictureBox
+    Friend WithEvents Pic16 As System.Windows.Forms.PictureBox
+    Friend WithEvents Pic27 As System.Windows.Forms.PictureBox
+    Friend WithEvents Pic17 As System.Windows.Forms.PictureBox
+    Friend WithEvents Pic26 As System.Windows.Forms.PictureBox
+    Friend WithEvents Pic18 As System.Windows.Forms.PictureBox
+    Friend WithEvents Pic25 As System.Windows.Forms.PictureBox
+    Friend WithEvents Pic19 As System.Windows.Forms.PictureBox
+    Friend WithEvents Pic24 As System.Windows.Forms.PictureBox
+    Friend WithEvents Pic20 As System.Windows.Forms.PictureBox
+    Friend WithEvents Pic23 As System.Windows.Forms.PictureBox
+    Friend WithEvents Pic21 As System.Windows.Forms.PictureBox
+    Friend WithEvents Pic22 As System.Windows.Forms.PictureBox
+    Friend WithEvents PnlCalendar2 As System.Windows.Forms.Panel
+    Friend WithEvents LblMonth2 As System.Windows.Forms.Label
+    Friend WithEvents LblYear2 As System.Windows.Forms.Label
+    Friend WithEvents Label22 As System.Windows.Forms.Label
+    Friend WithEvents Label23 As System.Windows.Forms.Label
+    Friend WithEvents Label24 As System.Windows.Forms.Label
+    Friend WithEvents Label25 As System.Windows.Forms.Label
+    Friend WithEvents Label26 As System.Windows.Forms.Label
+    Friend WithEvents Label27 As System.Windows.Forms.Label
+    Friend WithEvents Label28 As System.Windows.Forms.Label
+    Friend WithEvents Pic38 As System.Windows.Forms.PictureBox
+    Friend WithEvents Pic39 As System.Windows.Forms.PictureBox
+    Friend WithEvents Pic40 As System.Windows.Forms.PictureBox
+    Friend WithEvents Pic41 As System.Windows.Forms.PictureBox
+    Friend WithEvents Pic42 As System.Windows.Forms.PictureBox
+    Friend WithEvents Pic43 As System.Windows.Forms.PictureBox
+    Friend WithEvents Pic74 As System.Windows.Forms.PictureBox
+    Friend WithEvents Pic44 As System.Windows.Forms.PictureBox
+    Friend WithEvents Pic73 As System.Windows.Forms.PictureBox
+    Friend WithEvents Pic45 As System.Windows.Forms.PictureBox
+    Friend WithEvents Pic72 As System.Windows.Forms.PictureBox
+    Friend WithEvents Pic46 As System.Windows.Forms.PictureBox
+End Class

@@ -1,0 +1,63 @@
+Partial Class MeRentReturn
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents Pf_OK As System.Windows.Forms.Button
+    Friend WithEvents Pf_Close As System.Windows.Forms.Button
+    Friend WithEvents TextBox1 As System.Windows.Forms.TextBox
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents TxtUser As System.Windows.Forms.TextBox
+    Friend WithEvents LblUser As System.Windows.Forms.Label
+    Friend WithEvents LblDepart As System.Windows.Forms.Label
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents LblRoom As System.Windows.Forms.Label
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents LblDevice As System.Windows.Forms.Label
+    Friend WithEvents TxtDevice As System.Windows.Forms.TextBox
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents LblDeviceDetail As System.Windows.Forms.Label
+    Friend WithEvents LblAssetNo As System.Windows.Forms.Label
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents TxtDate1 As System.Windows.Forms.TextBox
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Friend WithEvents TxtDate2 As System.Windows.Forms.TextBox
+    Friend WithEvents Label9 As System.Windows.Forms.Label
+    Friend WithEvents LstTime1 As System.Windows.Forms.ListBox
+    Friend WithEvents LstTime2 As System.Windows.Forms.ListBox
+    Friend WithEvents BtnUndecided As System.Windows.Forms.Button
+    Friend WithEvents BtnMonthPrev As System.Windows.Forms.Button
+    Friend WithEvents BtnMonthNext As System.Windows.Forms.Button
+    Friend WithEvents PicDepart As System.Windows.Forms.PictureBox
+    Friend WithEvents PicFloor As System.Windows.Forms.PictureBox
+    Friend WithEvents LblFloorTitle As System.Windows.Forms.Label
+    Friend WithEvents LblDepartTitle As System.Windows.Forms.Label
+    Friend WithEvents LblCalendarTitle As System.Windows.Forms.Label
+    Friend WithEvents PnlDepart As System.Windows.Forms.Panel
+    Friend WithEvents PnlFloor As System.Windows.Forms.Panel
+    Friend WithEvents PicTmp As System.Windows.Forms.PictureBox
+    Friend WithEvents Label15 As System.Windows.Forms.Label
+    Friend WithEvents Label16 As System.Windows.Forms.Label
+    Friend WithEvents LblProcMode As System.Windows.Forms.Label
+    Friend WithEvents CmbDepart As System.Windows.Forms.ComboBox
+    Friend WithEvents CmbRoom As System.Windows.Forms.ComboBox
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents PnlCalendar1 As System.Windows.Forms.Panel
+    Friend WithEvents LblMonth1 As System.Windows.Forms.Label
+    Friend WithEvents LblYear1 As System.Windows.Forms.Label
+    Friend WithEvents Label10 As System.Windows.Forms.Label
+    Friend WithEvents Label11 As System.Windows.Forms.Label
+    Friend WithEvents Label12 As System.Windows.Forms.Label
+    Friend WithEvents Label14 As System.Windows.Forms.Label
+    Friend WithEvents Label17 As System.Windows.Forms.Label
+    Friend WithEvents Label18 As System.Windows.Forms.Label
+    Friend WithEvents Label19 As System.Windows.Forms.Label
+    Friend WithEvents Pic1 As System.Windows.Forms.PictureBox
+    Friend WithEvents Pic2 As System.Windows.Forms.PictureBox
+    Friend WithEvents Pic3 As System.Windows.Forms.PictureBox
+    Friend WithEvents Pic4 As System.Windows.Forms.PictureBox
+    Friend WithEvents Pic5 As System.Windows.Forms.PictureBox
+    Friend WithEvents Pic6 As System.Windows.Forms.PictureBox
+    Friend WithEvents Pic37 As System.Windows.Forms.PictureBox
+    Friend WithEvents Pic7 As System.Windows.Forms.PictureBox
+
+End Class
