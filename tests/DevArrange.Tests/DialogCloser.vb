@@ -1,0 +1,48 @@
+Imports Timer = System.Windows.Forms.Timer
+
+''' <summary>
+''' Closes the modal message boxes and dialogs that a job opens, so that a test does not block.
+''' A WinForms timer runs on the test's UI thread inside the modal loop; each tick closes the
+''' newest open form that is not one of the forms open when the closer was made, answering with
+''' the given result, and keeps the caption and text of each one it closed.
+''' </summary>
+Public Class DialogCloser
+    Implements IDisposable
+
+    Private ReadOnly _timer As New Timer With {.Interval = 200}
+    Private ReadOnly _known As New HashSet(Of Form)
+    Public ReadOnly Texts As New List(Of String)
+    Public Result As DialogResult = DialogResult.Cancel
+    ' 閉じる前にダイアログを操作する処理（任意）
+    Public Before As Action(Of Form)
+
+    Public Sub New(Optional result As DialogResult = DialogResult.Cancel)
+        Me.Result = result
+        For Each f As Form In Application.OpenForms
+            _known.Add(f)
+        Next
+        AddHandler _timer.Tick, AddressOf Tick
+        _timer.Start()
+    End Sub
+
+    ' 既知のフォームを加える（テストが開いた画面は閉じない）
+    Public Sub Keep(f As Form)
+        _known.Add(f)
+    End Sub
+
+    Private Sub Tick(sender As Object, e As EventArgs)
+        For i As Integer = Application.OpenForms.Count - 1 To 0 Step -1
+            Dim f As Form = Application.OpenForms(i)
+            If _known.Contains(f) OrElse Not f.Modal Then Continue For
+            Texts.Add(f.Text & "|" & String.Join("|", f.Controls.Cast(Of Control).Select(Function(c) c.Text)))
+            If Before IsNot Nothing Then Before(f)
+            f.DialogResult = Result
+            Exit For
+        Next
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        _timer.Stop()
+        _timer.Dispose()
+    End Sub
+End Class
