@@ -4,7 +4,8 @@ Imports Timer = System.Windows.Forms.Timer
 ''' Closes the modal message boxes and dialogs that a job opens, so that a test does not block.
 ''' A WinForms timer runs on the test's UI thread inside the modal loop; each tick closes the
 ''' newest open form that is not one of the forms open when the closer was made, answering with
-''' the given result, and keeps the caption and text of each one it closed.
+''' the given result (None: the Before action answers it), and keeps the text of each message box
+''' (the caption of any other dialog) that it closed.
 ''' </summary>
 Public Class DialogCloser
     Implements IDisposable
@@ -34,9 +35,11 @@ Public Class DialogCloser
         For i As Integer = Application.OpenForms.Count - 1 To 0 Step -1
             Dim f As Form = Application.OpenForms(i)
             If _known.Contains(f) OrElse Not f.Modal Then Continue For
-            Texts.Add(f.Text & "|" & String.Join("|", f.Controls.Cast(Of Control).Select(Function(c) c.Text)))
+            ' Mono's message box draws its text itself and keeps it in a private field
+            Dim msg = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+            Texts.Add(If(msg IsNot Nothing, CStr(msg.GetValue(f)), f.Text))
             If Before IsNot Nothing Then Before(f)
-            f.DialogResult = Result
+            If Result <> DialogResult.None Then f.DialogResult = Result
             Exit For
         Next
     End Sub

@@ -1,0 +1,2 @@
+' WinForms under Mono keeps one UI thread: the tests run one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
