@@ -1,0 +1,7 @@
+-- 部署マスタ
+CREATE TABLE M10_Depart (
+  delflg TEXT, DepartLock TEXT, DepartCode TEXT, DepartName TEXT, ShortName1 TEXT, ShortName2 TEXT, ShortName3 TEXT,
+  Line INTEGER, DiagramAddress TEXT, Remarks TEXT,
+  yobi1 TEXT, yobi2 TEXT, yobi3 TEXT, yobi4 TEXT, yobi5 TEXT, yobi6 TEXT, yobi7 TEXT, yobi8 TEXT,
+  adddate TEXT, addid TEXT, addterminal TEXT, updatedate TEXT, updateid TEXT, updateterminal TEXT
+);

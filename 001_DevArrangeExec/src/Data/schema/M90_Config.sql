@@ -1,0 +1,29 @@
+-- 設定マスタ (デフォルト設定マスター)。line は行の鍵
+CREATE TABLE M90_Config (
+  line INTEGER PRIMARY KEY, configname TEXT, number INTEGER, value TEXT, remarks TEXT, devicechange TEXT,
+  yobi1 TEXT, yobi2 TEXT, yobi3 TEXT, yobi4 TEXT, yobi5 TEXT, yobi6 TEXT, yobi7 TEXT, yobi8 TEXT, yobi9 TEXT, yobi10 TEXT,
+  yobi11 TEXT, yobi12 TEXT, yobi13 TEXT, yobi14 TEXT, yobi15 TEXT, yobi16 TEXT, yobi17 TEXT, yobi18 TEXT, yobi19 TEXT, yobi20 TEXT,
+  yobi21 TEXT, yobi22 TEXT, yobi23 TEXT, yobi24 TEXT, yobi25 TEXT, yobi26 TEXT, yobi27 TEXT, yobi28 TEXT, yobi29 TEXT, yobi30 TEXT,
+  yobi31 TEXT, yobi32 TEXT, yobi33 TEXT, yobi34 TEXT, yobi35 TEXT, yobi36 TEXT, yobi37 TEXT, yobi38 TEXT, yobi39 TEXT, yobi40 TEXT,
+  yobi41 TEXT, yobi42 TEXT, yobi43 TEXT, yobi44 TEXT, yobi45 TEXT, yobi46 TEXT, yobi47 TEXT, yobi48 TEXT, yobi49 TEXT, yobi50 TEXT,
+  adddate TEXT, addid TEXT, addterminal TEXT, updatedate TEXT, updateid TEXT, updateterminal TEXT
+);
+
+-- 試用版のデータベース: 施設名は「架空の施設」。yobi4 使用期限と yobi6 は初回起動で、yobi5 処理日時は毎回の起動で入る
+INSERT INTO M90_Config (configname, number, value, devicechange, yobi1, yobi4, yobi5, yobi6)
+VALUES ('DepartInfo', 0, '', '', '架空の施設', '', '', '');
+
+-- 図面の既定: yobi3/4 分割枠の高さ/幅, yobi5/6 備考欄の高さ/幅, yobi11*12 コメント文字数, yobi13 備考行数,
+-- yobi14-16 ルーム名の文字/幅/高さ, yobi17-19 色, yobi20/21 枠, yobi22 端末表示, yobi23-25 資産番号の表示位置/桁/開始,
+-- yobi28/30 枠の色, yobi31/32 ドット数/メートル, yobi33 線の太さ, yobi34-38 透過率, yobi39-42 部署名の字体と大きさ,
+-- yobi43 部署名を囲む文字, yobi44/45 備考の字体と大きさ
+INSERT INTO M90_Config (configname, number, value, devicechange, yobi3, yobi4, yobi5, yobi6, yobi11, yobi12, yobi13, yobi14, yobi15, yobi16,
+  yobi17, yobi18, yobi19, yobi20, yobi21, yobi22, yobi23, yobi24, yobi25, yobi28, yobi30, yobi31, yobi32, yobi33,
+  yobi34, yobi35, yobi36, yobi37, yobi38, yobi39, yobi40, yobi41, yobi42, yobi43, yobi44, yobi45)
+VALUES ('Diagram', 0, '', '', '600', '800', '300', '200', '10', '5', '10', '9', '80', '20',
+  'LightYellow', 'Black', 'White', '10', '10', '端末CD', 'Right', '4', '1', 'Red', 'Blue', '100', '10', '2',
+  '1.0', '1.0', '1.0', '1.0', '1.0', 'MS Gothic', '9', 'MS Gothic', '9', '()', 'MS Gothic', '9');
+
+-- 端末アイコンの基本行: yobi4 ラベル位置, yobi8 配置替えの最大番号, yobi9 小ラベル表示, yobi15 背景色, yobi17 アイコンの形
+INSERT INTO M90_Config (configname, number, value, devicechange, yobi4, yobi8, yobi9, yobi15, yobi17)
+VALUES ('DevIcon', 0, '', '', '40', '3', 'DISP', 'White', 'Picture');
