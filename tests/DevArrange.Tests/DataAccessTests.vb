@@ -75,4 +75,45 @@ Public Class DataAccessTests
             ClassDB.DBFile = keep
         End Try
     End Sub
+
+    <Theory>
+    <InlineData(12, "9999", "0012")>
+    <InlineData(5, "99", "05")>
+    <InlineData(0, "ZZZZ", "    ")>
+    <InlineData(0, "ZZZ,ZZ9", "      0")>
+    <InlineData(1234, "ZZZ,ZZZ", "  1,234")>
+    <InlineData(123, "ZZ,ZZZ,ZZ9", "       123")>
+    <InlineData(1234567, "ZZ,ZZZ,ZZZ", " 1,234,567")>
+    Public Sub Cobol_Format_EditsPictures(value As Object, picture As String, expected As String)
+        Assert.Equal(expected, New ClassCommon().Cobol_Format(CStr(value), picture))
+    End Sub
+
+    <Fact>
+    Public Sub Get_Defalut_PointsAtShippedFolders_AndNoKeyShips()
+        Dim c As New ClassCommon
+        Dim basePath As String = c.Get_Defalut("資料先Path")
+        For Each k In {"XslPath", "XslOutPath", "JpegPath", "JpegOutPath", "DiagramPath", "ManualPath", "ConfigPath"}
+            Assert.True(Directory.Exists(basePath & c.Get_Defalut(k)), k)
+        Next
+        Assert.Equal("", c.Get_Key("ConnecPassword4"))
+    End Sub
+
+    <Fact>
+    Public Sub All_load_GivesBackWhatAll_UNloadSaved()
+        Dim c As New ClassCommon
+        Using f As New Form With {.Name = "DataAccessTestsForm", .StartPosition = FormStartPosition.Manual}
+            File.Delete(c.Get_Defalut("資料先Path") & c.Get_Defalut("ConfigPath") & "/" & Net.Dns.GetHostName & "-" & f.Name & ".INI")
+            Dim txt As New TextBox, scale As String = "100", remarks As String = "", h As Integer = 7, w As Integer = 7
+            c.All_load(f, txt, "", scale, "", "", h, w, 0, 0, 0, 0, remarks)
+            Assert.Equal({-1, -1, 7, 7}, {f.Top, f.Left, h, w})
+            Assert.Equal("100", scale)
+
+            f.SetBounds(30, 40, 500, 300)
+            c.All_UNload(f, "150|title", "", "/some/dir", 600, 800, 594, 798, 100, 200, "a|1|b|2|")
+            f.SetBounds(0, 0, 200, 100)
+            c.All_load(f, txt, "", scale, "", "", h, w, 0, 0, 0, 0, remarks)
+            Assert.Equal({40, 30, 500, 300, 600, 800}, {f.Top, f.Left, f.Width, f.Height, h, w})
+            Assert.Equal({"150|title", "/some/dir", "a|1|b|2|"}, {scale, txt.Text, remarks})
+        End Using
+    End Sub
 End Class
