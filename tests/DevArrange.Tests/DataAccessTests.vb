@@ -1,8 +1,5 @@
 Imports DevClassLib
 
-' 画面のテストは同じデータベースと開いているフォームを使うので、並べて走らせない
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
-
 ''' <summary>The data access the screens rest on: the ADODB replacement, ClassDB and ClassCommon.</summary>
 Public Class DataAccessTests
 
