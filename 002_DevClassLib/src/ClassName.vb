@@ -38,22 +38,24 @@ Public Class ClassName
                 p.Add(KeyD_Name.M09_namecode)
             Case 14
                 ' DevArrange.3/.7/.10, DevArrangeFloorPreview.4, DevStokFloorPreview.8, DevHelp (K04, K05, K08):
-                ' the names of one link division, in code order (DevHelp's K08 tabs rely on it).
-                sql &= " AND linkdivision1 = ?"
+                ' the names of one link division, in code order (DevHelp's K08 tabs rely on it). Code "00" is the
+                ' division's own row (K05 "00" holds the building count, which mode 12 callers skip by hand), so
+                ' DevArrange.10 never gets it as a floor tab.
+                sql &= " AND linkdivision1 = ? AND namecode <> '00'"
                 p.Add(KeyD_Name.M09_linkdivision1)
             Case 17
                 ' DevArrangeFloorPlot.3, DevStokNameTreeView: namedivision is a quoted list such as 'R01','R02'.
                 p = KeyD_Name.M09_namedivision.Split(","c).Select(Function(s) CObj(Trim(s).Trim("'"c).Replace("''", "'"))).ToList()
                 sql = "SELECT * FROM M09_Name WHERE namedivision IN (" & String.Join(",", p.Select(Function(s) "?")) & ")"
             Case 18
-                ' DevStokNameTreeView.Inset_Name: the highest code from the clicked one on, in any division, so
-                ' that code + 10 is free.
-                sql = "SELECT * FROM M09_Name WHERE namecode >= ? ORDER BY namecode DESC"
+                ' DevStokNameTreeView.Inset_Name: a lookup on the clicked name's code, in any division (as its
+                ' Update_Name); the caller adds 10 to the code found.
+                sql = "SELECT * FROM M09_Name WHERE namecode = ?"
                 p(0) = KeyD_Name.M09_namecode
         End Select
         ' 12 (DevStokTotal, DevArrangeFloorCircle.3, DevArrangeFloorPlot.3, DevStokNameTreeView, FacilityAssets.2):
-        ' every name of the division. All modes but 18 come in division and code order.
-        If Mode <> 18 Then sql &= " ORDER BY namedivision, namecode"
+        ' every name of the division. All come in division and code order.
+        sql &= " ORDER BY namedivision, namecode"
         Back_Name = ClassConfig.Rec_Select(Of TYPE_Name)(sql, p.ToArray())
         Name_Cnt = Back_Name.Length - 1
         If Name_Cnt >= 0 Then Return "OK"
