@@ -38,7 +38,7 @@ Public Class DataAccessTests
             Dim db As New ClassDB
             db.DB_Connect(cnn, Nothing, Nothing)
             For Each code In {"A", "B", "C"}
-                cnn.Execute("INSERT INTO M09_Name (namedivision, namecode, namename) VALUES ('K05', '" & code & "', 'n" & code & "')")
+                cnn.Execute("INSERT INTO M09_Name (namedivision, namecode, namename) VALUES ('X05', '" & code & "', 'n" & code & "')")
             Next
             ' ? は並び順に結び付く: 1つ目が SET、2つ目が WHERE
             Dim cmd As New ADODB.Command
@@ -52,7 +52,7 @@ Public Class DataAccessTests
             cmd = New ADODB.Command
             cmd.ActiveConnection = cnn
             cmd.CommandText = "SELECT NameCode, namename FROM M09_Name WHERE namedivision = ? ORDER BY namecode"
-            cmd.Parameters.Append(cmd.CreateParameter("", ADODB.DataTypeEnum.adVarWChar, ADODB.ParameterDirectionEnum.adParamInput, 255, "K05"))
+            cmd.Parameters.Append(cmd.CreateParameter("", ADODB.DataTypeEnum.adVarWChar, ADODB.ParameterDirectionEnum.adParamInput, 255, "X05"))
             Dim rs As New ADODB.Recordset
             rs.Open(cmd, , ADODB.CursorTypeEnum.adOpenForwardOnly, ADODB.LockTypeEnum.adLockOptimistic)
             Dim got As New List(Of String)
