@@ -61,7 +61,8 @@ Public Class ClassDepart
         End Select
         Dim rows As TYPE_Depart() = Query(Of TYPE_Depart)(sql & " ORDER BY departcode", prm, 0, 0)
         If mode = 17 Then
-            rows = rows.Where(Function(r) Trim(r.M10_yobi5.Split("|"c).Last) = Trim(key3)).ToArray()
+            Dim name As String = Trim(key3)
+            rows = rows.Where(Function(r) Trim(r.M10_yobi5.Split("|"c).Last) = name).ToArray()
         End If
         Depart_Cnt = rows.Length - 1
         Back_Depart = If(rows.Length > 0, rows, {NewRec(Of TYPE_Depart)(0)})
