@@ -7,8 +7,8 @@ Imports System.Reflection
 Friend Module MasterDB
 
     ' 空レコード: 文字項目は ""、yobi配列は size+1 個の "" で確保する
-    Friend Function NewRec(Of T As New)(yobiSize As Integer) As T
-        Dim rec As Object = New T
+    Friend Function NewRec(Of T As Structure)(yobiSize As Integer) As T
+        Dim rec As ValueType = New T    ' Object だと VB が引数渡しで値をコピーする
         For Each f As FieldInfo In GetType(T).GetFields()
             If f.FieldType Is GetType(String) Then
                 f.SetValue(rec, "")
@@ -37,8 +37,8 @@ Friend Module MasterDB
     End Function
 
     ' 現在行をレコードに読込む（DBNull は "" / 0）
-    Friend Function ReadRec(Of T As New)(rs As ADODB.Recordset, yobiSize As Integer, yobiFrom As Integer) As T
-        Dim rec As Object = NewRec(Of T)(yobiSize)
+    Friend Function ReadRec(Of T As Structure)(rs As ADODB.Recordset, yobiSize As Integer, yobiFrom As Integer) As T
+        Dim rec As ValueType = NewRec(Of T)(yobiSize)
         For Each f As FieldInfo In GetType(T).GetFields()
             Dim col As String = f.Name.Substring(4)
             If f.FieldType Is GetType(String()) Then
@@ -77,7 +77,7 @@ Friend Module MasterDB
     End Sub
 
     ' SELECT の全行をレコード配列で返す
-    Friend Function Query(Of T As New)(sql As String, prm As IEnumerable(Of Object), yobiSize As Integer, yobiFrom As Integer) As T()
+    Friend Function Query(Of T As Structure)(sql As String, prm As IEnumerable(Of Object), yobiSize As Integer, yobiFrom As Integer) As T()
         Dim db As New ClassDB
         Dim cnn As ADODB.Connection = Nothing
         Dim rows As New List(Of T)
