@@ -17,30 +17,38 @@
 Imports System.Drawing
 Imports System.IO
 Imports System.Runtime.InteropServices
+Imports System.Windows.Forms
 
 Namespace Excel
 
     <ProgId("Excel.Application")>
     Public Class Application
         Public DisplayAlerts As Boolean = True
-        Public ReadOnly Workbooks As New Workbooks(Me)
         Public Selection As Object
         Public ActiveCell As Range
         Friend Clipboard As Range
-        Private _visible As Boolean
-        Private _window As System.Windows.Forms.Form
+        Friend ReadOnly Books As New List(Of Workbook)
+        Private _window As Form
+
+        ' 開いているブック（Open だけを使う）
+        Public Function Workbooks() As Application
+            Return Me
+        End Function
+
+        Public Function Open(FileName As String) As Workbook
+            Books.Add(New Workbook(Me, FileName))
+            Return Books.Last()
+        End Function
 
         Public Property Visible As Boolean
             Get
-                Return _visible
+                Return _window IsNot Nothing
             End Get
             Set(value As Boolean)
-                _visible = value
                 If _window IsNot Nothing Then _window.Close()
                 _window = Nothing
-                If value AndAlso Workbooks.List.Count > 0 Then
-                    Dim wb As Workbook = Workbooks.List.Last()
-                    _window = Window(wb.Name, wb.Text(wb.List))
+                If value AndAlso Books.Count > 0 Then
+                    _window = Window(Books.Last().Name, Books.Last().Text(Books.Last().List))
                     _window.Show()
                 End If
             End Set
@@ -48,30 +56,14 @@ Namespace Excel
 
         Public Sub Quit()
             Visible = False
-            Workbooks.List.Clear()
+            Books.Clear()
         End Sub
 
         ' ブックの内容を表示する画面（タイトルはブック名：AppActivate はこれを探す）
-        Friend Shared Function Window(name As String, text As String) As System.Windows.Forms.Form
-            Dim f As New System.Windows.Forms.Form With {.Text = name & " - Excel", .Width = 800, .Height = 600}
-            f.Controls.Add(New System.Windows.Forms.TextBox With {.Multiline = True, .ReadOnly = True, .WordWrap = False,
-                .ScrollBars = System.Windows.Forms.ScrollBars.Both, .Dock = System.Windows.Forms.DockStyle.Fill, .Text = text})
+        Friend Shared Function Window(name As String, text As String) As Form
+            Dim f As New Form With {.Text = name & " - Excel", .Width = 800, .Height = 600}
+            f.Controls.Add(New TextBox With {.Multiline = True, .ReadOnly = True, .WordWrap = False, .ScrollBars = ScrollBars.Both, .Dock = DockStyle.Fill, .Text = text})
             Return f
-        End Function
-    End Class
-
-    Public Class Workbooks
-        Friend ReadOnly App As Application
-        Friend ReadOnly List As New List(Of Workbook)
-
-        Friend Sub New(app As Application)
-            Me.App = app
-        End Sub
-
-        Public Function Open(FileName As String) As Workbook
-            Dim wb As New Workbook(App, FileName)
-            List.Add(wb)
-            Return wb
         End Function
     End Class
 
@@ -84,52 +76,37 @@ Namespace Excel
             Me.App = app
             FullName = fileName
             Dim ws As Worksheet = Nothing
-            Using p As New Microsoft.VisualBasic.FileIO.TextFieldParser(fileName, System.Text.Encoding.UTF8)
-                p.SetDelimiters(vbTab)
-                p.HasFieldsEnclosedInQuotes = True
-                p.TrimWhiteSpace = False
+            Using p As New FileIO.TextFieldParser(fileName, System.Text.Encoding.UTF8) With {.Delimiters = {vbTab}, .HasFieldsEnclosedInQuotes = True, .TrimWhiteSpace = False}
                 Do Until p.EndOfData
                     Dim f() As String = p.ReadFields()
                     If f(0).StartsWith("#") Then
                         ws = New Worksheet(Me, f(0).Substring(1))
                         List.Add(ws)
-                        If f.Length > 1 AndAlso f(1) <> "" Then
-                            Dim a As Range = ws.Rng(f(1))
-                            ws.FmtRows = a.R2 : ws.FmtCols = a.C2
-                        End If
+                        If f.Length > 1 AndAlso f(1) <> "" Then ws.FmtRows = ws.Rng(f(1)).R2 : ws.FmtCols = ws.Rng(f(1)).C2
                         If f.Length > 2 Then ws.PageSetup.PrintArea = f(2)
                     Else
                         For c As Integer = 1 To f.Length - 1
-                            ws.Cell(CInt(f(0)), c).Value = f(c)
+                            ws.Cells(CInt(f(0)), c).Value = f(c)
                         Next
                     End If
                 Loop
             End Using
         End Sub
 
-        Public ReadOnly Property Name As String
-            Get
-                Return Path.GetFileName(FullName)
-            End Get
-        End Property
+        Public Function Name() As String
+            Return Path.GetFileName(FullName)
+        End Function
 
-        Public ReadOnly Property Sheets() As List(Of Worksheet)
-            Get
-                Return List
-            End Get
-        End Property
-
-        ' 番号（1から）または名前（大文字小文字を区別しない）
-        Public ReadOnly Property Sheets(Index As Object) As Worksheet
-            Get
-                If TypeOf Index Is String Then Return List.First(Function(s) String.Equals(s.Name, CStr(Index), StringComparison.OrdinalIgnoreCase))
-                Return List(CInt(Index) - 1)
-            End Get
-        End Property
+        ' 引数なしは全シート（Count）、番号（1から）または名前（大文字小文字を区別しない）は1枚
+        Public Function Sheets(Optional Index As Object = Nothing) As Object
+            If Index Is Nothing Then Return List
+            If TypeOf Index Is String Then Return List.First(Function(s) String.Equals(s.Name, CStr(Index), StringComparison.OrdinalIgnoreCase))
+            Return List(CInt(Index) - 1)
+        End Function
 
         Public Sub Close(Optional SaveChanges As Boolean = False)
             If SaveChanges Then SaveAs(FullName)
-            App.Workbooks.List.Remove(Me)
+            App.Books.Remove(Me)
         End Sub
 
         Public Sub SaveAs(FileName As String)
@@ -144,12 +121,11 @@ Namespace Excel
         Friend Function Text(sheets As IEnumerable(Of Worksheet)) As String
             Dim sb As New System.Text.StringBuilder
             For Each ws In sheets
-                sb.Append("#" & ws.Name & vbTab & If(ws.FmtRows > 0 AndAlso ws.FmtCols > 0, "A1:" & ws.Cell(ws.FmtRows, ws.FmtCols).Address(False, False), "") & vbTab & ws.PageSetup.PrintArea & vbCrLf)
+                sb.Append("#" & ws.Name & vbTab & If(ws.FmtRows > 0 AndAlso ws.FmtCols > 0, ws.Rng(ws.Cells(1, 1), ws.Cells(ws.FmtRows, ws.FmtCols)).Address(False, False), "") & vbTab & ws.PageSetup.PrintArea & vbCrLf)
                 For Each r In ws.Values.Keys.Select(Function(p) p.Y).Distinct().OrderBy(Function(y) y)
-                    Dim last As Integer = ws.Values.Keys.Where(Function(p) p.Y = r).Max(Function(p) p.X)
                     sb.Append(r)
-                    For c As Integer = 1 To last
-                        Dim v As String = CStr(ws.Cell(r, c).Value)
+                    For c As Integer = 1 To ws.Values.Keys.Where(Function(p) p.Y = r).Max(Function(p) p.X)
+                        Dim v As String = CStr(ws.Cells(r, c).Value)
                         If v IsNot Nothing AndAlso v.IndexOfAny({ControlChars.Tab, """"c, ControlChars.Cr, ControlChars.Lf}) >= 0 Then v = """" & v.Replace("""", """""") & """"
                         sb.Append(vbTab & v)
                     Next
@@ -161,8 +137,7 @@ Namespace Excel
     End Class
 
     Public Class PageSetup
-        Public PrintTitleRows As String = ""
-        Public PrintTitleColumns As String = ""
+        Public PrintTitleRows, PrintTitleColumns As String
         Public PrintArea As String = ""
     End Class
 
@@ -183,44 +158,25 @@ Namespace Excel
             Me.Name = name
         End Sub
 
-        Friend Function Cell(r As Integer, c As Integer) As Range
-            Return New Range(Me, r, c, r, c)
-        End Function
-
         Public Sub Activate()
         End Sub
 
-        Public ReadOnly Property Cells() As Range
-            Get
-                Return New Range(Me, 1, 1, MaxRow, MaxCol)
-            End Get
-        End Property
+        ' 引数なしはシート全体
+        Public Function Cells(Optional RowIndex As Integer = 0, Optional ColumnIndex As Integer = 0) As Range
+            If RowIndex = 0 Then Return New Range(Me, 1, 1, MaxRow, MaxCol)
+            Return New Range(Me, RowIndex, ColumnIndex, RowIndex, ColumnIndex)
+        End Function
 
-        Public ReadOnly Property Cells(RowIndex As Integer, ColumnIndex As Integer) As Range
-            Get
-                Return Cell(RowIndex, ColumnIndex)
-            End Get
-        End Property
+        ' 引数なしは全行（Count は行数）、行番号または "1:36"
+        Public Function Rows(Optional RowIndex As Object = Nothing) As Range
+            If RowIndex Is Nothing Then Return New Range(Me, 1, 1, MaxRow, MaxCol, "R")
+            Dim s As String = CStr(RowIndex)
+            Return Rng(If(s.Contains(":"), s, s & ":" & s))
+        End Function
 
-        Public ReadOnly Property Rows() As Range
-            Get
-                Return New Range(Me, 1, 1, MaxRow, MaxCol, "R")
-            End Get
-        End Property
-
-        ' 行番号または "1:36"
-        Public ReadOnly Property Rows(RowIndex As Object) As Range
-            Get
-                Dim s As String = CStr(RowIndex)
-                Return Rng(If(s.Contains(":"), s, s & ":" & s))
-            End Get
-        End Property
-
-        Public ReadOnly Property Columns() As Range
-            Get
-                Return New Range(Me, 1, 1, MaxRow, MaxCol, "C")
-            End Get
-        End Property
+        Public Function Columns() As Range
+            Return New Range(Me, 1, 1, MaxRow, MaxCol, "C")
+        End Function
 
         ' "A1"、"$A$1:$J$40"、"3:12"（行）、または 2つのセルで囲む範囲。代入は Value への代入（配列も）
         Public Property Range(Cell1 As Object, Optional Cell2 As Object = Nothing) As Object
@@ -254,32 +210,37 @@ Namespace Excel
             Return {If(digits = "", If(side = 1, 1, MaxRow), CInt(digits)), If(c = 0, If(side = 1, 1, MaxCol), c)}
         End Function
 
-        Public ReadOnly Property UsedRange As Range
-            Get
-                Dim keys As New List(Of Point)(Values.Keys)
-                If FmtRows > 0 AndAlso FmtCols > 0 Then keys.Add(New Point(1, 1)) : keys.Add(New Point(FmtCols, FmtRows))
-                If keys.Count = 0 Then Return Cell(1, 1)
-                Return New Range(Me, keys.Min(Function(p) p.Y), keys.Min(Function(p) p.X), keys.Max(Function(p) p.Y), keys.Max(Function(p) p.X))
-            End Get
-        End Property
+        ' 値のあるセルとテンプレートの範囲を囲む範囲
+        Public Function UsedRange() As Range
+            Dim keys As New List(Of Point)(Values.Keys)
+            If FmtRows > 0 AndAlso FmtCols > 0 Then keys.AddRange({New Point(1, 1), New Point(FmtCols, FmtRows)})
+            If keys.Count = 0 Then Return Cells(1, 1)
+            Return New Range(Me, keys.Min(Function(p) p.Y), keys.Min(Function(p) p.X), keys.Max(Function(p) p.Y), keys.Max(Function(p) p.X))
+        End Function
 
-        Public ReadOnly Property Pictures() As Shapes
-            Get
-                Return New Shapes(Me)
-            End Get
-        End Property
+        ' 引数なしは Insert で画像を置く入口、番号（1から）は置いた画像
+        Public Function Pictures(Optional Index As Integer = 0) As Object
+            If Index = 0 Then Return Me
+            Return Pics(Index - 1)
+        End Function
 
-        Public ReadOnly Property Pictures(Index As Integer) As Shape
-            Get
-                Return Pics(Index - 1)
-            End Get
-        End Property
+        Public Function Shapes() As Worksheet
+            Return Me
+        End Function
 
-        Public ReadOnly Property Shapes As Shapes
-            Get
-                Return New Shapes(Me)
-            End Get
-        End Property
+        ' 画像を選択セルの位置に元の大きさで置く
+        Public Function Insert(Filename As String) As Shape
+            Dim at As Range = If(Book.App.ActiveCell, Cells(1, 1))
+            Return AddPicture(Filename, True, True, at.Left, at.Top, -1, -1)
+        End Function
+
+        ' 幅・高さ -1 は元の大きさ
+        Public Function AddPicture(Filename As String, LinkToFile As Boolean, SaveWithDocument As Boolean, Left As Single, Top As Single, Width As Single, Height As Single) As Shape
+            Dim s As New Shape(Book.App, Filename) With {.Left = Left, .Top = Top, .Width = Width, .Height = Height}
+            If Width < 0 Then s.ScaleWidth(1, True) : s.ScaleHeight(1, True)
+            Pics.Add(s)
+            Return s
+        End Function
 
         ' シートを複製して Before の前に入れる
         Public Sub Copy(Before As Worksheet)
@@ -345,15 +306,12 @@ Namespace Excel
         ' 1セルは値、複数セルは 1 始まりの Object(,)。代入は 1つの値か 2次元配列（左上から）
         Public Property Value As Object
             Get
-                If R1 = R2 AndAlso C1 = C2 Then
-                    Dim v As Object = Nothing
-                    Sheet.Values.TryGetValue(New Point(C1, R1), v)
-                    Return v
-                End If
+                Dim v As Object = Nothing
+                If R1 = R2 AndAlso C1 = C2 Then Sheet.Values.TryGetValue(New Point(C1, R1), v) : Return v
                 Dim a As Array = Array.CreateInstance(GetType(Object), {R2 - R1 + 1, C2 - C1 + 1}, {1, 1})
                 For r As Integer = R1 To R2
                     For c As Integer = C1 To C2
-                        a.SetValue(Sheet.Cell(r, c).Value, r - R1 + 1, c - C1 + 1)
+                        a.SetValue(Sheet.Cells(r, c).Value, r - R1 + 1, c - C1 + 1)
                     Next
                 Next
                 Return a
@@ -367,6 +325,7 @@ Namespace Excel
                             Dim i As Integer = r - R1 + a.GetLowerBound(0), j As Integer = c - C1 + a.GetLowerBound(1)
                             v = If(i <= a.GetUpperBound(0) AndAlso j <= a.GetUpperBound(1), a.GetValue(i, j), Nothing)
                         End If
+                        If TypeOf v Is String AndAlso CStr(v).StartsWith("'") Then v = CStr(v).Substring(1)   ' 先頭の ' は文字列の印
                         If v Is Nothing OrElse v.ToString() = "" Then Sheet.Values.Remove(New Point(c, r)) Else Sheet.Values(New Point(c, r)) = v
                     Next
                 Next
@@ -380,47 +339,33 @@ Namespace Excel
             End Set
         End Property
 
-        Public ReadOnly Property Row As Integer
-            Get
-                Return R1
-            End Get
-        End Property
+        Public Function Row() As Integer
+            Return R1
+        End Function
 
-        Public ReadOnly Property Column As Integer
-            Get
-                Return C1
-            End Get
-        End Property
+        Public Function Column() As Integer
+            Return C1
+        End Function
 
-        Public ReadOnly Property Count As Integer
-            Get
-                Return If(Kind = "R", R2 - R1 + 1, If(Kind = "C", C2 - C1 + 1, (R2 - R1 + 1) * (C2 - C1 + 1)))
-            End Get
-        End Property
+        Public Function Count() As Integer
+            Return If(Kind = "R", R2 - R1 + 1, If(Kind = "C", C2 - C1 + 1, (R2 - R1 + 1) * (C2 - C1 + 1)))
+        End Function
 
-        Public ReadOnly Property Rows As Range
-            Get
-                Return New Range(Sheet, R1, C1, R2, C2, "R")
-            End Get
-        End Property
+        Public Function Rows() As Range
+            Return New Range(Sheet, R1, C1, R2, C2, "R")
+        End Function
 
-        Public ReadOnly Property Columns As Range
-            Get
-                Return New Range(Sheet, R1, C1, R2, C2, "C")
-            End Get
-        End Property
+        Public Function Columns() As Range
+            Return New Range(Sheet, R1, C1, R2, C2, "C")
+        End Function
 
-        Public ReadOnly Property EntireRow As Range
-            Get
-                Return New Range(Sheet, R1, 1, R2, Worksheet.MaxCol)
-            End Get
-        End Property
+        Public Function EntireRow() As Range
+            Return New Range(Sheet, R1, 1, R2, Worksheet.MaxCol)
+        End Function
 
-        Public ReadOnly Property EntireColumn As Range
-            Get
-                Return New Range(Sheet, 1, C1, Worksheet.MaxRow, C2)
-            End Get
-        End Property
+        Public Function EntireColumn() As Range
+            Return New Range(Sheet, 1, C1, Worksheet.MaxRow, C2)
+        End Function
 
         Public Function Address(Optional RowAbsolute As Boolean = True, Optional ColumnAbsolute As Boolean = True) As String
             Dim one = Function(r As Integer, c As Integer)
@@ -443,13 +388,17 @@ Namespace Excel
             Dim up As Boolean = (Direction = -4162)
             Dim hits = Sheet.Values.Keys.Where(Function(p) If(up, p.X = C1 AndAlso p.Y < R1, p.Y = R1 AndAlso p.X < C1)).Select(Function(p) If(up, p.Y, p.X)).ToList()
             Dim n As Integer = If(hits.Count > 0, hits.Max(), 1)
-            Return If(up, Sheet.Cell(n, C1), Sheet.Cell(R1, n))
+            Return If(up, Sheet.Cells(n, C1), Sheet.Cells(R1, n))
         End Function
 
         Public Sub [Select]()
             Sheet.Book.App.Selection = Me
-            Sheet.Book.App.ActiveCell = Sheet.Cell(R1, C1)
+            Sheet.Book.App.ActiveCell = Sheet.Cells(R1, C1)
         End Sub
+
+        Private Function Holds(k As Point) As Boolean
+            Return k.Y >= R1 AndAlso k.Y <= R2 AndAlso k.X >= C1 AndAlso k.X <= C2
+        End Function
 
         Public Sub ClearContents()
             For Each p In Sheet.Values.Keys.Where(AddressOf Holds).ToList()
@@ -470,35 +419,23 @@ Namespace Excel
         ' 貼り付け先の同じ大きさの範囲を、この範囲の値で置き換える
         Friend Sub CopyTo(d As Range)
             Dim src = Sheet.Values.Where(Function(kv) Holds(kv.Key)).ToList()
-            d.Sheet.Rng(d.Sheet.Cell(d.R1, d.C1), d.Sheet.Cell(d.R1 + R2 - R1, d.C1 + C2 - C1)).ClearContents()
+            d.Sheet.Rng(d.Sheet.Cells(d.R1, d.C1), d.Sheet.Cells(d.R1 + R2 - R1, d.C1 + C2 - C1)).ClearContents()
             For Each kv In src
                 d.Sheet.Values(New Point(kv.Key.X - C1 + d.C1, kv.Key.Y - R1 + d.R1)) = kv.Value
             Next
         End Sub
 
-        Private Function Holds(k As Point) As Boolean
-            Return k.Y >= R1 AndAlso k.Y <= R2 AndAlso k.X >= C1 AndAlso k.X <= C2
-        End Function
-
-        ' Operation:=4（乗算）：数値のセルにコピー元の値を掛ける。書式は受け付けるだけ
+        ' Operation:=4（乗算）：数値のセルにコピー元の左上の値を掛ける。書式は受け付けるだけ
         Public Sub PasteSpecial(Optional Paste As Integer = -4104, Optional Operation As Integer = -4142, Optional SkipBlanks As Boolean = False, Optional Transpose As Boolean = False)
-            Dim m As Object = Sheet.Book.App.Clipboard.Sheet.Cell(Sheet.Book.App.Clipboard.R1, Sheet.Book.App.Clipboard.C1).Value
+            Dim m As Object = Sheet.Book.App.Clipboard.Sheet.Cells(Sheet.Book.App.Clipboard.R1, Sheet.Book.App.Clipboard.C1).Value
             For Each p In Sheet.Values.Keys.Where(AddressOf Holds).ToList()
                 If Operation = 4 AndAlso IsNumeric(Sheet.Values(p)) AndAlso IsNumeric(m) Then Sheet.Values(p) = CDbl(Sheet.Values(p)) * CDbl(m)
             Next
         End Sub
 
-        Public ReadOnly Property Borders() As Border
-            Get
-                Return New Border
-            End Get
-        End Property
-
-        Public ReadOnly Property Borders(Index As Integer) As Border
-            Get
-                Return New Border
-            End Get
-        End Property
+        Public Function Borders(Optional Index As Integer = 0) As Border
+            Return New Border
+        End Function
 
         Public Property ColumnWidth As Double
             Get
@@ -518,29 +455,21 @@ Namespace Excel
             End Set
         End Property
 
-        Public ReadOnly Property Top As Double
-            Get
-                Return (R1 - 1) * Sheet.RowHeight
-            End Get
-        End Property
+        Public Function Top() As Double
+            Return (R1 - 1) * Sheet.RowHeight
+        End Function
 
-        Public ReadOnly Property Height As Double
-            Get
-                Return (R2 - R1 + 1) * Sheet.RowHeight
-            End Get
-        End Property
+        Public Function Height() As Double
+            Return (R2 - R1 + 1) * Sheet.RowHeight
+        End Function
 
-        Public ReadOnly Property Left As Double
-            Get
-                Return Enumerable.Range(1, C1 - 1).Sum(Function(c) Sheet.ColPoints(c))
-            End Get
-        End Property
+        Public Function Left() As Double
+            Return Enumerable.Range(1, C1 - 1).Sum(Function(c) Sheet.ColPoints(c))
+        End Function
 
-        Public ReadOnly Property Width As Double
-            Get
-                Return Enumerable.Range(C1, C2 - C1 + 1).Sum(Function(c) Sheet.ColPoints(c))
-            End Get
-        End Property
+        Public Function Width() As Double
+            Return Enumerable.Range(C1, C2 - C1 + 1).Sum(Function(c) Sheet.ColPoints(c))
+        End Function
     End Class
 
     Public Class Font
@@ -550,29 +479,6 @@ Namespace Excel
 
     Public Class Border
         Public LineStyle As Integer
-    End Class
-
-    ' Pictures と Shapes：画像を選択セル（AddPicture は指定位置）に置く
-    Public Class Shapes
-        Private ReadOnly Sheet As Worksheet
-
-        Friend Sub New(sheet As Worksheet)
-            Me.Sheet = sheet
-        End Sub
-
-        Public Function Insert(Filename As String) As Shape
-            Dim at As Range = If(Sheet.Book.App.ActiveCell, Sheet.Cell(1, 1))
-            Dim s As New Shape(Sheet.Book.App, Filename) With {.Left = at.Left, .Top = at.Top}
-            s.ScaleWidth(1, True) : s.ScaleHeight(1, True)
-            Sheet.Pics.Add(s)
-            Return s
-        End Function
-
-        Public Function AddPicture(Filename As String, LinkToFile As Boolean, SaveWithDocument As Boolean, Left As Single, Top As Single, Width As Single, Height As Single) As Shape
-            Dim s As New Shape(Sheet.Book.App, Filename) With {.Left = Left, .Top = Top, .Width = Width, .Height = Height}
-            Sheet.Pics.Add(s)
-            Return s
-        End Function
     End Class
 
     Public Class Shape
@@ -588,11 +494,9 @@ Namespace Excel
             End Using
         End Sub
 
-        Public ReadOnly Property ShapeRange As Shape
-            Get
-                Return Me
-            End Get
-        End Property
+        Public Function ShapeRange() As Shape
+            Return Me
+        End Function
 
         Public Sub [Select]()
             App.Selection = Me
