@@ -120,6 +120,7 @@ Public Class ExcelTests
         book.SaveAs(saved)
         Assert.Equal({"#Sheet1" & vbTab & "A1:D4" & vbTab, "1" & vbTab & "資産管理集計表＜PC＞", "2" & vbTab & "№" & vbTab & "資産番号" & vbTab & "数量" & vbTab & "金額",
                       "3" & vbTab & "1" & vbTab & "S-1" & vbTab & "2" & vbTab & "1200", "4" & vbTab & "2" & vbTab & "S-2" & vbTab & vbTab & "800"}, File.ReadAllLines(saved))
+        File.Delete(saved)
     End Sub
 
     <Fact>
