@@ -72,7 +72,7 @@ Public Class ExcelTests
         Try
             Using closer As New DialogCloser()
                 Assert.Equal("NG", New ClassExcel().Excel_LabelPrint("", New ClassDevArrange().Back_DevArrange(0)))
-                Assert.StartsWith("処理結果|", closer.Texts.Single())   ' 「【端末ラベル.xlsx】がありません。」
+                Assert.Contains("端末ラベル.xlsx", closer.Texts.Single())
             End Using
         Finally
             File.Move(label & ".away", label)
