@@ -5,7 +5,6 @@ Imports DevClassLib
 Partial Public Class DevArrange
     Inherits System.Windows.Forms.Form
 
-    Private Declare Function PrintWindow Lib "User32.dll" (ByVal hwnd As IntPtr, ByVal hDC As IntPtr, ByVal nFlags As Integer) As Boolean
     Private Sub Pf_DeviceChange_MouseClick(sender As Object, e As MouseEventArgs) Handles Pf_DeviceChange.MouseClick
 
         ' Moves TextBox4 above the visible area without changing Visible. Every button handler
@@ -684,13 +683,10 @@ Partial Public Class DevArrange
         R_MyImage = New Bitmap(Me.Width, Me.Height)
         'ImageオブジェクトのGraphicsオブジェクトを作成すよ
         Dim g As Graphics = Graphics.FromImage(R_MyImage)
-        'Graphicsオブジェクトにコントロールの描画を要求させるのよ
-        Dim hdc As IntPtr = g.GetHdc()
-        ' nFlags 0 renders the whole window, title bar included, into the bitmap, which has the
-        ' form's outer size. ByRef hands the new bitmap to the caller, who must dispose it.
-        PrintWindow(Me.Handle, hdc, 0)
-        ' The DC has to be released before the Graphics object is disposed.
-        g.ReleaseHdc(hdc)
+        'フォームを描画させるのよ（User32 の PrintWindow の代わりに Control.DrawToBitmap）
+        ' The bitmap has the form's outer size. ByRef hands the new bitmap to the caller, who must
+        ' dispose it.
+        Me.DrawToBitmap(CType(R_MyImage, Bitmap), New Rectangle(0, 0, Me.Width, Me.Height))
         'Graphicsオブジェクトを破棄する
         g.Dispose()
 

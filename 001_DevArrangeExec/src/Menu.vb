@@ -1,0 +1,65 @@
+''' <summary>
+''' メニュー：画面上端に置き、各画面はこの下に開く（Top = cMenu.Top + cMenu.Height - 40）。
+''' </summary>
+Public Class Menu
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents Pf_DevArrange As New Button With {.Text = "端末配置"}
+    Friend WithEvents Pf_FacilityAssets As New Button With {.Text = "資産管理"}
+    Friend WithEvents Pf_DevStokDialogPreview As New Button With {.Text = "棚卸管理"}
+    Friend WithEvents Pf_DiagramDialogPreview As New Button With {.Text = "フロア図面"}
+    Friend WithEvents Pf_DevStokTotal As New Button With {.Text = "棚卸集計表"}
+    Friend WithEvents Pf_DevHelp As New Button With {.Text = "HELP"}
+    Friend WithEvents Pf_Maintenance As New Button With {.Text = "保守"}
+    Friend WithEvents Pf_End As New Button With {.Text = "終了"}
+
+    Public Sub New()
+        Dim Panel_Menu As New FlowLayoutPanel With {.Dock = DockStyle.Fill}
+        Panel_Menu.Controls.AddRange({Pf_DevArrange, Pf_FacilityAssets, Pf_DevStokDialogPreview, Pf_DiagramDialogPreview,
+                                      Pf_DevStokTotal, Pf_DevHelp, Pf_Maintenance, Pf_End})
+        For Each wButton As Button In Panel_Menu.Controls
+            wButton.Size = New Size(100, 40)
+        Next
+        Controls.Add(Panel_Menu)
+        Text = "メニュー"
+        StartPosition = FormStartPosition.Manual
+        Location = New Point(0, 0)
+        ClientSize = New Size(8 * 106 + 6, 50)
+        FormBorderStyle = FormBorderStyle.FixedSingle
+        MaximizeBox = False
+    End Sub
+
+    Private Sub Pf_DevArrange_Click(sender As Object, e As EventArgs) Handles Pf_DevArrange.Click
+        cDevArrange.Show()
+        cDevArrange.Activate()
+    End Sub
+
+    Private Sub Pf_FacilityAssets_Click(sender As Object, e As EventArgs) Handles Pf_FacilityAssets.Click
+        Open_Form(cFacilityAsset, Function() New FacilityAssets())
+    End Sub
+
+    Private Sub Pf_DevStokDialogPreview_Click(sender As Object, e As EventArgs) Handles Pf_DevStokDialogPreview.Click
+        Open_Form(cDevStokDialogPreview, Function() New DevStokDialogPreview("", cDevArrange.UserCode))
+    End Sub
+
+    Private Sub Pf_DiagramDialogPreview_Click(sender As Object, e As EventArgs) Handles Pf_DiagramDialogPreview.Click
+        Open_Form(cDiagramDialogPreview, Function() New DiagramDialogPreview(""))
+    End Sub
+
+    Private Sub Pf_DevStokTotal_Click(sender As Object, e As EventArgs) Handles Pf_DevStokTotal.Click
+        Open_Form(cDevStokTotal, Function() New DevStokTotal(""))
+    End Sub
+
+    Private Sub Pf_DevHelp_Click(sender As Object, e As EventArgs) Handles Pf_DevHelp.Click
+        Open_Form(cDevHelp, Function() New DevHelp())
+    End Sub
+
+    Private Sub Pf_Maintenance_Click(sender As Object, e As EventArgs) Handles Pf_Maintenance.Click
+        Open_Form(cMaintenance, Function() New Maintenance())
+    End Sub
+
+    Private Sub Pf_End_Click(sender As Object, e As EventArgs) Handles Pf_End.Click
+        Close()
+    End Sub
+
+End Class
