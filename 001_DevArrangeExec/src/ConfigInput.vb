@@ -457,7 +457,7 @@ Public Class ConfigInput
             w_Updatemay = clsConfig.ConfigUpdate_Open(Data_Config.M90_line, lobjDevice)
             If w_Updatemay = "OK" Then
                 Data_Config.M90_updatedate = Format(Now, "yyyy/MM/dd HH:mm:ss")
-                Data_Config.M90_updateid = cDevArrange.UserCode()
+                Data_Config.M90_updateid = cDevArrange.UserCode
                 ' The terminal is recorded as this machine's host name from System.Net.Dns.
                 Data_Config.M90_updateterminal = GetHostName()
                 '

@@ -5,6 +5,11 @@ Imports DevClassLib
 Partial Public Class DevArrange
     Inherits System.Windows.Forms.Form
 
+    ''' <summary>Excel 出力（一覧表・入力表）の出力先</summary>
+    Private Structure ExcelOutputInfo_Type
+        Dim OutputPath As String
+    End Structure
+
     ''' <summary>アイコン画像（文字または写真）を使い回す</summary>
     Private Icon_Images As New Dictionary(Of String, Image)
 
@@ -132,13 +137,10 @@ Partial Public Class DevArrange
         Update_Table("M10_Depart", Sql_Where(w_Keys, "delflg", "0", "departcode", w_DepartCode), w_Keys, w_Pairs)
     End Sub
 
-    Private Sub Update_Config(ByVal w_ConfigName As String, ByVal w_Number As Integer, ByVal w_sql As String,
-                              Optional ByVal w_atai As String = "", Optional ByVal w_sql2 As String = "", Optional ByVal w_atai2 As String = "",
-                              Optional ByVal w_sql3 As String = "", Optional ByVal w_atai3 As String = "",
-                              Optional ByVal w_sql4 As String = "", Optional ByVal w_atai4 As String = "",
-                              ParamArray w_Rest() As Object)
-        Dim w_Keys As New List(Of Object) From {w_ConfigName, w_Number}
-        Update_Table("M90_Config", "configname = ? AND number = ?", w_Keys, {w_sql, w_atai, w_sql2, w_atai2, w_sql3, w_atai3, w_sql4, w_atai4}.Concat(w_Rest).ToArray())
+    ''' <summary>設定マスタの configname・number の行を（項目名, 値）の組で更新する（値の無い最後の項目は ""）</summary>
+    Private Sub Update_Config(ByVal w_ConfigName As String, ByVal w_Number As Integer, ParamArray w_Pairs() As Object)
+        If w_Pairs.Length Mod 2 = 1 Then w_Pairs = w_Pairs.Concat({""}).ToArray()
+        Update_Table("M90_Config", "configname = ? AND number = ?", New List(Of Object) From {w_ConfigName, w_Number}, w_Pairs)
     End Sub
 
     Private Sub Update_Name(ByVal w_NameCode As String, ParamArray w_Pairs() As Object)
@@ -899,6 +901,14 @@ Partial Public Class DevArrange
         If cDiagramDialogPreview Is Nothing OrElse cDiagramDialogPreview.IsDisposed Then cDiagramDialogPreview = New DiagramDialogPreview("")
         cDiagramDialogPreview.Show()
         cDiagramDialogPreview.Activate()
+    End Sub
+
+    ''' <summary>RFID リーダーにつなぐ（ConnectForm）。つながった通信番号を m_iCommNo に残す</summary>
+    Private Sub Pf_RFIDConnect_Click(sender As Object, e As EventArgs) Handles Pf_RFIDConnect.Click
+        Using w_Form As New ConnectForm
+            w_Form.ShowDialog()
+            m_iCommNo = w_Form.iCommNo
+        End Using
     End Sub
 
     ''' <summary>確認メッセージを w_Left, w_Top に出す（"OkOnly" は OK のみ、"OkCancel" は OK とキャンセル）</summary>

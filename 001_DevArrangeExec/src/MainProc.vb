@@ -91,8 +91,12 @@ Module MainProc
         Kbn100 = 100
     End Enum
 
-    ''' <summary>起動：実行しているアカウントを利用者（コード：名前）にしてメニューを開く</summary>
+    ''' <summary>
+    ''' 起動：実行しているアカウントを利用者（コード：名前）にしてメニューを開く。
+    ''' 日付は日本の書式（yyyy/MM/dd）の文字列として比べ・切り出すので、カルチャは ja-JP にする。
+    ''' </summary>
     Public Sub Main()
+        Threading.Thread.CurrentThread.CurrentCulture = Globalization.CultureInfo.GetCultureInfo("ja-JP")
         Application.EnableVisualStyles()
         AppExecMode = Command()
         cDevArrange = New DevArrange(Environment.UserName & "：" & Environment.UserName, "DevArrange")
