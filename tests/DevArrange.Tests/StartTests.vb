@@ -26,7 +26,7 @@ Public Class StartTests
         Finally
             RemoveHandler Application.ThreadException, wOnError
         End Try
-        Assert.Empty(wErrors)
+        Assert.True(wErrors.Count = 0, String.Join(vbLf, wErrors))
     End Sub
 
     ' ボタンを押し（開いたメッセージは閉じる）、画面が開いたかを返す
