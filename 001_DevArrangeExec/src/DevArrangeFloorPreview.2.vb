@@ -1,3 +1,4 @@
+Imports DevClassLib
 Imports DevClassLib.ClassDevArrange
 Imports DevClassLib.ClassDevArrangeB
 Imports DevClassLib.ClassConfig_FLOOR

@@ -31,7 +31,6 @@ Partial Public Class DevArrangeFloorPreview
 
 #Region "PictureBox定義（集約枠）"
 
-    Private Const FrameCount As Int32 = 400      '集約枠
 
 #End Region
 

@@ -552,7 +552,7 @@ Partial Public Class DevStokFloorPreview
                             "", "", "", "", "", _
                             "", "", "", "", "", _
                             "", "", "", "", "", _
-                            "", "", "", "", "")
+                            "", "", "", "")
 
                 ' Top -100 moves the box off the visible area instead of hiding it; Frm_Btnconfig
                 ' resets it the same way.

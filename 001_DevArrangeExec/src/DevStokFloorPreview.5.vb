@@ -536,7 +536,7 @@ Partial Public Class DevStokFloorPreview
     End Sub
 
     'Arrange更新処理
-    Private Function Update_Device(ByVal arrangeCode As String, ByVal itemList As String()) As Boolean
+    Private Function Update_Device(ByVal arrangeCode As String, ByVal ParamArray itemList() As String) As Boolean
 
         ' With fewer than two items there is no pair to set, so the method returns False without
         ' connecting.

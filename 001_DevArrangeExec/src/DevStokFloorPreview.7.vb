@@ -615,7 +615,7 @@ Partial Public Class DevStokFloorPreview
         Depart_Square()
     End Sub
 
-    Private Sub Pf_Close_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Pf_Close_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Pf_Close.Click
         Dim w_KeyValue As String = ""
         ' While input is waiting the form stays open and nothing is saved.
         If IsInputWaiting(w_KeyValue, True) = True Then Exit Sub
