@@ -15,8 +15,8 @@ Partial Public Class DevArrangeFloorPreview
         InitializeComponent()
         R_ParaArrangeCode = ParaArrangeCode
         R_ParaDevChange = ParaDevChange
-        R_ParaDiagramName = ParaDiagramName
-        strRetPath = ParaDiagramName
+        R_ParaDiagramName = ParaDiagramName.Replace(IO.Path.DirectorySeparatorChar, "\"c)
+        strRetPath = R_ParaDiagramName
         R_Proc = ParaProc
         lobjDevice = New ADODB.Recordset
         lobjRoom = New ADODB.Recordset

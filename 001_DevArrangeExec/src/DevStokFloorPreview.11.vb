@@ -18,8 +18,8 @@ Partial Public Class DevStokFloorPreview
         InitializeComponent()
         R_ParaArrangeCode = ParaArrangeCode
         R_ParaDevChange = ParaDevChange
-        R_ParaDiagramName = ParaDiagramName
-        strRetPath = ParaDiagramName
+        R_ParaDiagramName = ParaDiagramName.Replace(IO.Path.DirectorySeparatorChar, "\"c)
+        strRetPath = R_ParaDiagramName
         R_Proc = ParaProc
         Dim wUser() As String = Split(ParaUser, "：")
         RUserCode = wUser(0)

@@ -34,7 +34,7 @@ Public Class ShapeSelector
     End Sub
 
     ''' <summary>図形を選んだら呼出し元に配置させる</summary>
-    Private Sub LstShape_Click(sender As Object, e As EventArgs) Handles LstShape.Click
+    Private Sub LstShape_SelectedIndexChanged(sender As Object, e As EventArgs) Handles LstShape.SelectedIndexChanged
         If LstShape.SelectedItem Is Nothing Then Return
         ShapeName = LstShape.SelectedItem.ToString
         Select Case R_Proc

@@ -1,0 +1,143 @@
+Imports DevArrangeExec
+Imports DevClassLib
+
+''' <summary>
+''' フロア図面・資産管理・Me 画面・一覧の各画面を、開く画面と同じ形で作って開き、データベースの内容が出ることを見る。
+''' 図面 floor.jpg に部署 D001（総務課、連棟 01）、端末 A0000001（棚卸済）と A0000002、端末種別 PC を置く。
+''' </summary>
+Public Class FloorScreensTests
+
+    Private Shared Function Setup() As String
+        DataAccessTests.FreshDb()
+        Dim cnn As ADODB.Connection = Nothing
+        Dim db As New ClassDB
+        db.DB_Connect(cnn, "", "")
+        cnn.Execute("INSERT INTO M10_Depart (delflg, DepartCode, DepartName, yobi1, yobi4, yobi5) VALUES ('0', 'D001', '総務課', '01', '20|30|400|300', '0|0|||floor.jpg')")
+        cnn.Execute("INSERT INTO M09_Name (namedivision, namecode, namename) VALUES ('K05', '01', '本館')")
+        cnn.Execute("INSERT INTO M90_Config (configname, number, value, remarks, devicechange, yobi1, yobi3, yobi30) VALUES ('DevIcon', 1, 'PC', 'パソコン', '1', '1', 'PC', 'List1')")
+        For Each c In {"DepartCode|部署|1", "DeviceName|端末名称|2", "Assetno|資産番号|3"}
+            Dim w() As String = c.Split("|"c)
+            cnn.Execute("INSERT INTO M90_Config (configname, number, value, yobi1, yobi2, yobi6) VALUES ('FacilityAssetsName', " & w(2) & ", '" & w(0) & "', '" & w(1) & "', '100', '" & w(2) & "')")
+        Next
+        For i As Integer = 1 To 2
+            cnn.Execute("INSERT INTO M01_DevArrange (ArrangeCode, DepartCode, RoomCode, DeviceChange, DeviceCode, DeviceType, DeviceName, IconTop, IconLeft, SplitIconTop, SplitIconLeft, other, assetno, delflg, yobi3, yobi5) " &
+                        "VALUES ('A000000" & i & "', 'D001', 'R99', '1', '000" & i & "', 'PC', '端末" & i & "', 100, 100, " & (150 + i * 60) & ", " & (100 + i * 60) & ", " &
+                        "'A000000" & i & "|White|Black| |||PC||9|24|32|PC|パソコン||||||', 'AS" & i & "', '0', 'floor.jpg', '" & If(i = 1, "*", "") & "')")
+        Next
+        db.DB_Disconnect(cnn)
+        Dim jpg As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", "Jpeg", "floor.jpg")
+        Using b As New Bitmap(800, 600)
+            b.Save(jpg, Drawing.Imaging.ImageFormat.Jpeg)
+        End Using
+        If MainProc.cMenu Is Nothing Then MainProc.cMenu = New Menu
+        If MainProc.cDevArrange Is Nothing Then MainProc.cDevArrange = New DevArrange("U01：テスト", "")
+        Return jpg
+    End Function
+
+    Private Shared Function Icons(floor As Control) As PictureBox()
+        Return floor.Controls.OfType(Of PictureBox).Where(Function(p) p.Tag IsNot Nothing AndAlso p.Tag.ToString.StartsWith("A000000")).ToArray
+    End Function
+
+    <Fact>
+    Public Sub FloorScreens_OpenAsTheirOpenersDo_ShowTheDrawingDepartmentAndIcons()
+        Dim jpg As String = Setup()
+        Using New DialogCloser(DialogResult.OK)
+            Dim stok As New DevStokFloorPreview("", "", jpg, "", "U01")
+            Dim prev As New DevArrangeFloorPreview("", "", jpg, "")
+            Dim plot As New DevArrangeFloorPlot("", "", jpg, "")
+            Dim circle As New DevArrangeFloorCircle("A0000002", "1", "", "", "")
+            For Each f As Form In {stok, prev, plot, circle}
+                f.Show()
+            Next
+            For Each split As PictureBox In {stok.PictureBox_Split, prev.PictureBox_Split, plot.PictureBox_Split, circle.PictureBox_Split}
+                Assert.NotNull(split.Image)
+                Assert.Equal(2, Icons(split).Length)
+                Assert.Contains(split.Controls.OfType(Of Label), Function(l) l.Text.Contains("総務課") AndAlso l.Visible)
+            Next
+            ' 棚卸済み（yobi5）の端末だけ赤、丸は指した端末の中心
+            Assert.Equal(Color.Red, Icons(stok.PictureBox_Split).Single(Function(p) p.Tag.ToString.StartsWith("A0000001")).BackColor)
+            Assert.Equal(Color.White, Icons(stok.PictureBox_Split).Single(Function(p) p.Tag.ToString.StartsWith("A0000002")).BackColor)
+            Dim target As PictureBox = Icons(circle.PictureBox_Split).Single(Function(p) p.Tag.ToString.StartsWith("A0000002"))
+            Assert.True(circle.PicCircle.Visible)
+            Assert.Equal(target.Left + target.Width \ 2, circle.PicCircle.Left + circle.PicCircle.Width \ 2)
+            For Each f As Form In {stok, prev, plot, circle}
+                f.Close()
+            Next
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TreeViewFilter_CallsBackItsOwner_AndShapeSelector_SavesTheShapeForTheFloor()
+        Dim jpg As String = Setup()
+        Using New DialogCloser(DialogResult.OK)
+            Dim circle As New DevArrangeFloorCircle("A0000001", "1", "", "", "")
+            circle.Show()
+            circle.PF_Filter.PerformClick()
+            Dim tree As DevArrangeTreeView = Application.OpenForms.OfType(Of DevArrangeTreeView).Single
+            Assert.Same(circle, tree.Owner)
+            tree.TxtAssetNo.Text = "AS2"
+            tree.Pf_Search.PerformClick()
+            Assert.Equal({False, True}, Icons(circle.PictureBox_Split).OrderBy(Function(p) p.Tag.ToString).Select(Function(p) p.Visible).ToArray)
+            tree.Pf_Cancel.PerformClick()
+            Assert.True(Icons(circle.PictureBox_Split).All(Function(p) p.Visible))
+            circle.Close()
+
+            MainProc.cDevStokFloorPreview = New DevStokFloorPreview("", "", jpg, "", "U01")
+            MainProc.cDevStokFloorPreview.Show()
+            Dim selector As New ShapeSelector("StokFloorPreview", "", "")
+            selector.Show()
+            selector.LstShape.SelectedItem = "Star"
+            selector.Close()
+            MainProc.cDevStokFloorPreview.Close()
+            ' 開き直すと保存した図形が図面に出る
+            Dim again As New DevStokFloorPreview("", "", jpg, "", "U01")
+            again.Show()
+            Assert.Single(again.PictureBox_Split.Controls.OfType(Of PictureBox).Where(Function(p) p.Name.StartsWith("PicShape")))
+            again.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub FacilityAssets_FromTheMenu_ListsTheDevices_AndScrapRemovesTheSelectedOne()
+        Setup()
+        Using closer As New DialogCloser(DialogResult.OK)
+            Dim fa As New FacilityAssets()
+            MainProc.cFacilityAsset = fa
+            fa.Show()
+            Assert.Equal("パソコン", fa.TabControl.TabPages(0).Text)
+            Assert.Equal({"AS1", "AS2"}, fa.MeisaiGridView.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells(2).Value.ToString).ToArray)
+            fa.MeisaiGridView.Rows(0).Selected = True
+            fa.Pf_Scrap.PerformClick()
+            MainProc.cMeScrap.Pf_OK.PerformClick()
+            Assert.Equal({"AS2"}, fa.MeisaiGridView.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells(2).Value.ToString).ToArray)
+            fa.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub MeScreens_AndLists_OpenWithTheDatabaseData()
+        Setup()
+        Using New DialogCloser(DialogResult.OK)
+            Dim rep As New MeReplenish("FacilityAssets", "A0000001", "", "")
+            rep.Show()
+            Assert.Equal("AS1", rep.LblAssetNo.Text)
+            Assert.Contains("総務課", rep.LblDepart.Text)
+            rep.Close()
+            Dim rent As New MeRentReturn()
+            rent.Show()
+            Assert.Equal({"D001 総務課"}, rent.CmbDepart.Items.Cast(Of String).ToArray)
+            Assert.Equal("U01", rent.TxtUser.Text)
+            rent.Close()
+            Dim ver As New MeVerify("FacilityAssets", "A0000002")
+            ver.Show()
+            Assert.Equal("AS2", ver.LblAssetNo.Text)
+            ver.Close()
+            For Each l As DevArrangeAllList2 In {New DevArrangeAllList2(0, "Stok", ""), New DevStokList("D0", 0, "floor", "1"), New DevArrangeAllListPlot("01")}
+                l.Show()
+                Assert.Equal(2, l.MeisaiGridView.Rows.Count)
+                l.Close()
+            Next
+        End Using
+    End Sub
+
+End Class
