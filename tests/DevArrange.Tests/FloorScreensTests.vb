@@ -13,7 +13,6 @@ Public Class FloorScreensTests
         Dim db As New ClassDB
         db.DB_Connect(cnn, "", "")
         cnn.Execute("INSERT INTO M10_Depart (delflg, DepartCode, DepartName, yobi1, yobi4, yobi5) VALUES ('0', 'D001', '総務課', '01', '20|30|400|300', '0|0|||floor.jpg')")
-        cnn.Execute("INSERT INTO M09_Name (namedivision, namecode, namename) VALUES ('K05', '01', '本館')")
         cnn.Execute("INSERT INTO M90_Config (configname, number, value, remarks, devicechange, yobi1, yobi3, yobi30) VALUES ('DevIcon', 1, 'PC', 'パソコン', '1', '1', 'PC', 'List1')")
         For Each c In {"DepartCode|部署|1", "DeviceName|端末名称|2", "Assetno|資産番号|3"}
             Dim w() As String = c.Split("|"c)
