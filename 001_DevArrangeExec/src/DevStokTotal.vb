@@ -316,7 +316,7 @@ Public Class DevStokTotal
         For iCol As Integer = 1 To wDepDeviceList_Cnt
             If DepCol_Use(iCol) = 1 Then
                 If DepCol_Ttl(iCol) <> "*" Then
-                    ' Config row 3 expands into three total columns plus a 1-pixel separator at
+                    ' Config row 3 expands into three total columns plus a narrowest-width separator at
                     ' DepCol_Pos + 2. Headers start with vbCrLf so the text sits in the lower
                     ' band.
                     If iCol = 3 Then
@@ -326,7 +326,7 @@ Public Class DevStokTotal
                             DepGridView.Columns(p).HeaderText = vbCrLf & wToku(k)
                             DepGridView.Columns(p).DefaultCellStyle.Alignment = DepCol_Arrangement(iCol)
                         Next
-                        DepGridView.Columns(DepCol_Pos(iCol) - 1 + 3).Width = 1
+                        DepGridView.Columns(DepCol_Pos(iCol) - 1 + 3).Width = DepGridView.Columns(DepCol_Pos(iCol) - 1 + 3).MinimumWidth
                     Else
                         DepGridView.Columns(DepCol_Pos(iCol) - 1).Width = DepCol_wid(iCol) * (Val(r_scale) / 100)
                         DepGridView.Columns(DepCol_Pos(iCol) - 1).HeaderText = DepCol_Ttl(iCol)
@@ -334,7 +334,7 @@ Public Class DevStokTotal
                     End If
                 Else
                     ' Each shown type k takes four columns from DepCol_Pos + 2 + k * 4: count,
-                    ' asset, stock and a 1-pixel separator. With Col 7, type 0 uses 9 to 12 and
+                    ' asset, stock and a narrowest-width separator. With Col 7, type 0 uses 9 to 12 and
                     ' type 1 uses 13 to 16. CellPainting's fixed indices 5, 9 and 10 and its Mod 4
                     ' tests assume this start.
                     For k As Integer = 0 To wDeviceType_Cnt
@@ -343,7 +343,7 @@ Public Class DevStokTotal
                         DepGridView.Columns(p).Width = DepCol_wid(iCol) * (Val(r_scale) / 100)
                         DepGridView.Columns(p + 1).Width = DepCol_wid(iCol) * (Val(r_scale) / 100)
                         DepGridView.Columns(p + 2).Width = DepCol_wid(iCol) * (Val(r_scale) / 100)
-                        DepGridView.Columns(p + 3).Width = 1
+                        DepGridView.Columns(p + 3).Width = DepGridView.Columns(p + 3).MinimumWidth
 
                         DepGridView.Columns(p).HeaderText = vbCrLf & wToku(0)
                         DepGridView.Columns(p + 1).HeaderText = vbCrLf & wToku(1)
