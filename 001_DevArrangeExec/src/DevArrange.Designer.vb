@@ -221,7 +221,6 @@ Partial Class DevArrange
                            Panel_Base, Panel_Count, Panel_process, Panel_process2, Panel_Base2})
         Name = "DevArrange"
         Text = "端末配置"
-        Font = New Font("Meiryo UI", 9.0!)
         StartPosition = FormStartPosition.Manual
         ClientSize = New Size(1090, 690)
     End Sub
