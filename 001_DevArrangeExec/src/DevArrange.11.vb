@@ -361,9 +361,9 @@ Partial Public Class DevArrange
             Dim w_Names() As String
             Dim w_len As Integer
 
-            w_Names = w_Path.Split("\"c)
+            w_Names = w_Path.Split("\"c, "/"c)
             w_len = w_Names.Length()
-            ' Keeps only the file name after the last backslash. A path with no backslash is kept
+            ' Keeps only the file name after the last backslash or slash. A path with neither is kept
             ' whole.
             R_SplitName = w_Names(w_len - 1)
 

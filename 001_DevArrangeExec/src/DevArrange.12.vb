@@ -19,10 +19,11 @@ Partial Public Class DevArrange
         If DeviceSub_Select() = "NG" Then Exit Sub
         Set_DepartCode = w_DepartCode
         Set_DepartName = w_DepartName
+        ' 部署が一覧に無ければ、その部署の階の部署で一覧を作り直す
         If R_DepartCode IsNot Nothing AndAlso Array.IndexOf(R_DepartCode, w_DepartCode) >= 0 Then
             Cmb_Dep.SelectedIndex = Array.IndexOf(R_DepartCode, w_DepartCode)
         Else
-            Cmb_Dep.Text = w_DepartName
+            Call (New ClassDepart).Cmb_DepartSet(Cmb_Dep, Dep_GridView, R_DepartCode, w_DepartCode, "")
         End If
         Call Pf_RemarksSearch_Close()
         Call IconInit("On")

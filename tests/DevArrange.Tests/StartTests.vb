@@ -1,3 +1,5 @@
+Imports System.Drawing
+Imports System.Reflection
 Imports DevArrangeExec
 Imports Timer = System.Windows.Forms.Timer
 
@@ -20,6 +22,10 @@ Public Class StartTests
                                     cMenu.Close()
                                 End Sub
         AddHandler Application.ThreadException, wOnError
+        ' 前のテストが保存した端末配置の画面の状態（配置番号など）は使わない
+        For Each wFile In Directory.GetFiles(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", "Config"), "*-DevArrange.INI")
+            File.Delete(wFile)
+        Next
         wTimer.Start()
         Try
             MainProc.Main()
@@ -54,6 +60,58 @@ Public Class StartTests
                     Assert.True(Opens(cMaintenance.Pf_FormSize, Function() cFormSize))
                     Assert.True(Opens(cMaintenance.Pf_DetailListInput, Function() cDetailListInput))
                     Assert.True(Opens(cMaintenance.Pf_ColorDialog, Function() cColorDialog))
+                End Sub)
+    End Sub
+
+    Private Sub Exec(wSql As String)
+        Dim cnn As ADODB.Connection = Nothing
+        Dim db As New DevClassLib.ClassDB
+        db.DB_Connect(cnn, "", "")
+        cnn.Execute(wSql)
+        db.DB_Disconnect(cnn)
+    End Sub
+
+    ' コントロールのイベントを起こす（右クリック、メニュー項目のクリック）
+    Private Sub Raise(wCtrl As Object, wMethod As String, wArgs As EventArgs)
+        wCtrl.GetType().GetMethod(wMethod, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(wCtrl, {wArgs})
+    End Sub
+
+    <Fact>
+    Public Sub DevArrange_ShowsTheChosenDepartment_AndItsDialogsOpen()
+        DataAccessTests.FreshDb()
+        Dim wPlan As String = Path.Combine(Path.GetTempPath(), "plan_" & Guid.NewGuid().ToString("N") & ".png")
+        Using wBmp As New Bitmap(800, 600)
+            wBmp.Save(wPlan)
+        End Using
+        Exec("INSERT INTO M10_Depart (delflg, DepartCode, DepartName, yobi1, DiagramAddress, yobi4, yobi5) VALUES ('0', '0101', '総務課', '01', '" & wPlan & "', '10|10|700|500', '0|0|800|600|floor.jpg')")
+        Exec("INSERT INTO M02_Room (delflg, DepartCode, RoomCode, RoomName, RoomLeft, RoomLeftWid, RoomWidth, RoomTop, RoomTopHig, RoomHeigth) VALUES ('0', '0101', 'R01', '会議室', 56, 356, 300, 126, 326, 200)")
+        Exec("INSERT INTO M01_DevArrange (ArrangeCode, DepartCode, RoomCode, DeviceChange, DeviceCode, DeviceType, DeviceName, IconTop, IconTopHig, IconLeft, IconLeftWid, other, delflg, serialno) " &
+             "VALUES ('00000001', '0101', 'R01', '1', '0003', 'PC', 'パソコン', 200, 232, 300, 340, '00000001|LightBlue|Black|12|||PC||110|820|32|PC|パソコン|40|0000|0099||||', '0', 0)")
+        RunMain(Sub()
+                    Using closer As New DialogCloser(DialogResult.OK)
+                        cMenu.Pf_DevArrange.PerformClick()
+                    End Using
+                    cDevArrange.Diagram_Dsp("0101", "総務課", "")
+                    Dim wIcon As Control = cDevArrange.Controls.Find("PictureBox3", False)(0)
+                    Assert.True(wIcon.Visible AndAlso wIcon.Location = New Point(300, 200))
+                    Assert.Equal("R01会議室", cDevArrange.Controls.Find("Label_Room1", False)(0).Text)
+                    Assert.NotNull(cDevArrange.PictureBox_Base.Image)
+                    ' アイコンの右クリック → 詳細入力：名前を直して保存するとツールチップに出る
+                    Raise(wIcon, "OnMouseDown", New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0))
+                    Raise(cDevArrange.ContextMenuStrip1, "OnItemClicked", New ToolStripItemClickedEventArgs(cDevArrange.DevInfoInputToolStripMenuItem))
+                    Assert.True(cDetailInput.Visible)
+                    cDetailInput.Controls(0).Controls(1).Text = "受付のパソコン"
+                    cDetailInput.Pf_Save.PerformClick()
+                    Assert.Contains("端末名称：受付のパソコン", cDevArrange.ToolTip1.GetToolTip(wIcon))
+                    ' RFID接続：リーダーが無ければ接続できないと出る
+                    Using closer As New DialogCloser(DialogResult.OK)
+                        cDevArrange.Pf_RFIDConnect.PerformClick()
+                        Assert.Single(closer.Texts)
+                    End Using
+                    ' 閉じると部署を探す画面（フロア図面選択）に戻る
+                    cDevArrange.Pf_Close.PerformClick()
+                    Assert.False(cDevArrange.Visible)
+                    Assert.True(cDiagramDialogPreview.Visible)
                 End Sub)
     End Sub
 End Class
