@@ -119,7 +119,7 @@ Public Class ConfigInput
         If wConfig_Cnt < 0 Then
             MsgBox("設定データがありません。処理を終了します。", MsgBoxStyle.OkOnly, "設定データエラー")
             Me.Close()
-            cDevArrangeInput = Nothing
+            cConfigInput = Nothing
             Exit Sub
         End If
         '

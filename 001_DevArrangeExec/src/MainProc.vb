@@ -24,7 +24,6 @@ Module MainProc
     Public cRoomDialog As RoomDialog
     Public cColorDialog As ColorDialog
     Public cConfigInput As ConfigInput
-    Public cDevArrangeInput As Form
     Public cFacilityAsset As FacilityAssets
     Public cFormSize As FormSize
     Public cFrmImgDialog As FrmImgDialog
