@@ -16,6 +16,7 @@ Partial Public Class DevArrangeFloorCircle
     ''' ParaDiagramName は図面（空ならその端末の図面）、ParaProc は処理（"RelocationList" は移設図面）。
     ''' </summary>
     Public Sub New(ByVal ParaArrangeCode As String, ByVal ParaDevChange As String, ByVal ParaDiagramName As String, ByVal ParaProc As String, ByVal ParaDispOption As String)
+        FLoad_sw = "On"                         'InitializeComponent の既定値で選択の処理が動かないように
         InitializeComponent()
         R_ParaArrangeCode = ParaArrangeCode
         R_ParaDevChange = ParaDevChange
@@ -30,7 +31,6 @@ Partial Public Class DevArrangeFloorCircle
     ''' <summary>図面、部署枠、ルーム、アイコンをデータベースから表示し、端末を丸で示す</summary>
     Private Sub Me_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Cursor.Current = Cursors.WaitCursor
-        FLoad_sw = "On"
         Sagyou_heigth = Screen.PrimaryScreen.WorkingArea.Height
         Sagyou_width = Screen.PrimaryScreen.WorkingArea.Width
         Floor_ConfigLoad()
@@ -160,13 +160,13 @@ Partial Public Class DevArrangeFloorCircle
         ' この画面には部署の小ラベルがない（DevArrange にのみある）
     End Sub
 
-    ''' <summary>端末の位置 (x, y) を中心に丸（PicCircle）を出す</summary>
+    ''' <summary>端末の位置 (x, y) を中心に丸（PicCircle）をアイコンの後ろに出す</summary>
     Private Sub Icon_Circle(ByVal x As Integer, ByVal y As Integer)
         Control_SetRegion(PicCircle, "Ring", "Red")
         PicCircle.Location = New Point(x - PicCircle.Width \ 2, y - PicCircle.Height \ 2)
         PictureBox_Split.Controls.Add(PicCircle)
         PicCircle.Show()
-        PicCircle.BringToFront()
+        PicCircle.SendToBack()
     End Sub
 
     ''' <summary>コメントがあればその位置を PlotRemarksInfo に取り、選んでいるコメント欄に文字があるかを返す</summary>

@@ -8,6 +8,7 @@ Partial Public Class DevArrangeFloorPlot
     ''' 端末一覧（DevArrangeAllListPlot / Plot2）の行をアイコンに置くと、その資産情報で端末を更新する。
     ''' </summary>
     Public Sub New(ByVal ParaArrangeCode As String, ByVal ParaDevChange As String, ByVal ParaDiagramName As String, ByVal ParaProc As String)
+        FLoad_sw = "On"                         'InitializeComponent の既定値で選択の処理が動かないように
         InitializeComponent()
         R_ParaArrangeCode = ParaArrangeCode
         R_ParaDevChange = ParaDevChange
@@ -22,7 +23,6 @@ Partial Public Class DevArrangeFloorPlot
     ''' <summary>図面、部署枠、アイコン（資産番号のあるものは強調）をデータベースから表示する</summary>
     Private Sub Me_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Cursor.Current = Cursors.WaitCursor
-        FLoad_sw = "On"
         Sagyou_heigth = Screen.PrimaryScreen.WorkingArea.Height
         Sagyou_width = Screen.PrimaryScreen.WorkingArea.Width
         Floor_ConfigLoad()
@@ -74,6 +74,7 @@ Partial Public Class DevArrangeFloorPlot
         R_RidgeCode = GetRidgeCodeFromImage(R_SplitName)
         Me.Text = "フロア図面：情報設定 - " & R_SplitName
         Label_GenData.Hide()
+        Label_Diagram.Hide()
         LocationName_DispCtrl(False)
         Panel_Base2.Bounds = New Rectangle(2, Panel_button.Bottom + 5, Me.ClientSize.Width - 4, Me.ClientSize.Height - Panel_button.Bottom - 7)
         Panel_Base2.Visible = True

@@ -12,6 +12,7 @@ Partial Public Class DevArrangeFloorPreview
     ''' （"DiagramDialog" は出力・印刷用）。ParaArrangeCode の端末が画面の中央に来る。
     ''' </summary>
     Public Sub New(ByVal ParaArrangeCode As String, ByVal ParaDevChange As String, ByVal ParaDiagramName As String, ByVal ParaProc As String)
+        FLoad_sw = "On"                         'InitializeComponent の既定値で選択の処理が動かないように
         InitializeComponent()
         R_ParaArrangeCode = ParaArrangeCode
         R_ParaDevChange = ParaDevChange
@@ -26,7 +27,6 @@ Partial Public Class DevArrangeFloorPreview
     ''' <summary>図面、部署枠、ルーム、アイコン、コメント、図形をデータベースから表示する</summary>
     Private Sub Me_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Cursor.Current = Cursors.WaitCursor
-        FLoad_sw = "On"
         Sagyou_heigth = Screen.PrimaryScreen.WorkingArea.Height
         Sagyou_width = Screen.PrimaryScreen.WorkingArea.Width
         Floor_ConfigLoad()

@@ -15,6 +15,7 @@ Partial Public Class DevStokFloorPreview
     ''' </summary>
     Public Sub New(ByVal ParaArrangeCode As String, ByVal ParaDevChange As String, ByVal ParaDiagramName As String,
                    ByVal ParaProc As String, Optional ByVal ParaUser As String = "")
+        FLoad_sw = "On"                         'InitializeComponent の既定値で選択の処理が動かないように
         InitializeComponent()
         R_ParaArrangeCode = ParaArrangeCode
         R_ParaDevChange = ParaDevChange
@@ -32,7 +33,6 @@ Partial Public Class DevStokFloorPreview
     ''' <summary>図面、部署枠、ルーム、アイコン、コメント、図形をデータベースから表示する</summary>
     Private Sub Me_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Cursor.Current = Cursors.WaitCursor
-        FLoad_sw = "On"
         Sagyou_heigth = Screen.PrimaryScreen.WorkingArea.Height
         Sagyou_width = Screen.PrimaryScreen.WorkingArea.Width
         Floor_ConfigLoad()

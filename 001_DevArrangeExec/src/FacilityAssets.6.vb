@@ -56,6 +56,7 @@ Partial Public Class FacilityAssets
         Call DevArrangeIn()
         Call MeisaiGrid_Disp("On")
         Call DataIn_Total()
+        TotalGridView.RowTemplate.DefaultCellStyle.Font = MeisaiGridView.Font
         Call TotalGridView_Disp("On")
         FLoad_sw = "Off"
         Cursor.Current = Cursors.Default
@@ -95,6 +96,7 @@ Partial Public Class FacilityAssets
             MeisaiGridView.ReadOnly = True
             MeisaiGridView.SelectionMode = DataGridViewSelectionMode.FullRowSelect
             MeisaiGridView.Font = New Font(MeisaiGrid_FontName, CSng(MeisaiGrid_FontSize * Val(r_scale) / 100))
+            MeisaiGridView.RowTemplate.DefaultCellStyle.Font = MeisaiGridView.Font
             For i As Integer = 0 To wDevArrangeName_Cnt
                 If MeisaiCol_Use(i) = 1 AndAlso MeisaiCol_Pos(i) >= 1 AndAlso MeisaiCol_Pos(i) <= MeisaiGrid_Col Then
                     With MeisaiGridView.Columns(MeisaiCol_Pos(i) - 1)

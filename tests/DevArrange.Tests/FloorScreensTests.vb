@@ -1,3 +1,4 @@
+Imports System.Drawing
 Imports DevArrangeExec
 Imports DevClassLib
 
@@ -14,10 +15,6 @@ Public Class FloorScreensTests
         db.DB_Connect(cnn, "", "")
         cnn.Execute("INSERT INTO M10_Depart (delflg, DepartCode, DepartName, yobi1, yobi4, yobi5) VALUES ('0', 'D001', '総務課', '01', '20|30|400|300', '0|0|||floor.jpg')")
         cnn.Execute("INSERT INTO M90_Config (configname, number, value, remarks, devicechange, yobi1, yobi3, yobi30) VALUES ('DevIcon', 1, 'PC', 'パソコン', '1', '1', 'PC', 'List1')")
-        For Each c In {"DepartCode|部署|1", "DeviceName|端末名称|2", "Assetno|資産番号|3"}
-            Dim w() As String = c.Split("|"c)
-            cnn.Execute("INSERT INTO M90_Config (configname, number, value, yobi1, yobi2, yobi6) VALUES ('FacilityAssetsName', " & w(2) & ", '" & w(0) & "', '" & w(1) & "', '100', '" & w(2) & "')")
-        Next
         For i As Integer = 1 To 2
             cnn.Execute("INSERT INTO M01_DevArrange (ArrangeCode, DepartCode, RoomCode, DeviceChange, DeviceCode, DeviceType, DeviceName, IconTop, IconLeft, SplitIconTop, SplitIconLeft, other, assetno, delflg, yobi3, yobi5) " &
                         "VALUES ('A000000" & i & "', 'D001', 'R99', '1', '000" & i & "', 'PC', '端末" & i & "', 100, 100, " & (150 + i * 60) & ", " & (100 + i * 60) & ", " &
@@ -26,10 +23,10 @@ Public Class FloorScreensTests
         db.DB_Disconnect(cnn)
         Dim jpg As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", "Jpeg", "floor.jpg")
         Using b As New Bitmap(800, 600)
-            b.Save(jpg, Drawing.Imaging.ImageFormat.Jpeg)
+            b.Save(jpg, Imaging.ImageFormat.Jpeg)
         End Using
-        If MainProc.cMenu Is Nothing Then MainProc.cMenu = New Menu
-        If MainProc.cDevArrange Is Nothing Then MainProc.cDevArrange = New DevArrange("U01：テスト", "")
+        If MainProc.cMenu Is Nothing Then MainProc.cMenu = New DevArrangeExec.Menu
+        If MainProc.cDevArrange Is Nothing Then MainProc.cDevArrange = New DevArrangeExec.DevArrange("U01：テスト", "")
         Return jpg
     End Function
 
@@ -83,10 +80,10 @@ Public Class FloorScreensTests
 
             MainProc.cDevStokFloorPreview = New DevStokFloorPreview("", "", jpg, "", "U01")
             MainProc.cDevStokFloorPreview.Show()
-            Dim selector As New ShapeSelector("StokFloorPreview", "", "")
-            selector.Show()
-            selector.LstShape.SelectedItem = "Star"
-            selector.Close()
+            MainProc.cShapeSelector = New ShapeSelector("StokFloorPreview", "", "")
+            MainProc.cShapeSelector.Show()
+            MainProc.cShapeSelector.LstShape.SelectedItem = "Star"
+            MainProc.cShapeSelector.Close()
             MainProc.cDevStokFloorPreview.Close()
             ' 開き直すと保存した図形が図面に出る
             Dim again As New DevStokFloorPreview("", "", jpg, "", "U01")
@@ -104,11 +101,11 @@ Public Class FloorScreensTests
             MainProc.cFacilityAsset = fa
             fa.Show()
             Assert.Equal("パソコン", fa.TabControl.TabPages(0).Text)
-            Assert.Equal({"AS1", "AS2"}, fa.MeisaiGridView.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells(2).Value.ToString).ToArray)
+            Assert.Equal({"AS1", "AS2"}, fa.MeisaiGridView.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells(3).Value.ToString).ToArray)
             fa.MeisaiGridView.Rows(0).Selected = True
             fa.Pf_Scrap.PerformClick()
             MainProc.cMeScrap.Pf_OK.PerformClick()
-            Assert.Equal({"AS2"}, fa.MeisaiGridView.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells(2).Value.ToString).ToArray)
+            Assert.Equal({"AS2"}, fa.MeisaiGridView.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells(3).Value.ToString).ToArray)
             fa.Close()
         End Using
     End Sub
