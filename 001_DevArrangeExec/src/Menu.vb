@@ -10,13 +10,17 @@ Public Class Menu
     Friend WithEvents Pf_DiagramDialogPreview As New Button With {.Text = "フロア図面"}
     Friend WithEvents Pf_DevStokTotal As New Button With {.Text = "棚卸集計表"}
     Friend WithEvents Pf_DevHelp As New Button With {.Text = "HELP"}
+    Friend WithEvents Pf_MeVerify As New Button With {.Text = "点検登録"}
+    Friend WithEvents Pf_MeRentReturn As New Button With {.Text = "貸出・返却"}
+    Friend cMeVerify As MeVerify
+    Friend cMeRentReturn As MeRentReturn
     Friend WithEvents Pf_Maintenance As New Button With {.Text = "保守"}
     Friend WithEvents Pf_End As New Button With {.Text = "終了"}
 
     Public Sub New()
         Dim Panel_Menu As New FlowLayoutPanel With {.Dock = DockStyle.Fill}
         Panel_Menu.Controls.AddRange({Pf_DevArrange, Pf_FacilityAssets, Pf_DevStokDialogPreview, Pf_DiagramDialogPreview,
-                                      Pf_DevStokTotal, Pf_DevHelp, Pf_Maintenance, Pf_End})
+                                      Pf_DevStokTotal, Pf_DevHelp, Pf_MeVerify, Pf_MeRentReturn, Pf_Maintenance, Pf_End})
         For Each wButton As Button In Panel_Menu.Controls
             wButton.Size = New Size(100, 40)
         Next
@@ -24,7 +28,7 @@ Public Class Menu
         Text = "メニュー"
         StartPosition = FormStartPosition.Manual
         Location = New Point(0, 0)
-        ClientSize = New Size(8 * 106 + 6, 50)
+        ClientSize = New Size(10 * 106 + 6, 50)
         FormBorderStyle = FormBorderStyle.FixedSingle
         MaximizeBox = False
     End Sub
@@ -32,6 +36,14 @@ Public Class Menu
     Private Sub Pf_DevArrange_Click(sender As Object, e As EventArgs) Handles Pf_DevArrange.Click
         cDevArrange.Show()
         cDevArrange.Activate()
+    End Sub
+
+    Private Sub Pf_MeVerify_Click(sender As Object, e As EventArgs) Handles Pf_MeVerify.Click
+        Open_Form(cMeVerify, Function() New MeVerify())
+    End Sub
+
+    Private Sub Pf_MeRentReturn_Click(sender As Object, e As EventArgs) Handles Pf_MeRentReturn.Click
+        Open_Form(cMeRentReturn, Function() New MeRentReturn())
     End Sub
 
     Private Sub Pf_FacilityAssets_Click(sender As Object, e As EventArgs) Handles Pf_FacilityAssets.Click
