@@ -30,6 +30,11 @@ Public Class FloorScreensTests
         Return jpg
     End Function
 
+    ' メニューの項目を選んだとき（ItemClicked）と同じ
+    Private Shared Sub ItemClick(menu As ToolStrip, item As ToolStripItem)
+        GetType(ToolStrip).GetMethod("OnItemClicked", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(menu, {New ToolStripItemClickedEventArgs(item)})
+    End Sub
+
     Private Shared Function Icons(floor As Control) As PictureBox()
         Return floor.Controls.OfType(Of PictureBox).Where(Function(p) p.Tag IsNot Nothing AndAlso p.Tag.ToString.StartsWith("A000000")).ToArray
     End Function
@@ -76,6 +81,7 @@ Public Class FloorScreensTests
             Assert.Equal({False, True}, Icons(circle.PictureBox_Split).OrderBy(Function(p) p.Tag.ToString).Select(Function(p) p.Visible).ToArray)
             tree.Pf_Cancel.PerformClick()
             Assert.True(Icons(circle.PictureBox_Split).All(Function(p) p.Visible))
+            tree.Close()
             circle.Close()
 
             MainProc.cDevStokFloorPreview = New DevStokFloorPreview("", "", jpg, "", "U01")
@@ -94,45 +100,52 @@ Public Class FloorScreensTests
     End Sub
 
     <Fact>
-    Public Sub FacilityAssets_FromTheMenu_ListsTheDevices_AndScrapRemovesTheSelectedOne()
+    Public Sub FacilityAssets_FromTheMenu_ListsTheDevices_OpensTheRowMenusScreens_AndScrapsTheSelectedRow()
         Setup()
-        Using closer As New DialogCloser(DialogResult.OK)
-            Dim fa As New FacilityAssets()
-            MainProc.cFacilityAsset = fa
-            fa.Show()
+        Using New DialogCloser(DialogResult.OK)
+            MainProc.cMenu.Show()
+            MainProc.cMenu.Pf_FacilityAssets.PerformClick()
+            Dim fa As FacilityAssets = MainProc.cFacilityAsset
             Assert.Equal("パソコン", fa.TabControl.TabPages(0).Text)
             Assert.Equal({"AS1", "AS2"}, fa.MeisaiGridView.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells(3).Value.ToString).ToArray)
+            Assert.Equal("2", fa.TotalGridView.Rows(0).Cells(2).Value.ToString.Trim)
+            ' 行のメニュー：補充処理は選んだ端末で、フロア図面はその端末を丸で示して開く
             fa.MeisaiGridView.Rows(0).Selected = True
+            ItemClick(fa.ContextMenuStrip1, fa.補充処理ToolStripMenuItem)
+            Assert.Equal("AS1", MainProc.cMeReplenish.LblAssetNo.Text)
+            Assert.Contains("総務課", MainProc.cMeReplenish.LblDepart.Text)
+            MainProc.cMeReplenish.Close()
+            ItemClick(fa.ContextMenuStrip1, fa.フロア図面ToolStripMenuItem)
+            Assert.True(MainProc.cDevArrangeFloorCircle.PicCircle.Visible)
+            MainProc.cDevArrangeFloorCircle.Pf_Close.PerformClick()
             fa.Pf_Scrap.PerformClick()
             MainProc.cMeScrap.Pf_OK.PerformClick()
             Assert.Equal({"AS2"}, fa.MeisaiGridView.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells(3).Value.ToString).ToArray)
-            fa.Close()
+            fa.Pf_Close.PerformClick()
+            MainProc.cMenu.Pf_MeRentReturn.PerformClick()
+            Assert.Equal({"D001 総務課"}, MainProc.cMenu.cMeRentReturn.CmbDepart.Items.Cast(Of String).ToArray)
+            Assert.Equal("U01", MainProc.cMenu.cMeRentReturn.TxtUser.Text)
+            MainProc.cMenu.cMeRentReturn.Close()
+            MainProc.cMenu.Pf_MeVerify.PerformClick()
+            Assert.Equal("U01", MainProc.cMenu.cMeVerify.TxtUser.Text)
+            MainProc.cMenu.cMeVerify.Close()
+            MainProc.cMenu.Hide()
         End Using
     End Sub
 
     <Fact>
-    Public Sub MeScreens_AndLists_OpenWithTheDatabaseData()
+    Public Sub Lists_OpenWithTheDevicesOfTheirFloorOrRidge()
         Setup()
         Using New DialogCloser(DialogResult.OK)
-            Dim rep As New MeReplenish("FacilityAssets", "A0000001", "", "")
-            rep.Show()
-            Assert.Equal("AS1", rep.LblAssetNo.Text)
-            Assert.Contains("総務課", rep.LblDepart.Text)
-            rep.Close()
-            Dim rent As New MeRentReturn()
-            rent.Show()
-            Assert.Equal({"D001 総務課"}, rent.CmbDepart.Items.Cast(Of String).ToArray)
-            Assert.Equal("U01", rent.TxtUser.Text)
-            rent.Close()
-            Dim ver As New MeVerify("FacilityAssets", "A0000002")
-            ver.Show()
-            Assert.Equal("AS2", ver.LblAssetNo.Text)
-            ver.Close()
             For Each l As DevArrangeAllList2 In {New DevArrangeAllList2(0, "Stok", ""), New DevStokList("D0", 0, "floor", "1"), New DevArrangeAllListPlot("01")}
                 l.Show()
                 Assert.Equal(2, l.MeisaiGridView.Rows.Count)
                 l.Close()
             Next
+            Dim other As New DevArrangeAllListPlot("02")
+            other.Show()
+            Assert.Equal(0, other.MeisaiGridView.Rows.Count)
+            other.Close()
         End Using
     End Sub
 
