@@ -25,7 +25,7 @@ Public Class FloorScreensTests
         Using b As New Bitmap(800, 600)
             b.Save(jpg, Imaging.ImageFormat.Jpeg)
         End Using
-        If MainProc.cMenu Is Nothing Then MainProc.cMenu = New DevArrangeExec.Menu
+        If MainProc.cMenu Is Nothing OrElse MainProc.cMenu.IsDisposed Then MainProc.cMenu = New DevArrangeExec.Menu
         If MainProc.cDevArrange Is Nothing Then MainProc.cDevArrange = New DevArrangeExec.DevArrange("U01：テスト", "")
         Return jpg
     End Function
@@ -124,10 +124,10 @@ Public Class FloorScreensTests
             fa.Pf_Close.PerformClick()
             MainProc.cMenu.Pf_MeRentReturn.PerformClick()
             Assert.Equal({"D001 総務課"}, MainProc.cMenu.cMeRentReturn.CmbDepart.Items.Cast(Of String).ToArray)
-            Assert.Equal("U01", MainProc.cMenu.cMeRentReturn.TxtUser.Text)
+            Assert.Equal(MainProc.cDevArrange.UserCode, MainProc.cMenu.cMeRentReturn.TxtUser.Text)
             MainProc.cMenu.cMeRentReturn.Close()
             MainProc.cMenu.Pf_MeVerify.PerformClick()
-            Assert.Equal("U01", MainProc.cMenu.cMeVerify.TxtUser.Text)
+            Assert.Equal(MainProc.cDevArrange.UserCode, MainProc.cMenu.cMeVerify.TxtUser.Text)
             MainProc.cMenu.cMeVerify.Close()
             MainProc.cMenu.Hide()
         End Using
