@@ -303,7 +303,7 @@ Partial Public Class DevArrangeFloorPlot
         End Try
     End Sub
 
-    Private Sub PF_Filter_Click(sender As Object, e As EventArgs)
+    Private Sub PF_Filter_Click(sender As Object, e As EventArgs) Handles PF_Filter.Click
 
 
         If DevArrangeTreeViewInstance Is Nothing OrElse DevArrangeTreeViewInstance.IsDisposed Then

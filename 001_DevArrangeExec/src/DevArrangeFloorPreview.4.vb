@@ -182,7 +182,7 @@ Partial Public Class DevArrangeFloorPreview
     End Function
 
     '部署検索
-    Private Sub PF_Filter_Click(sender As Object, e As EventArgs)
+    Private Sub PF_Filter_Click(sender As Object, e As EventArgs) Handles PF_Filter.Click
 
         ' ツリービュー起動
         If (DevArrangeTreeViewInstance Is Nothing OrElse DevArrangeTreeViewInstance.IsDisposed = True) Then

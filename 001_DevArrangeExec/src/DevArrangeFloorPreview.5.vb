@@ -361,7 +361,7 @@ Partial Public Class DevArrangeFloorPreview
 #Region "イベント処理"
 
     '形ボタン
-    Private Sub Pf_Shape_Click(sender As Object, e As EventArgs)
+    Private Sub Pf_Shape_Click(sender As Object, e As EventArgs) Handles Pf_Shape.Click
 
         '原図サイズの場合実行可能
         If R_SplitRatio <> 1 Then

@@ -179,7 +179,7 @@ Partial Public Class DevStokFloorPreview
             cDevStokIconTree.WindowState = FormWindowState.Normal
         End If
     End Sub
-    Private Sub Pf_IconPlot_Click(sender As Object, e As EventArgs)
+    Private Sub Pf_IconPlot_Click(sender As Object, e As EventArgs) Handles Pf_IconPlot.Click
         ' The plot window is always recreated, so any earlier instance is closed first.
         If cDevStokIconPlot IsNot Nothing Then
             cDevStokIconPlot.Close()

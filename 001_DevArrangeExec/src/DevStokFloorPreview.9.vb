@@ -400,7 +400,7 @@ Partial Public Class DevStokFloorPreview
         cls = Nothing
     End Function
 
-    Private Sub Pf_Shape_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub Pf_Shape_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Pf_Shape.Click
         ' Shapes store unscaled positions and sizes, so they may only be edited at a scale of 100
         ' percent.
         If R_SplitRatio <> 1 Then

@@ -86,8 +86,7 @@ Public Class FloorScreensTests
 
             MainProc.cDevStokFloorPreview = New DevStokFloorPreview("", "", jpg, "", "U01")
             MainProc.cDevStokFloorPreview.Show()
-            MainProc.cShapeSelector = New ShapeSelector("StokFloorPreview", "", "")
-            MainProc.cShapeSelector.Show()
+            MainProc.cDevStokFloorPreview.Pf_Shape.PerformClick()
             MainProc.cShapeSelector.LstShape.SelectedItem = "Star"
             MainProc.cShapeSelector.Close()
             MainProc.cDevStokFloorPreview.Close()
