@@ -43,7 +43,7 @@ Public Class DevStokTotal
     Dim wDepart_Cnt As Short
     Dim R_DemoDepart As String
     Dim wName_Cnt As Short
-    Private wDeviceType_Cnt As Short
+    Private wDeviceType_Cnt As Short = -1
     Private wDeviceType() As Type_DeviceType
     Public Structure Type_DeviceType
         Dim Parent As String
@@ -52,7 +52,7 @@ Public Class DevStokTotal
         Dim DeviceSubtype As String
         Dim DeviceTypeName As String
     End Structure
-    Private wDepartDeviceTypeSuu_Cnt As Short
+    Private wDepartDeviceTypeSuu_Cnt As Short = -1
     Private wDepartDeviceTypeSuu() As Type_DepartDeviceTypeSuu
     ''' <summary>
     ''' There is one entry per department. The type arrays follow wDeviceType order, and the totals

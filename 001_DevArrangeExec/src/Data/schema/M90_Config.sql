@@ -57,9 +57,3 @@ INSERT INTO M90_Config (configname, number, value, devicechange, yobi1, yobi2, y
 INSERT INTO M90_Config (configname, number, value, devicechange, yobi1, yobi2, yobi10) VALUES
   ('DevArrangeName', 1, 'DeviceCode', '', '端末CD', '60', '1'), ('DevArrangeName', 2, 'DeviceName', '', '端末名称', '150', '2'),
   ('DevArrangeName', 3, 'Assetno', '', '資産番号', '100', '3');
--- 端末の種類（DevIcon number 1～）: value 端末コードの上2桁, yobi1 "1" 端末（"2" サブタイプあり）, yobi2 配置できる数,
--- yobi3 種別, yobi4/5 アイコンの文字1/2, yobi6 文字の大きさ, yobi7/8 アイコンの高さ/幅, yobi12/13 背景色/文字色,
--- yobi19/20 写真の有無/パス, remarks 種別名, devicechange アイコン切替の番号
-INSERT INTO M90_Config (configname, number, value, remarks, devicechange, yobi1, yobi2, yobi3, yobi4, yobi5, yobi6, yobi7, yobi8, yobi12, yobi13, yobi19, yobi20) VALUES
-  ('DevIcon', 1, '00', 'パソコン', '1', '1', '20', 'PC', 'PC', '', '12', '32', '40', 'LightBlue', 'Black', '', ''),
-  ('DevIcon', 2, '01', 'プリンタ', '1', '1', '10', 'PRN', 'プリ', 'ンタ', '12', '32', '40', 'Orange', 'Black', '', '');
