@@ -119,7 +119,7 @@ Public Class ConfigInput
         If wConfig_Cnt < 0 Then
             MsgBox("設定データがありません。処理を終了します。", MsgBoxStyle.OkOnly, "設定データエラー")
             Me.Close()
-            cDevArrangeInput = Nothing
+            cConfigInput = Nothing
             Exit Sub
         End If
         '
@@ -457,7 +457,7 @@ Public Class ConfigInput
             w_Updatemay = clsConfig.ConfigUpdate_Open(Data_Config.M90_line, lobjDevice)
             If w_Updatemay = "OK" Then
                 Data_Config.M90_updatedate = Format(Now, "yyyy/MM/dd HH:mm:ss")
-                Data_Config.M90_updateid = cDevArrange.UserCode()
+                Data_Config.M90_updateid = cDevArrange.UserCode
                 ' The terminal is recorded as this machine's host name from System.Net.Dns.
                 Data_Config.M90_updateterminal = GetHostName()
                 '

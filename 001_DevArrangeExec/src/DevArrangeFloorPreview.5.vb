@@ -31,7 +31,6 @@ Partial Public Class DevArrangeFloorPreview
 
 #Region "PictureBox定義（集約枠）"
 
-    Private Const FrameCount As Int32 = 400      '集約枠
 
 #End Region
 
@@ -362,7 +361,7 @@ Partial Public Class DevArrangeFloorPreview
 #Region "イベント処理"
 
     '形ボタン
-    Private Sub Pf_Shape_Click(sender As Object, e As EventArgs)
+    Private Sub Pf_Shape_Click(sender As Object, e As EventArgs) Handles Pf_Shape.Click
 
         '原図サイズの場合実行可能
         If R_SplitRatio <> 1 Then
