@@ -30,7 +30,8 @@ Public Class ConfigNameTests
 
     <Fact>
     Public Sub ConfigSelect_EachModeGivesItsCallersRowsInNumberOrder()
-        Sql("INSERT INTO M90_Config (configname, number, yobi1, yobi3, devicechange, value) VALUES ('DevIcon', 2, '2', 'PR', '2', 'PR')",
+        Sql("DELETE FROM M90_Config WHERE configname = 'DevStokTotal'",
+            "INSERT INTO M90_Config (configname, number, yobi1, yobi3, devicechange, value) VALUES ('DevIcon', 2, '2', 'PR', '2', 'PR')",
             "INSERT INTO M90_Config (configname, number, yobi1, yobi3, devicechange, value) VALUES ('DevIcon', 1, '1', 'PC', '1', 'PC')",
             "INSERT INTO M90_Config (configname, number, yobi1, yobi3, devicechange, value) VALUES ('DevIcon2', 1, '3', 'PR1', '2', 'PR')",
             "INSERT INTO M90_Config (configname, number, yobi5) VALUES ('DevStokTotal', 1, 'a'), ('DevStokTotal', 0, '280')")
@@ -81,7 +82,8 @@ Public Class ConfigNameTests
     <Fact>
     Public Sub LayoutReaders_GiveTheValuesRoomDialogLaysOutWith()
         ' Rows as RoomDialog reads them: No, Ttl, Wd, 使用, 入力, Col; settings rows keyed by value
-        Sql("INSERT INTO M90_Config (configname, number, yobi1, yobi2, yobi3, yobi4, yobi6) VALUES ('RoomMaintenance', 0, '', '', '', '', '')",
+        Sql("DELETE FROM M90_Config WHERE configname = 'RoomMaintenance'",
+            "INSERT INTO M90_Config (configname, number, yobi1, yobi2, yobi3, yobi4, yobi6) VALUES ('RoomMaintenance', 0, '', '', '', '', '')",
             "INSERT INTO M90_Config (configname, number, yobi1, yobi2, yobi3, yobi4, yobi6) VALUES ('RoomMaintenance', 4, 'ルーム名', '120', '1', '1', '2')",
             "INSERT INTO M90_Config (configname, number, yobi1, yobi2, yobi3, yobi4, yobi6) VALUES ('RoomMaintenance', 3, 'ルームCD', '60', '1', '0', '1')",
             "INSERT INTO M90_Config (configname, number, yobi1, yobi2, yobi3, yobi4, yobi6) VALUES ('RoomMaintenance', 5, '未使用', '60', '0', '1', '7')",
