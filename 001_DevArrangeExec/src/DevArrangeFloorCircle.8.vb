@@ -132,28 +132,13 @@ Partial Public Class DevArrangeFloorCircle
         PictureBox_Split.Controls.Add(pic)
         pic.Show()
         pic.BringToFront()
-        ToolTip1.SetToolTip(pic, "部署ＣＤ：" & departCode & vbCrLf & "端末ＣＤ：" & deviceCode & vbCrLf & "設置場所：" & GetTargetSplitData(3, iconInfo) & vbCrLf &
-                            "資産番号：" & GetTargetSplitData(0, iconInfo) & vbCrLf & "機器区分：" & GetTargetSplitData(1, iconInfo) & vbCrLf & "機器モデル：" & GetTargetSplitData(2, iconInfo))
+        ToolTip1.SetToolTip(pic, Floor_IconToolTip(departCode, deviceCode, iconInfo))
         Disp_Label_DevCode(ix, departCode, pic.Top, pic.Left, deviceCode, GetTargetSplitData(0, iconInfo).Trim, 0, "SelectOff")
     End Sub
 
     ''' <summary>アイコン情報（M01 other）を R_～ に分解する</summary>
     Private Sub Use_IconInfo(ByVal iconInfo As String)
-        R_ArrangeCode = GetTargetSplitData(Icon_ColIndx.ArrangeCode, iconInfo)
-        R_IconBackColor = GetTargetSplitData(Icon_ColIndx.BackColor, iconInfo).Trim
-        R_IconForeColor = GetTargetSplitData(Icon_ColIndx.ForeColor, iconInfo).Trim
-        R_DeviceSubType = GetTargetSplitData(4, iconInfo)
-        R_DeviceSubTypeName = GetTargetSplitData(5, iconInfo)
-        R_DMoji = GetTargetSplitData(6, iconInfo)
-        R_DMoji2 = GetTargetSplitData(7, iconInfo)
-        R_MojiFont = Val(GetTargetSplitData(8, iconInfo))
-        If R_MojiFont < 2 Then R_MojiFont = 9
-        R_IconHigth = Val(GetTargetSplitData(9, iconInfo))
-        R_IconWidth = Val(GetTargetSplitData(10, iconInfo))
-        R_DeviceType = GetTargetSplitData(11, iconInfo)
-        R_DeviceTypeName = GetTargetSplitData(12, iconInfo)
-        R_PicturePath = GetTargetSplitData(Icon_ColIndx.Picture, iconInfo).Trim
-        R_PictureFlg = If(R_PicturePath = "", "", "1")
+        Floor_UseIconInfo(Me, iconInfo)
     End Sub
 
     Private Sub DispNot_DepartSquareSmallLabel()

@@ -209,28 +209,13 @@ Partial Public Class DevArrangeFloorPlot
         PictureBox_Split.Controls.Add(pic)
         pic.Show()
         pic.BringToFront()
-        ToolTip1.SetToolTip(pic, "部署ＣＤ：" & departCode & vbCrLf & "端末ＣＤ：" & deviceCode & vbCrLf & "設置場所：" & GetTargetSplitData(3, iconInfo) & vbCrLf &
-                            "資産番号：" & GetTargetSplitData(0, iconInfo) & vbCrLf & "機器区分：" & GetTargetSplitData(1, iconInfo) & vbCrLf & "機器モデル：" & GetTargetSplitData(2, iconInfo))
+        ToolTip1.SetToolTip(pic, Floor_IconToolTip(departCode, deviceCode, iconInfo))
         Disp_Label_DevCode(ix, departCode, pic.Top, pic.Left, deviceCode, GetTargetSplitData(0, iconInfo).Trim, 0, "SelectOff")
     End Sub
 
     ''' <summary>アイコン情報（M01 other）を R_～ に分解する</summary>
     Private Sub Use_IconInfo(ByVal iconInfo As String)
-        R_ArrangeCode = GetTargetSplitData(0, iconInfo)
-        R_IconBackColor = GetTargetSplitData(1, iconInfo).Trim
-        R_IconForeColor = GetTargetSplitData(2, iconInfo).Trim
-        R_DeviceSubType = GetTargetSplitData(4, iconInfo)
-        R_DeviceSubTypeName = GetTargetSplitData(5, iconInfo)
-        R_DMoji = GetTargetSplitData(6, iconInfo)
-        R_DMoji2 = GetTargetSplitData(7, iconInfo)
-        R_MojiFont = Val(GetTargetSplitData(8, iconInfo))
-        If R_MojiFont < 2 Then R_MojiFont = 9
-        R_IconHigth = Val(GetTargetSplitData(9, iconInfo))
-        R_IconWidth = Val(GetTargetSplitData(10, iconInfo))
-        R_DeviceType = GetTargetSplitData(11, iconInfo)
-        R_DeviceTypeName = GetTargetSplitData(12, iconInfo)
-        R_PicturePath = GetTargetSplitData(18, iconInfo).Trim
-        R_PictureFlg = If(R_PicturePath = "", "", "1")
+        Floor_UseIconInfo(Me, iconInfo)
     End Sub
 
     ''' <summary>端末が既に updateList（項目名と値の組）のとおりになっているか</summary>

@@ -145,8 +145,7 @@ Partial Public Class DevStokFloorPreview
         PictureBox_Split.Controls.Add(pic)
         pic.Show()
         pic.BringToFront()
-        ToolTip1.SetToolTip(pic, "部署ＣＤ：" & departCode & vbCrLf & "端末ＣＤ：" & deviceCode & vbCrLf & "設置場所：" & GetTargetSplitData(3, iconInfo) & vbCrLf &
-                            "資産番号：" & GetTargetSplitData(0, iconInfo) & vbCrLf & "機器区分：" & GetTargetSplitData(1, iconInfo) & vbCrLf & "機器モデル：" & GetTargetSplitData(2, iconInfo))
+        ToolTip1.SetToolTip(pic, Floor_IconToolTip(departCode, deviceCode, iconInfo))
         Disp_Label_DevCode(ix, departCode, pic.Top, pic.Left, deviceCode, GetTargetSplitData(0, iconInfo).Trim, 0, "SelectOff")
         ' 棚卸済み（yobi5）のアイコンは強調
         If GetTargetSplitData(5, iconInfo).Trim <> "" Then Icon_Highlight("Load", ix, DevArrangeFloor_config(0).M90_yobi1.Trim, Val(DevArrangeFloor_config(0).M90_yobi2))
@@ -154,21 +153,7 @@ Partial Public Class DevStokFloorPreview
 
     ''' <summary>アイコン情報（M01 other）を R_～ に分解する</summary>
     Private Sub Use_IconInfo(ByVal iconInfo As String)
-        R_ArrangeCode = GetTargetSplitData(0, iconInfo)
-        R_IconBackColor = GetTargetSplitData(1, iconInfo).Trim
-        R_IconForeColor = GetTargetSplitData(2, iconInfo).Trim
-        R_DeviceSubType = GetTargetSplitData(4, iconInfo)
-        R_DeviceSubTypeName = GetTargetSplitData(5, iconInfo)
-        R_DMoji = GetTargetSplitData(6, iconInfo)
-        R_DMoji2 = GetTargetSplitData(7, iconInfo)
-        R_MojiFont = Val(GetTargetSplitData(8, iconInfo))
-        If R_MojiFont < 2 Then R_MojiFont = 9
-        R_IconHigth = Val(GetTargetSplitData(9, iconInfo))
-        R_IconWidth = Val(GetTargetSplitData(10, iconInfo))
-        R_DeviceType = GetTargetSplitData(11, iconInfo)
-        R_DeviceTypeName = GetTargetSplitData(12, iconInfo)
-        R_PicturePath = GetTargetSplitData(18, iconInfo).Trim
-        R_PictureFlg = If(R_PicturePath = "", "", "1")
+        Floor_UseIconInfo(Me, iconInfo)
     End Sub
 
     Public Function GetIconIndex(ByVal arrangeCode As String) As Integer
@@ -226,17 +211,10 @@ Partial Public Class DevStokFloorPreview
     ''' <summary>ツールチップを端末配置マスタの内容で更新する</summary>
     Public Sub Icon_ToolTipUpdate(ByVal updateMode As String, ByVal iconIndex As Integer, Optional ByVal arrangeCode As String = "")
         If iconIndex < 0 OrElse iconIndex > Icon_Count Then Return
-        Dim cDev As New ClassDevArrange
-        cDev.KeyD_DevArrange.M01_ArrangeCode = arrangeCode
-        Dim wText As String = "ツールチップ情報を更新できませんでした。画面を再表示してください。"
-        If cDev.DeviceSelect(13, cDev.KeyD_DevArrange, "") = "OK" Then
-            With cDev.Back_DevArrange(0)
-                wText = "部署ＣＤ：" & .M01_DepartCode.Trim & vbCrLf & "設置場所：" & .M01_yobi(9).Trim & vbCrLf & "端末名称：" & .M01_DeviceName.Trim & vbCrLf &
-                        "資産番号：" & .M01_Assetno.Trim & vbCrLf & "機器区分：" & .M01_yobi(15).Trim & vbCrLf & "機器モデル：" & .M01_yobi(17).Trim
-                If Cmb_DevCode.Text = "資産番号" Then Label_DevCode(iconIndex).Text = GetAssetNoDispText(.M01_Assetno.Trim)
-            End With
-        End If
-        ToolTip1.SetToolTip(PictureBox_DevArrange(iconIndex), wText)
+        Dim wAssetNo As String = ""
+        Dim wText As String = Floor_DeviceToolTip(arrangeCode, wAssetNo)
+        If wText <> "" AndAlso Cmb_DevCode.Text = "資産番号" Then Label_DevCode(iconIndex).Text = GetAssetNoDispText(wAssetNo)
+        ToolTip1.SetToolTip(PictureBox_DevArrange(iconIndex), If(wText = "", "ツールチップ情報を更新できませんでした。画面を再表示してください。", wText))
     End Sub
 
     ''' <summary>アイコン画像（同じファイルは一度だけ読む）。読めなければ Nothing</summary>

@@ -203,6 +203,37 @@ Module FloorProc
     End Sub
 
     ''' <summary>
+    ''' アイコン情報（M01 other）を画面 f の R_～（Public）に分解する：0 配置コード、1 背景色、2 文字色、4/5 サブ種別、
+    ''' 6/7 文字、8 文字の大きさ、9/10 高さ/幅、11/12 種別、18 画像
+    ''' </summary>
+    Public Sub Floor_UseIconInfo(ByVal f As Object, ByVal iconInfo As String)
+        Dim w() As String = Enumerable.Range(0, 19).Select(Function(i) GetTargetSplitData(i, iconInfo)).ToArray
+        f.R_ArrangeCode = w(0) : f.R_IconBackColor = w(1).Trim : f.R_IconForeColor = w(2).Trim
+        f.R_DeviceSubType = w(4) : f.R_DeviceSubTypeName = w(5) : f.R_DMoji = w(6) : f.R_DMoji2 = w(7)
+        f.R_MojiFont = If(Val(w(8)) < 2, 9, CInt(Val(w(8))))
+        f.R_IconHigth = CInt(Val(w(9))) : f.R_IconWidth = CInt(Val(w(10))) : f.R_DeviceType = w(11) : f.R_DeviceTypeName = w(12)
+        f.R_PicturePath = w(18).Trim : f.R_PictureFlg = If(w(18).Trim = "", "", "1")
+    End Sub
+
+    ''' <summary>アイコンのツールチップ（iconInfo は 資産番号|機器区分|機器モデル|設置場所|端末CD|棚卸）</summary>
+    Public Function Floor_IconToolTip(ByVal departCode As String, ByVal deviceCode As String, ByVal iconInfo As String) As String
+        Return "部署ＣＤ：" & departCode & vbCrLf & "端末ＣＤ：" & deviceCode & vbCrLf & "設置場所：" & GetTargetSplitData(3, iconInfo) & vbCrLf &
+               "資産番号：" & GetTargetSplitData(0, iconInfo) & vbCrLf & "機器区分：" & GetTargetSplitData(1, iconInfo) & vbCrLf & "機器モデル：" & GetTargetSplitData(2, iconInfo)
+    End Function
+
+    ''' <summary>端末配置マスタから作るツールチップ。端末が無ければ ""（assetNo にその資産番号）</summary>
+    Public Function Floor_DeviceToolTip(ByVal arrangeCode As String, ByRef assetNo As String) As String
+        Dim cDev As New ClassDevArrange
+        cDev.KeyD_DevArrange.M01_ArrangeCode = arrangeCode
+        If cDev.DeviceSelect(13, cDev.KeyD_DevArrange, "") <> "OK" Then Return ""
+        With cDev.Back_DevArrange(0)
+            assetNo = .M01_Assetno.Trim
+            Return "部署ＣＤ：" & .M01_DepartCode.Trim & vbCrLf & "設置場所：" & .M01_yobi(9).Trim & vbCrLf & "端末名称：" & .M01_DeviceName.Trim & vbCrLf &
+                   "資産番号：" & assetNo & vbCrLf & "機器区分：" & .M01_yobi(15).Trim & vbCrLf & "機器モデル：" & .M01_yobi(17).Trim
+        End With
+    End Function
+
+    ''' <summary>
     ''' アイコン情報（M01 other: 配置コード|背景色|文字色|…|文字1(6)|文字2(7)|文字の大きさ(8)|高さ(9)|幅(10)|…|画像(18)）
     ''' からアイコンの PictureBox を作り直す。画像があれば画像、無ければ背景色に文字を描く。
     ''' </summary>
