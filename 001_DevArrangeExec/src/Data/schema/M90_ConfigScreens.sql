@@ -23,3 +23,6 @@ INSERT INTO M90_Config (configname, number, value, yobi1, yobi2, yobi3, yobi6, y
   ('FacilityAssetsTotal', 1, '種別', '種別', '80', '1', '1', '16'), ('FacilityAssetsTotal', 2, '端末種別名', '端末種別名', '150', '1', '2', '16'),
   ('FacilityAssetsTotal', 3, '台数', '台数', '60', '1', '3', '99');
 INSERT INTO M90_Config (configname, number, value, yobi1) VALUES ('FacilityAssetsTotal', 4, '横明細G', '1'), ('FacilityAssetsTotal', 5, '横明細GCNT', '0');
+
+-- 資産管理の明細は端末の種類（DevIcon）ごとに一覧1の列で出す（yobi30 = 一覧の名前）
+UPDATE M90_Config SET yobi30 = 'List1' WHERE configname = 'DevIcon' AND number > 0 AND IFNULL(yobi30, '') = '';
