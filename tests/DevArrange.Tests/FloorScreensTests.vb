@@ -4,7 +4,7 @@ Imports DevClassLib
 
 ''' <summary>
 ''' フロア図面・資産管理・Me 画面・一覧の各画面を、開く画面と同じ形で作って開き、データベースの内容が出ることを見る。
-''' 図面 floor.jpg に部署 D001（総務課、連棟 01）、端末 A0000001（棚卸済）と A0000002（端末種別 PC は出荷の設定）を置く。
+''' 図面 floor.jpg に部署 D001（総務課、連棟 01）、端末 A0000001（棚卸済）と A0000002、端末種別 PC を置く。
 ''' </summary>
 Public Class FloorScreensTests
 
@@ -13,6 +13,7 @@ Public Class FloorScreensTests
         Dim cnn As ADODB.Connection = Nothing
         Dim db As New ClassDB
         db.DB_Connect(cnn, "", "")
+        cnn.Execute("INSERT INTO M90_Config (configname, number, value, remarks, devicechange, yobi1, yobi3, yobi30) VALUES ('DevIcon', 1, '00', 'パソコン', '1', '1', 'PC', 'List1')")
         cnn.Execute("INSERT INTO M10_Depart (delflg, DepartCode, DepartName, yobi1, yobi4, yobi5) VALUES ('0', 'D001', '総務課', '01', '20|30|400|300', '0|0|||floor.jpg')")
         For i As Integer = 1 To 2
             cnn.Execute("INSERT INTO M01_DevArrange (ArrangeCode, DepartCode, RoomCode, DeviceChange, DeviceCode, DeviceType, DeviceName, IconTop, IconLeft, SplitIconTop, SplitIconLeft, other, assetno, delflg, yobi3, yobi5) " &
