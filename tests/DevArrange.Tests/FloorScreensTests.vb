@@ -13,8 +13,8 @@ Public Class FloorScreensTests
         Dim cnn As ADODB.Connection = Nothing
         Dim db As New ClassDB
         db.DB_Connect(cnn, "", "")
+        cnn.Execute("INSERT INTO M90_Config (configname, number, value, remarks, devicechange, yobi1, yobi3, yobi30) VALUES ('DevIcon', 1, '00', 'パソコン', '1', '1', 'PC', 'List1')")
         cnn.Execute("INSERT INTO M10_Depart (delflg, DepartCode, DepartName, yobi1, yobi4, yobi5) VALUES ('0', 'D001', '総務課', '01', '20|30|400|300', '0|0|||floor.jpg')")
-        cnn.Execute("INSERT INTO M90_Config (configname, number, value, remarks, devicechange, yobi1, yobi3, yobi30) VALUES ('DevIcon', 1, 'PC', 'パソコン', '1', '1', 'PC', 'List1')")
         For i As Integer = 1 To 2
             cnn.Execute("INSERT INTO M01_DevArrange (ArrangeCode, DepartCode, RoomCode, DeviceChange, DeviceCode, DeviceType, DeviceName, IconTop, IconLeft, SplitIconTop, SplitIconLeft, other, assetno, delflg, yobi3, yobi5) " &
                         "VALUES ('A000000" & i & "', 'D001', 'R99', '1', '000" & i & "', 'PC', '端末" & i & "', 100, 100, " & (150 + i * 60) & ", " & (100 + i * 60) & ", " &
