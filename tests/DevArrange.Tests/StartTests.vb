@@ -19,7 +19,10 @@ Public Class StartTests
                                     Catch ex As Exception
                                         wErrors.Add(ex.ToString())
                                     End Try
-                                    cMenu.Close()
+                                    ' 開いた画面を閉じる（残すと後のテストのメッセージが出なくなる）
+                                    For Each wForm In Application.OpenForms.Cast(Of Form).Reverse().ToList()
+                                        wForm.Close()
+                                    Next
                                 End Sub
         AddHandler Application.ThreadException, wOnError
         ' 前のテストが保存した端末配置の画面の状態（配置番号など）は使わない
