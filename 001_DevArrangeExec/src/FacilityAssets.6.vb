@@ -40,6 +40,8 @@ Partial Public Class FacilityAssets
             wCmb.Items.AddRange({"ｱｲｺﾝ切替1", "ｱｲｺﾝ切替2", "ｱｲｺﾝ切替3", "ｱｲｺﾝ切替4"})
             wCmb.SelectedIndex = 0
         Next
+        Cmb_DispScaling.Items.AddRange({"80%", "100%", "120%", "150%"})
+        Cmb_DispScaling.Text = r_scale & "%"
         R_Devicechange = "1"
         Call TabControl_TitolSet()
         ' 端末種別（DevIcon）ごとのタブ。集計は「全体」1つ
@@ -180,5 +182,59 @@ Partial Public Class FacilityAssets
         Next
         Return R_Devicechange
     End Function
+
+    ''' <summary>行メニューの「補充処理」「接続機器」を選んでいる行に行う</summary>
+    Private Sub Pf_Replenish_Click(sender As Object, e As EventArgs) Handles Pf_Replenish.Click, Pf_DevConfig.Click
+        Dim Position As String = ""
+        If MeisaiGridView_CheckRow(Position) Then
+            ContextMenuStrip1_ItemClicked(ContextMenuStrip1, New ToolStripItemClickedEventArgs(If(sender Is Pf_Replenish, 補充処理ToolStripMenuItem, 接続機器ToolStripMenuItem)))
+        End If
+    End Sub
+
+    ''' <summary>明細の行を全選択／全解除</summary>
+    Private Sub Pf_ChoiceL_Click(sender As Object, e As EventArgs) Handles Pf_ChoiceL.Click, Pf_ReleaseL.Click
+        If sender Is Pf_ChoiceL Then MeisaiGridView.SelectAll() Else MeisaiGridView.ClearSelection()
+    End Sub
+
+    ''' <summary>詳細表示（明細）と集計表示（集計）の切替</summary>
+    Private Sub Check_Syousai_CheckedChanged(sender As Object, e As EventArgs) Handles Check_Syousai.CheckedChanged, Check_Syukei.CheckedChanged
+        Panel_Meisai.Visible = Check_Syousai.Checked
+        Panel_Total.Visible = Check_Syukei.Checked
+        Set_DispType = If(Check_Syukei.Checked, 1, 0)
+    End Sub
+
+    ''' <summary>表示倍率を変えて明細と集計を出し直す</summary>
+    Private Sub Cmb_DispScaling_SelectedIndexChanged(sender As Object, e As EventArgs) Handles Cmb_DispScaling.SelectedIndexChanged
+        r_scale = CStr(Val(Cmb_DispScaling.Text))
+        Call MeisaiGrid_Disp("On")
+        Call TotalGridView_Disp("On")
+    End Sub
+
+    ''' <summary>アイコン切替を変えると、その端末種別のタブを作り直し、端末を読み直す</summary>
+    Private Sub Cmb_DeviceChange_SelectedIndexChanged(sender As Object, e As EventArgs) Handles Cmb_DeviceChange.SelectedIndexChanged
+        If FLoad_sw = "On" OrElse Cmb_DeviceChange.SelectedIndex < 0 Then Return
+        R_Devicechange = CStr(Cmb_DeviceChange.SelectedIndex + 1)
+        FLoad_sw = "On"
+        TabControl.TabPages.Clear()
+        For Each wMain As MainDeviceIcon_type In DeviceIcon(R_Devicechange).MainDeviceIcon.TakeWhile(Function(m) Trim(m.remarks) <> "")
+            TabControl.TabPages.Add(wMain.remarks)
+        Next
+        If TabControl_SelIdx < TabControl.TabCount Then TabControl.SelectedIndex = TabControl_SelIdx
+        FLoad_sw = "Off"
+        Call Pf_ReDisp_Click(sender, e)
+    End Sub
+
+    ''' <summary>タブの端末種別の明細を出す（出力中 sw_TabControl "Off" の間は出さない）</summary>
+    Private Sub TabControl_SelectedIndexChanged(sender As Object, e As EventArgs) Handles TabControl.SelectedIndexChanged
+        If FLoad_sw = "On" OrElse sw_TabControl = "Off" Then Return
+        Call MeisaiDevArrangeCopy()
+        Call MeisaiGrid_Disp("On")
+    End Sub
+
+    Private Sub TabControl_T_SelectedIndexChanged(sender As Object, e As EventArgs) Handles TabControl_T.SelectedIndexChanged
+        If FLoad_sw = "On" OrElse TabControl_T.SelectedIndex < 0 Then Return
+        TabControlTotal_SelIdx = TabControl_T.SelectedIndex
+        Call TotalGridView_Disp("On")
+    End Sub
 
 End Class
