@@ -56,6 +56,9 @@ Partial Public Class MeReplenish
     Private Sub Calendar_Init()
         Dim wBoxes() As PictureBox = Calendar_Boxes(Me, 1, CalendarBoxCount)
         Array.Copy(wBoxes, PicCalendar, CalendarBoxCount)
+        For Each wPic As PictureBox In wBoxes
+            AddHandler wPic.Click, AddressOf Pic_Click
+        Next
     End Sub
 
     Private Sub Calendar_Disp(ByVal targetDate As Date)
@@ -154,5 +157,51 @@ Partial Public Class MeReplenish
         Next
         Return ""
     End Function
+
+    Private Sub Txt_GotFocus(sender As Object, e As EventArgs) Handles TxtUser.GotFocus, TxtDevice.GotFocus, TxtDate.GotFocus, TxtTime1.GotFocus, TxtTime2.GotFocus, TxtComment.GotFocus
+        CType(sender, TextBox).SelectAll()
+    End Sub
+
+    ''' <summary>Enter で次の入力へ</summary>
+    Private Sub Txt_KeyDown(sender As Object, e As KeyEventArgs) Handles TxtUser.KeyDown, TxtDevice.KeyDown, TxtDate.KeyDown
+        If e.KeyCode = Keys.Enter Then Me.SelectNextControl(CType(sender, Control), True, True, True, True)
+    End Sub
+
+    Private Sub TxtUser_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles TxtUser.Validating
+        LblUser.Text = If(TxtUser.Text.Trim = cDevArrange.UserCode, cDevArrange.UserName, "")
+    End Sub
+
+    Private Sub TxtDevice_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles TxtDevice.Validating
+        If TxtDevice.Text.Trim = "" OrElse TxtDevice.Text.Trim = CStr(TxtDevice.Tag) Then Return
+        TxtDevice.Tag = ""
+        Call Disp_DeviceInfo(TxtDevice.Text.Trim)
+    End Sub
+
+    ''' <summary>カレンダーの日（Pic1～37 の Tag）を補充日にする</summary>
+    Private Sub Pic_Click(sender As Object, e As EventArgs)
+        If CType(sender, PictureBox).Tag Is Nothing Then Return
+        InputDate1 = CDate(CType(sender, PictureBox).Tag)
+        CalendarSelectedDate = InputDate1
+        TxtDate.Text = InputDate1.ToString("yy/MM/dd (ddd)")
+        Call Calendar_Disp(InputDate1)
+    End Sub
+
+    Private Sub BtnMonth_Click(sender As Object, e As EventArgs) Handles BtnMonthPrev.Click, BtnMonthNext.Click
+        Call Calendar_Disp(New Date(CalendarYear1, CalendarMonth1, 1).AddMonths(If(sender Is BtnMonthPrev, -1, 1)))
+    End Sub
+
+    ''' <summary>時刻の欄に「現在時刻／クリア」のメニューを出す</summary>
+    Private Sub BtnTime_Click(sender As Object, e As EventArgs) Handles BtnTime1.Click, BtnTime2.Click, TxtTime1.Click, TxtTime2.Click
+        ContextTimeMenu.Tag = If(sender Is BtnTime1 OrElse sender Is TxtTime1, TxtTime1, TxtTime2)
+        ContextTimeMenu.Show(CType(ContextTimeMenu.Tag, Control), 0, CType(ContextTimeMenu.Tag, Control).Height)
+    End Sub
+
+    Private Sub ContextTimeMenu_ItemClicked(sender As Object, e As ToolStripItemClickedEventArgs) Handles ContextTimeMenu.ItemClicked
+        CType(ContextTimeMenu.Tag, TextBox).Text = If(e.ClickedItem.Text = "現在時刻", Now.ToString("HH:mm"), "")
+    End Sub
+
+    Private Sub Pf_OK_Click(sender As Object, e As EventArgs) Handles Pf_OK.Click
+        Call Pf_Save()
+    End Sub
 
 End Class

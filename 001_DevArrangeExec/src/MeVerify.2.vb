@@ -85,7 +85,7 @@ Partial Public Class MeVerify
     '戻値：なし
     '備考：
     '****************************************
-    Private Sub ContextMenuStrip1_ItemClicked(sender As System.Object, e As System.Windows.Forms.ToolStripItemClickedEventArgs)
+    Private Sub ContextMenuStrip1_ItemClicked(sender As System.Object, e As System.Windows.Forms.ToolStripItemClickedEventArgs) Handles ContextMenuStrip1.ItemClicked
         ' Items are matched by their displayed text, so renaming a menu item silently disables its
         ' action. Unmatched items do nothing.
         Dim C_ClickMnuName As String = e.ClickedItem.Text
