@@ -205,6 +205,7 @@ Partial Public Class FacilityAssets
 
     ''' <summary>表示倍率を変えて明細と集計を出し直す</summary>
     Private Sub Cmb_DispScaling_SelectedIndexChanged(sender As Object, e As EventArgs) Handles Cmb_DispScaling.SelectedIndexChanged
+        If FLoad_sw = "On" Then Return
         r_scale = CStr(Val(Cmb_DispScaling.Text))
         Call MeisaiGrid_Disp("On")
         Call TotalGridView_Disp("On")
