@@ -104,7 +104,7 @@ Public Class FacilityMeTests
             f.LstTime.SelectedIndex = 2
             f.CmbVerifyDiv.Text = "定期"
             f.Pf_OK.PerformClick()
-            Assert.Equal(day.ToString("yyyy/MM/dd") & " 15|定期|U01||", Yobi("A0000001", 50))
+            Assert.Equal(day.ToString("yyyy/MM/dd") & " 15|定期|" & cDevArrange.UserCode & "||", Yobi("A0000001", 50))
             Assert.True(f.IsDisposed)
             CloseAll()
         End Using
@@ -129,7 +129,7 @@ Public Class FacilityMeTests
             ClickDay(f, day)
             f.LstTime2.SelectedIndex = 1
             f.Pf_OK.PerformClick()
-            Assert.Equal("D001|R01|U01|" & Now.ToString("yy/MM/dd (ddd)") & "|" & day.ToString("yy/MM/dd (ddd)") & " 09:00", Yobi("A0000002", 51))
+            Assert.Equal("D001|R01|" & cDevArrange.UserCode & "|" & Now.ToString("yy/MM/dd (ddd)") & "|" & day.ToString("yy/MM/dd (ddd)") & " 09:00", Yobi("A0000002", 51))
             ' 貸出中の端末を開くと返却になり、保存で貸出が消える
             cMenu.Pf_MeRentReturn.PerformClick()
             f = cMenu.cMeRentReturn
