@@ -85,7 +85,7 @@ Partial Public Class FacilityAssets
 
     ''' <summary>
     ''' 明細を表示する。"On" は列（MeisaiCol_～ の位置・見出し・幅）も作り直す。最後の列（MeisaiGrid_Col）は
-    ''' その行の wDevArrange の番号で、見せない。
+    ''' その行の wDevArrange の番号で、見せない。2段目の列（位置 101～）は出さない。
     ''' </summary>
     Private Sub MeisaiGrid_Disp(ByVal w_syori As String)
         Dim cDev As New ClassDevArrange
@@ -100,7 +100,7 @@ Partial Public Class FacilityAssets
             MeisaiGridView.Font = New Font(MeisaiGrid_FontName, CSng(MeisaiGrid_FontSize * Val(r_scale) / 100))
             MeisaiGridView.RowTemplate.DefaultCellStyle.Font = MeisaiGridView.Font
             For i As Integer = 0 To wDevArrangeName_Cnt
-                If MeisaiCol_Use(i) = 1 AndAlso MeisaiCol_Pos(i) >= 1 AndAlso MeisaiCol_Pos(i) <= MeisaiGrid_Col Then
+                If MeisaiCol_Use(i) = 1 AndAlso MeisaiCol_Pos1(i) < 100 AndAlso MeisaiCol_Pos(i) >= 1 AndAlso MeisaiCol_Pos(i) <= MeisaiGrid_Col Then
                     With MeisaiGridView.Columns(MeisaiCol_Pos(i) - 1)
                         .HeaderText = MeisaiCol_Ttl(i)
                         .Width = Math.Max(20, CInt(MeisaiCol_wid(i) * Val(r_scale) / 100))
@@ -113,7 +113,7 @@ Partial Public Class FacilityAssets
         For r As Integer = 0 To wDevice_Cnt
             Dim wCells(MeisaiGrid_Col) As Object
             For i As Integer = 0 To wDevArrangeName_Cnt
-                If MeisaiCol_Use(i) = 1 AndAlso MeisaiCol_Pos(i) >= 1 AndAlso MeisaiCol_Pos(i) <= MeisaiGrid_Col Then
+                If MeisaiCol_Use(i) = 1 AndAlso MeisaiCol_Pos1(i) < 100 AndAlso MeisaiCol_Pos(i) >= 1 AndAlso MeisaiCol_Pos(i) <= MeisaiGrid_Col Then
                     wCells(MeisaiCol_Pos(i) - 1) = cDev.DataGridView_DataGet(MeisaiCol_Val(i), wDevArrange(r))
                 End If
             Next
@@ -162,7 +162,7 @@ Partial Public Class FacilityAssets
         Dim wIndex As Integer = CInt(MeisaiGridView.Item(MeisaiGrid_Col, rowIndex).Value)
         wDevArrange(wIndex) = cDev.Back_DevArrange(0)
         For i As Integer = 0 To wDevArrangeName_Cnt
-            If MeisaiCol_Use(i) = 1 AndAlso MeisaiCol_Pos(i) >= 1 AndAlso MeisaiCol_Pos(i) <= MeisaiGrid_Col Then
+            If MeisaiCol_Use(i) = 1 AndAlso MeisaiCol_Pos1(i) < 100 AndAlso MeisaiCol_Pos(i) >= 1 AndAlso MeisaiCol_Pos(i) <= MeisaiGrid_Col Then
                 MeisaiGridView.Item(MeisaiCol_Pos(i) - 1, rowIndex).Value = cDev.DataGridView_DataGet(MeisaiCol_Val(i), wDevArrange(wIndex))
             End If
         Next

@@ -204,4 +204,27 @@ Partial Public Class MeReplenish
         Call Pf_Save()
     End Sub
 
+    ''' <summary>行を右クリックすると補充物品（資産名称マスタ）のメニューを出す</summary>
+    Private Sub GridMain_CellMouseClick(sender As Object, e As DataGridViewCellMouseEventArgs) Handles GridMain.CellMouseClick
+        If e.Button <> MouseButtons.Right OrElse e.RowIndex < 0 Then Return
+        GridMenu.Items.Clear()
+        For Each w As AssetName_Type In AssetNameMaster
+            If w.AssetNameCode <> "" Then GridMenu.Items.Add(w.AssetName).Tag = w.AssetNameCode
+        Next
+        GridMenu.Tag = e.RowIndex
+        GridMenu.Show(Cursor.Position)
+    End Sub
+
+    ''' <summary>選んだ物品をその行の補充物品にする</summary>
+    Private Sub GridMenu_ItemClicked(sender As Object, e As ToolStripItemClickedEventArgs) Handles GridMenu.ItemClicked
+        With MeGridData(CInt(GridMenu.Tag))
+            .AssetNameCode = CStr(e.ClickedItem.Tag)
+            .AssetName = e.ClickedItem.Text
+            .UnitPrice = CLng(Val(GetAssetName(.AssetNameCode, "UnitPrice")))
+            .Price = .UnitPrice * .Quantity
+            GridMain(Col_Name, CInt(GridMenu.Tag)).Value = .AssetName
+        End With
+        Call GridMain_ReDisp(CInt(GridMenu.Tag))
+    End Sub
+
 End Class

@@ -15,7 +15,7 @@ Public Class FacilityMeTests
         Dim db As New ClassDB
         db.DB_Connect(cnn, "", "")
         cnn.Execute("INSERT INTO M90_Config (configname, number, value, remarks, devicechange, yobi1, yobi3, yobi30) VALUES ('DevIcon', 1, '00', 'パソコン', '1', '1', 'PC', 'List1')")
-        cnn.Execute("INSERT INTO M90_Config (configname, number, value, yobi1, yobi2, yobi6, yobi8) VALUES ('FacilityAssetsName', 9, 'yobi40', '補充1', '60', '101', '消耗品')")
+        cnn.Execute("INSERT INTO M90_Config (configname, number, value, yobi1, yobi2, yobi6, yobi8) VALUES ('FacilityAssetsName', 9, 'yobi40', '補充1', '60', '101', '消耗品'), ('FacilityAssetsName', 10, 'yobi41', '補充2', '60', '102', '消耗品')")
         cnn.Execute("INSERT INTO M09_Name (namedivision, namecode, namename, shortname2) VALUES ('S01', 'S001', 'トナー', '1200')")
         cnn.Execute("INSERT INTO M10_Depart (delflg, DepartCode, DepartName, yobi1) VALUES ('0', 'D001', '総務課', '01')")
         cnn.Execute("INSERT INTO M02_Room (delflg, DepartCode, RoomCode, RoomName) VALUES ('0', 'D001', 'R01', '会議室')")
@@ -59,7 +59,7 @@ Public Class FacilityMeTests
         Using New DialogCloser(DialogResult.OK)
             cMenu.Pf_FacilityAssets.PerformClick()
             Dim fa As FacilityAssets = cFacilityAsset
-            Assert.Equal(2, fa.MeisaiGridView.Rows.Count)
+            Assert.Equal({"部署", "AS2"}, {fa.MeisaiGridView.Columns(0).HeaderText, fa.MeisaiGridView(3, 1).Value.ToString})
             fa.Check_Syukei.Checked = True
             Assert.False(fa.Panel_Meisai.Visible)
             Assert.True(fa.Panel_Total.Visible)
@@ -73,13 +73,27 @@ Public Class FacilityMeTests
             fa.MeisaiGridView.Rows(1).Selected = True
             fa.Pf_DevConfig.PerformClick()
             Assert.Contains("AS2", cMeDevSetting.LblDevice.Text)
+            cMeDevSetting.TxtIPAddress.Text = "192.0.2.5"
+            cMeDevSetting.Pf_OK.PerformClick()
+            Assert.Equal("192.0.2.5", Yobi("A0000002", 6))
+            ' 行メニューの詳細入力で直すと、閉じたとき明細の行が読み直される
+            Raise(fa.ContextMenuStrip1, "OnItemClicked", New ToolStripItemClickedEventArgs(fa.詳細入力ToolStripMenuItem))
+            cDetailInput.Controls(0).Controls(3).Text = "AS2-NEW"
+            cDetailInput.Pf_Save.PerformClick()
+            Assert.Equal("AS2-NEW", fa.MeisaiGridView(3, 1).Value)
             fa.Pf_Replenish.PerformClick()
             Assert.Equal("A0000002", cMeReplenish.TxtDevice.Text)
             ' 補充：物品の行をクリックして保存すると、端末の台帳項目に「物品|数|単価」
             Raise(cMeReplenish.GridMain, "OnCellMouseClick", New DataGridViewCellMouseEventArgs(2, 0, 0, 0, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)))
             Assert.Equal("1,200", cMeReplenish.LblTotalPrice.Text)
+            ' 物品の無い行は右クリックのメニューで物品を選んでから補充する
+            Raise(cMeReplenish.GridMain, "OnCellMouseClick", New DataGridViewCellMouseEventArgs(3, 1, 0, 0, New MouseEventArgs(MouseButtons.Right, 1, 0, 0, 0)))
+            Raise(cMeReplenish.GridMenu, "OnItemClicked", New ToolStripItemClickedEventArgs(cMeReplenish.GridMenu.Items(0)))
+            Raise(cMeReplenish.GridMain, "OnCellMouseClick", New DataGridViewCellMouseEventArgs(2, 1, 0, 0, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)))
+            Assert.Equal("2,400", cMeReplenish.LblTotalPrice.Text)
             cMeReplenish.Pf_OK.PerformClick()
             Assert.StartsWith("S001|1|", Yobi("A0000002", 40))
+            Assert.StartsWith("S001|1|", Yobi("A0000002", 41))
             CloseAll()
         End Using
     End Sub
