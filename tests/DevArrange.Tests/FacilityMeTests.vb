@@ -64,6 +64,11 @@ Public Class FacilityMeTests
             Assert.False(fa.Panel_Meisai.Visible)
             Assert.True(fa.Panel_Total.Visible)
             fa.Check_Syousai.Checked = True
+            ' アイコン切替2 には端末種別も端末も無い。切替1 に戻すとタブと端末が戻る
+            fa.Cmb_DeviceChange.SelectedIndex = 1
+            Assert.Equal({0, 0}, {fa.TabControl.TabCount, fa.MeisaiGridView.Rows.Count})
+            fa.Cmb_DeviceChange.SelectedIndex = 0
+            Assert.Equal({1, 2}, {fa.TabControl.TabCount, fa.MeisaiGridView.Rows.Count})
             fa.Cmb_DispScaling.SelectedIndex = 3
             Assert.Equal(CInt(fa.MeisaiGridView.Columns(0).Width), CInt(60 * 1.5))
             fa.Pf_ChoiceL.PerformClick()
