@@ -327,7 +327,7 @@ Partial Public Class MeReplenish
                     If w_Dev.Length >= 3 AndAlso w_Dev(2).Trim <> "" Then
                         .ReplenishPrice = CLng(Val(w_Dev(2)))
                     Else
-                        .ReplenishPrice = .UnitPrice 'Default
+                        .ReplenishPrice = CLng(Val(GetAssetName(.AssetNameCode, "UnitPrice"))) 'Default（資産ﾏｽﾀの単価）
                     End If
 
                     ' Every row starts unchecked with quantity 0, so each Price and the first
