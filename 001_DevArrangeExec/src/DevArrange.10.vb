@@ -46,7 +46,7 @@ Partial Public Class DevArrange
     ''' <summary>
     ''' Only a file drop gets Copy. Any other data gets None, so the DragDrop handler never sees it.
     ''' </summary>
-    Private Sub PictureBox_Room_DragEnter(sender As Object, e As System.Windows.Forms.DragEventArgs)
+    Private Sub PictureBox_Room_DragEnter(sender As Object, e As System.Windows.Forms.DragEventArgs) Handles Dep_GridView.DragEnter
 
         ' イベントの送り主がFileDrop型オブジェクトかどうか調べる
         If e.Data.GetDataPresent(DataFormats.FileDrop) Then

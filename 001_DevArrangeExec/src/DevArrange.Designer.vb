@@ -205,7 +205,7 @@ Partial Class DevArrange
         Place(Pf_Remarks1, "コメント１", 0, 0, 64, 24) : Place(Pf_Remarks2, "コメント２", 0, 0, 64, 24) : Place(Pf_Remarks3, "コメント３", 0, 0, 64, 24)
         Pf_Remarks1.Visible = False : Pf_Remarks2.Visible = False : Pf_Remarks3.Visible = False
         Place(Dep_GridView, "", 5, 73, 600, 300) : Dep_GridView.Columns.AddRange({Column1, Column2}) : Dep_GridView.Visible = False
-        Dep_GridView.AllowUserToAddRows = False : Dep_GridView.ReadOnly = True
+        Dep_GridView.AllowUserToAddRows = False : Dep_GridView.ReadOnly = True : Dep_GridView.AllowDrop = True
         Place(Panel_Base2, "", 0, 0, 800, 600) : Panel_Base2.Visible = False
         Place(PictureBox_Split, "", 2, 2, 800, 600) : PictureBox_Split.Visible = False
         Panel_Base2.Controls.Add(PictureBox_Split)
