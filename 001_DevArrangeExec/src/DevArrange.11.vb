@@ -499,9 +499,9 @@ Partial Public Class DevArrange
             ' department A01 and layout 2. Otherwise it is a PNG that also carries the department
             ' name.
             If R_OutputMode = "DevPlotExcelOutput" Then
-                MyImage.Save(SelectPath & "\" & Set_DepartCode & "-" & R_DeviceChange & ".jpg", System.Drawing.Imaging.ImageFormat.Jpeg)
+                MyImage.Save(System.IO.Path.Combine(SelectPath, Set_DepartCode & "-" & R_DeviceChange & ".jpg"), System.Drawing.Imaging.ImageFormat.Jpeg)
             Else
-                MyImage.Save(SelectPath & "\" & Set_DepartCode + "-" + Set_DepartName + "(配置図)-" + R_DeviceChange + ".png", System.Drawing.Imaging.ImageFormat.Png)
+                MyImage.Save(System.IO.Path.Combine(SelectPath, Set_DepartCode + "-" + Set_DepartName + "(配置図)-" + R_DeviceChange + ".png"), System.Drawing.Imaging.ImageFormat.Png)
             End If
             MyImage.Dispose()
         End If

@@ -8,7 +8,7 @@ Public Class StartTests
 
     ' Main を走らせ、メニューが開いたら wCheck を行ってメニューを閉じる（Main はそこで戻る）。
     ' 画面の処理で起きた例外（Application.ThreadException）も失敗にする
-    Private Sub RunMain(wCheck As Action)
+    Friend Shared Sub RunMain(wCheck As Action)
         Dim wTimer As New Timer With {.Interval = 100}
         Dim wErrors As New List(Of String)
         Dim wOnError As Threading.ThreadExceptionEventHandler = Sub(o, e) wErrors.Add(e.Exception.ToString())
@@ -66,7 +66,7 @@ Public Class StartTests
                 End Sub)
     End Sub
 
-    Private Sub Exec(wSql As String)
+    Friend Shared Sub Exec(wSql As String)
         Dim cnn As ADODB.Connection = Nothing
         Dim db As New DevClassLib.ClassDB
         db.DB_Connect(cnn, "", "")
@@ -75,7 +75,7 @@ Public Class StartTests
     End Sub
 
     ' コントロールのイベントを起こす（右クリック、メニュー項目のクリック）
-    Private Sub Raise(wCtrl As Object, wMethod As String, wArgs As EventArgs)
+    Friend Shared Sub Raise(wCtrl As Object, wMethod As String, wArgs As EventArgs)
         wCtrl.GetType().GetMethod(wMethod, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(wCtrl, {wArgs})
     End Sub
 
