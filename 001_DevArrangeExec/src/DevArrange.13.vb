@@ -121,7 +121,8 @@ Partial Public Class DevArrange
     Private Sub Pf_IconLock_Click(sender As Object, e As EventArgs) Handles Pf_IconLock.Click
         If DeviceSub_Select() = "NG" Then Exit Sub
         Update_Depart(Set_DepartCode, "DepartLock", "Lock")
-        Call Disp_DiagramRoomIcon("On", "")
+        ' 部署一覧を読み直すと Cmb_Dep の選び直しで画面も読み直す
+        Call (New ClassDepart).Cmb_DepartSet(Cmb_Dep, Dep_GridView, R_DepartCode, Set_DepartCode, "")
     End Sub
 
     ''' <summary>部署移動の確認：OK なら TextBox6 の部署へ移す</summary>
@@ -320,7 +321,6 @@ Partial Public Class DevArrange
     Private Sub Pf_Clipboard_Click(sender As Object, e As EventArgs) Handles Pf_Clipboard.Click
         Call Screen_Caputure(MyImage)
         Clipboard.SetImage(MyImage)
-        MyImage.Dispose()
     End Sub
 
     Private Sub Pf_Excel_Click(sender As Object, e As EventArgs) Handles Pf_Excel.Click

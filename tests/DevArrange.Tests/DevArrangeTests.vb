@@ -115,8 +115,14 @@ Public Class DevArrangeTests
                       d.Pf_IconLock.PerformClick()
                       Assert.Equal("Lock", Scalar("SELECT DepartLock FROM M10_Depart WHERE departcode = '0101'"))
                       Dim wCode As Integer = CInt(Scalar("SELECT devicecode FROM M01_DevArrange WHERE departcode = '0101' AND delflg = '0'"))
-                      Assert.False(d.Pf_IconDel.Enabled, "IconDel")
-                      Assert.False(Icon(d, wCode).Enabled, "icon" & wCode)
+                      Assert.False(d.Pf_IconDel.Enabled)
+                      Assert.False(Icon(d, wCode).Enabled)
+                      ' 部署一覧の行の右クリック → Lock解除
+                      S.Raise(d.Dep_GridView, "OnCellMouseClick", New DataGridViewCellMouseEventArgs(1, 0, 1, 1, New MouseEventArgs(MouseButtons.Right, 1, 1, 1, 0)))
+                      S.Raise(d.ContextMenuStrip3, "OnItemClicked", New ToolStripItemClickedEventArgs(d.Lock解除))
+                      Assert.Equal("", Scalar("SELECT DepartLock FROM M10_Depart WHERE departcode = '0101'"))
+                      d.Cmb_Dep.SelectedIndex = 0
+                      Assert.True(d.Pf_IconDel.Enabled)
                   End Sub)
     End Sub
 
@@ -158,6 +164,8 @@ Public Class DevArrangeTests
                       Assert.True(File.Exists(Path.Combine(wOut, "(図面付一覧).xlsx")))
                       Assert.True(File.Exists(Path.Combine(wJpeg, "0101-総務課(配置図)-1.png")))
                       Assert.True(File.Exists(Path.Combine(wJpeg, "0102-経理課(配置図)-1.png")))
+                      d.Pf_Clipboard.PerformClick()
+                      Assert.True(Clipboard.ContainsImage())
                       d.Pf_List.PerformClick()
                       Assert.Equal(2, cDevArrangeAllList2.MeisaiGridView.Rows.Count)
                       ' 棟の印刷：部署ごとに印刷プレビュー
@@ -169,7 +177,7 @@ Public Class DevArrangeTests
     End Sub
 
     <Fact>
-    Public Sub Rfid_ReadWithoutAReaderSaysSo_AndANumberDroppedOnAnIconBecomesTheAssetNo()
+    Public Sub Rfid_ReadWithoutAReaderSaysSo_ANumberDroppedOnAnIconBecomesTheAssetNo_AndTheIconIsLent()
         RunScreen(Sub(d)
                       Dim wSituation = Ctl(Of Label)(d, "Lbl_Situation"), wNumber = Ctl(Of Label)(d, "Lbl_RFIDNumber")
                       Ctl(Of Button)(d, "Pf_RFIDRead").PerformClick()
@@ -181,6 +189,10 @@ Public Class DevArrangeTests
                       S.Raise(wNumber, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 2, 2, 0))
                       Assert.Equal("E2801160600002", Scalar("SELECT assetno FROM M01_DevArrange WHERE arrangecode = '00000003'"))
                       Assert.Equal("資産番号を登録しました。", wSituation.Text)
+                      ' 貸出：右クリックで選んだ端末の貸出・返却画面
+                      IconMenu(d, 3, "コメント入力")
+                      d.Pf_Lending.PerformClick()
+                      Assert.Equal("00000003", Application.OpenForms.OfType(Of MeRentReturn).Single().TxtDevice.Text)
                   End Sub)
     End Sub
 
@@ -219,5 +231,22 @@ Public Class DevArrangeTests
                           Assert.Contains("Excelに出力する項目がありません。", closer.Texts(1))
                       End Using
                   End Sub)
+    End Sub
+
+    ' 使用期限の過ぎた試用版：別のプロセスで起動し（End でプロセスが終わる）、メニューの[端末配置]を押す
+    <Fact>
+    Public Sub ExpiredTrial_EndsTheProgramWithItsMessage_BeforeTheScreenOpens()
+        Dim wDb As String = DataAccessTests.FreshDb()
+        S.Exec("UPDATE M90_Config SET yobi4 = '2000/01/31', yobi6 = '2000/01/01' WHERE configname = 'DepartInfo'")
+        Dim wBin As String = AppDomain.CurrentDomain.BaseDirectory
+        File.Copy("/usr/lib/mono/4.5/csharp.exe", Path.Combine(wBin, "csharp.exe"), True)
+        Dim wStart As New ProcessStartInfo("mono", "csharp.exe ExpiredStart.csx") With {.WorkingDirectory = wBin, .UseShellExecute = False, .RedirectStandardOutput = True}
+        wStart.EnvironmentVariables("DEVARRANGE_DB") = wDb
+        Using p As Process = Process.Start(wStart)
+            Dim wOut As String = p.StandardOutput.ReadToEnd()
+            Assert.True(p.WaitForExit(60000))
+            Assert.Contains("このデータベース(試用版)は、使用期限（2000/01/31）が過ぎています。", wOut)
+            Assert.DoesNotContain("OPENED", wOut)
+        End Using
     End Sub
 End Class
