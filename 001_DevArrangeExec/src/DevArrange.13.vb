@@ -185,13 +185,13 @@ Partial Public Class DevArrange
     End Sub
 
     ''' <summary>
-    ''' 左ドラッグの範囲（x_sPos～y_ePos）を決めて整列・連番のメニュー（ContextMenuStrip6）を出す。
+    ''' 左ドラッグの範囲（R_ArrangeSquare～、フォームの座標）を決めて整列・連番のメニュー（ContextMenuStrip6）を出す。
     ''' </summary>
     Private Sub PictureBox_Base_MouseUp(sender As Object, e As MouseEventArgs) Handles PictureBox_Base.MouseUp
         If e.Button <> MouseButtons.Left OrElse sPos Is Nothing OrElse R_TweakFlg <> "" Then Exit Sub
         If ModifierKeys = Keys.None AndAlso ePos IsNot Nothing AndAlso (ePos.X <> sPos.X OrElse ePos.Y <> sPos.Y) Then
-            x_sPos = Math.Min(sPos.X, ePos.X) + PictureBox_Base.Left : x_ePos = Math.Max(sPos.X, ePos.X) + PictureBox_Base.Left
-            y_sPos = Math.Min(sPos.Y, ePos.Y) + PictureBox_Base.Top : y_ePos = Math.Max(sPos.Y, ePos.Y) + PictureBox_Base.Top
+            R_ArrangeSquareLeft = Math.Min(sPos.X, ePos.X) + PictureBox_Base.Left : R_ArrangeSquareLeftWid = Math.Max(sPos.X, ePos.X) + PictureBox_Base.Left
+            R_ArrangeSquareTop = Math.Min(sPos.Y, ePos.Y) + PictureBox_Base.Top : R_ArrangeSquareTopHig = Math.Max(sPos.Y, ePos.Y) + PictureBox_Base.Top
             ContextMenuStrip6.Show(Cursor.Position)
         End If
     End Sub

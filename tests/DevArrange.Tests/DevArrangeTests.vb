@@ -6,7 +6,7 @@ Imports S = DevArrange.Tests.StartTests
 
 ''' <summary>
 ''' 端末配置（DevArrange）の仕事を、メニューの[端末配置]で開いた画面のコントロールから行う。
-''' フロア 01 に部署 0101 総務課（図面・ルーム R01・端末 0003 と 0004）と 0102 経理課（空）を置く。
+''' フロア 01 に部署 0101 総務課（図面・ルーム R01・端末 0003 と 0004）と 0102 経理課（空）、フロア 02 に 0201 倉庫を置く。
 ''' </summary>
 Public Class DevArrangeTests
 
@@ -18,7 +18,8 @@ Public Class DevArrangeTests
             wBmp.Save(wPlan)
         End Using
         S.Exec("INSERT INTO M10_Depart (delflg, DepartCode, DepartName, yobi1, DiagramAddress, yobi4, yobi5) VALUES ('0', '0101', '総務課', '01', '" & wPlan & "', '10|10|700|500', '0|0|800|600|floor.jpg')")
-        S.Exec("INSERT INTO M10_Depart (delflg, DepartCode, DepartName, yobi1) VALUES ('0', '0102', '経理課', '01')")
+        S.Exec("INSERT INTO M10_Depart (delflg, DepartCode, DepartName, yobi1) VALUES ('0', '0102', '経理課', '01'), ('0', '0201', '倉庫', '02')")
+        S.Exec("INSERT INTO M09_Name (namedivision, namecode, namename, linkdivision1) VALUES ('K05', '02', '2F', '1')")
         S.Exec("INSERT INTO M90_Config (configname, number, value, remarks, devicechange, yobi1, yobi2, yobi3, yobi4, yobi7, yobi8, yobi12, yobi13) VALUES ('DevIcon', 1, '00', 'パソコン', '1', '1', '20', 'PC', 'PC', '32', '40', 'LightBlue', 'Black')")
         S.Exec("INSERT INTO M02_Room (delflg, DepartCode, RoomCode, RoomName, RoomLeft, RoomLeftWid, RoomWidth, RoomTop, RoomTopHig, RoomHeigth) VALUES ('0', '0101', 'R01', '会議室', 56, 356, 300, 126, 326, 200)")
         For i As Integer = 3 To 4
@@ -140,6 +141,50 @@ Public Class DevArrangeTests
                       d.Pf_SetBack.PerformClick()
                       Assert.Equal("1.0", d.Cmb_MATRIX33.Text)
                       Assert.Equal(255, CType(d.PictureBox_Base.Image, Bitmap).GetPixel(400, 300).A)
+                  End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Range_ChosenByDraggingOnThePlan_AlignsItsIconsLeft()
+        RunScreen(Sub(d)
+                      S.Raise(d.PictureBox_Base, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 10, 10, 0))
+                      S.Raise(d.PictureBox_Base, "OnMouseMove", New MouseEventArgs(MouseButtons.Left, 0, 600, 400, 0))
+                      S.Raise(d.PictureBox_Base, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 600, 400, 0))
+                      S.Raise(d.ContextMenuStrip6, "OnItemClicked", New ToolStripItemClickedEventArgs(d.左揃えToolStripMenuItem))
+                      Assert.Equal("300", Scalar("SELECT iconleft FROM M01_DevArrange WHERE arrangecode = '00000004'"))
+                  End Sub)
+    End Sub
+
+    ' 図面切出し：フロア図面を選ぶと切出し画面。倍率を変え、図面をドラッグし、クリックした所に切出し枠。フロアのタブで部署の一覧が変わる
+    <Fact>
+    Public Sub SplitView_ScalesDragsAndPlacesTheFrame_AndAFloorTabListsItsDepartments()
+        Dim wFloor As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", "Jpeg", "floor.jpg")
+        Using b As New Bitmap(800, 600)
+            b.Save(wFloor, Imaging.ImageFormat.Jpeg)
+        End Using
+        RunScreen(Sub(d)
+                      d.Pf_NextDep.PerformClick()
+                      Using closer As New DialogCloser(DialogResult.OK)
+                          closer.Before = Sub(f)
+                                              If TypeOf f Is FrmImgDialog Then CType(f, FrmImgDialog).LblFilePath.Text = wFloor : CType(f, FrmImgDialog).BtnOK.PerformClick()
+                                          End Sub
+                          d.Pf_DiagramSplit.PerformClick()
+                      End Using
+                      Assert.True(d.PictureBox_Split.Visible)
+                      d.Cmb_DispScaling.SelectedIndex = d.Cmb_DispScaling.FindStringExact("200%")
+                      Assert.Equal(1600, d.PictureBox_Split.Width)
+                      S.Raise(d.PictureBox_Split, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 10, 10, 0))
+                      S.Raise(d.PictureBox_Split, "OnMouseMove", New MouseEventArgs(MouseButtons.Left, 0, 30, 25, 0))
+                      S.Raise(d.PictureBox_Split, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 30, 25, 0))
+                      Assert.Equal(New Point(22, 17), d.PictureBox_Split.Location)
+                      S.Raise(d.PictureBox_Split, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 10, 10, 0))
+                      S.Raise(d.PictureBox_Split, "OnClick", EventArgs.Empty)
+                      Dim wFrame = d.Controls.Find("PicBox_SplitBaseSquare0", True)
+                      Assert.Equal(d.Panel_Base2.PointToClient(Cursor.Position).Y, wFrame(0).Top)
+                      d.Pf_Close.PerformClick()
+                      Assert.False(d.PictureBox_Split.Visible)
+                      d.TabControl.SelectedIndex = 1
+                      Assert.Equal({"倉庫"}, d.Cmb_Dep.Items.Cast(Of String))
                   End Sub)
     End Sub
 
