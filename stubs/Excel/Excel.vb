@@ -489,7 +489,8 @@ Namespace Excel
 
         Friend Sub New(app As Application, fileName As String)
             Me.App = app
-            Using img As Image = Image.FromFile(fileName)
+            ' GDI+ は MONO_IOMAP を通さないので、ファイルは IO で開く
+            Using fs As IO.Stream = IO.File.OpenRead(fileName), img As Image = Image.FromStream(fs)
                 ' 解像度の無い画像（0 dpi）は 96 dpi とみなす
                 Size = New SizeF(img.Width * 72.0F / If(img.HorizontalResolution > 0, img.HorizontalResolution, 96), img.Height * 72.0F / If(img.VerticalResolution > 0, img.VerticalResolution, 96))
             End Using
