@@ -586,7 +586,7 @@ Partial Public Class DevStokFloorPreview
         End Select
     End Sub
 
-    Private Sub ShapeHandleL_MouseUp(sender As Object, e As MouseEventArgs) Handles ShapeHandleL.MouseUp
+    Private Sub ShapeHandleL_MouseUp(sender As Object, e As MouseEventArgs) Handles ShapeHandleL.MouseUp, ShapeHandleR.MouseUp, ShapeHandleU.MouseUp, ShapeHandleD.MouseUp
         Select Case e.Button
             Case MouseButtons.Left
                 bDrag = False
@@ -623,7 +623,7 @@ Partial Public Class DevStokFloorPreview
         Shape_Save(ShapeTargetIndex)
     End Sub
 
-    Private Sub ShapeHandleR_MouseDown(sender As Object, e As MouseEventArgs) Handles ShapeHandleR.MouseDown
+    Private Sub ShapeHandleR_MouseDown(sender As Object, e As MouseEventArgs) Handles ShapeHandleR.MouseDown, ShapeHandleU.MouseDown, ShapeHandleD.MouseDown
         Select Case e.Button
             Case MouseButtons.Left
                 If Not bDrag Then
@@ -631,6 +631,45 @@ Partial Public Class DevStokFloorPreview
                     ptDragStart = e.Location
                 End If
         End Select
+    End Sub
+
+    ''' <summary>
+    ''' 右・上・下のハンドルのドラッグ（左の ShapeHandleL_MouseMove と同じ）：動かした辺だけを動かし、
+    ''' 縦横比固定なら他方の長さも合わせて中心を保つ。大きさは保存済みの形から毎回求める。
+    ''' </summary>
+    Private Sub ShapeHandleRUD_MouseMove(sender As Object, e As MouseEventArgs) Handles ShapeHandleR.MouseMove, ShapeHandleU.MouseMove, ShapeHandleD.MouseMove
+        If e.Button <> MouseButtons.Left OrElse Not bDrag Then Exit Sub
+        Dim targetControl As Control = CType(sender, Control)
+        If sender Is ShapeHandleR Then
+            targetControl.Left += e.X - ptDragStart.X
+        Else
+            targetControl.Top += e.Y - ptDragStart.Y
+        End If
+        Control_KeepInside(targetControl, "Floor")
+        With ShapeArrange(ShapeTargetIndex)
+            Dim l As Integer = .ShapeLeft, t As Integer = .ShapeTop, w As Integer = .ShapeWidth, h As Integer = .ShapeHeight
+            If sender Is ShapeHandleR Then
+                w = Math.Max(ShapeMinSize, targetControl.Left + targetControl.Width \ 2 - .ShapeLeft)
+                If .IsFixedAspect Then h = w * .ShapeHeight \ .ShapeWidth : t = .ShapeTop - (h - .ShapeHeight) \ 2
+            Else
+                If sender Is ShapeHandleU Then
+                    t = Math.Min(targetControl.Top + targetControl.Height \ 2, .ShapeTop + .ShapeHeight - ShapeMinSize)
+                    h = .ShapeTop + .ShapeHeight - t
+                Else
+                    h = Math.Max(ShapeMinSize, targetControl.Top + targetControl.Height \ 2 - .ShapeTop)
+                End If
+                If .IsFixedAspect Then w = h * .ShapeWidth \ .ShapeHeight : l = .ShapeLeft - (w - .ShapeWidth) \ 2
+            End If
+            ' 枠とハンドルは "Start" と同じ置き方
+            ShapeFrameL.SetBounds(l, t, ShapeFrameL.Width, h)
+            ShapeFrameR.SetBounds(l + w, t, ShapeFrameR.Width, h)
+            ShapeFrameU.SetBounds(l, t, w, ShapeFrameU.Height)
+            ShapeFrameD.SetBounds(l, t + h, w, ShapeFrameD.Height)
+            ShapeHandleL.Location = New Point(l - ShapeHandleL.Width \ 2, t + h \ 2 - ShapeHandleL.Height \ 2)
+            ShapeHandleR.Location = New Point(l + w - ShapeHandleR.Width \ 2, ShapeHandleL.Top)
+            ShapeHandleU.Location = New Point(l + w \ 2 - ShapeHandleU.Width \ 2, t - ShapeHandleU.Height \ 2)
+            ShapeHandleD.Location = New Point(ShapeHandleU.Left, t + h - ShapeHandleD.Height \ 2)
+        End With
     End Sub
 
 End Class

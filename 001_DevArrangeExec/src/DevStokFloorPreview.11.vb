@@ -8,6 +8,8 @@ Partial Public Class DevStokFloorPreview
     Private ScanInfo As ScanInfo_Type               'スキャンした資産番号の検索結果
     Private DevArrangeFloor_config() As ClassConfig.TYPE_Config
     Private Shape_Loading As Boolean                '保存済み図形の読込中（保存しない）
+    Friend WithEvents pf_search As New Button With {.Text = "端末一覧", .Bounds = New Rectangle(160, 3, 75, 29)}
+    Friend WithEvents Pf_Floor As New Button With {.Text = "フロア図面", .Bounds = New Rectangle(240, 3, 75, 29)}
 
     ''' <summary>
     ''' 棚卸チェック画面を開く。ParaDiagramName はフロア図面（画像ファイル）、ParaProc は呼出し元
@@ -17,6 +19,8 @@ Partial Public Class DevStokFloorPreview
                    ByVal ParaProc As String, Optional ByVal ParaUser As String = "")
         FLoad_sw = "On"                         'InitializeComponent の既定値で選択の処理が動かないように
         InitializeComponent()
+        Controls.AddRange({pf_search, Pf_Floor})
+        R_StokSyori = "On"                      '棚卸チェックの画面（資産番号入力を使う）
         R_ParaArrangeCode = ParaArrangeCode
         R_ParaDevChange = ParaDevChange
         R_ParaDiagramName = ParaDiagramName.Replace(IO.Path.DirectorySeparatorChar, "\"c)
@@ -124,6 +128,25 @@ Partial Public Class DevStokFloorPreview
         FLoad_sw = "Off"
         FLoad_Cmb_MATRIX33 = "On"
         Cursor.Current = Cursors.Default
+    End Sub
+
+    ''' <summary>表示倍率：図面をその倍率で描き直し、部署枠・ルーム・アイコン・コメントを置き直す</summary>
+    Private Sub Cmb_DispScaling_SelectedIndexChanged(sender As Object, e As EventArgs) Handles Cmb_DispScaling.SelectedIndexChanged
+        If FLoad_sw = "On" OrElse IsInputWaiting("", True) Then Exit Sub
+        R_SplitRatio = Val(Cmb_DispScaling.Text) / 100
+        PictureBox_Split.Size = New Size(CInt(R_SplitWidth * R_SplitRatio), CInt(R_SplitHeight * R_SplitRatio))
+        Disp_DiagramSplit(strRetPath)
+        Depart_Square()
+        Disp_Room("Redisp")
+        Disp_DiagramIcon("Off")
+        Disp_Remarks()
+        PictureBox_Split_Trim()
+    End Sub
+
+    ''' <summary>保存先を選んだら図面全体の姿をJPEGで書く</summary>
+    Private Sub SaveFileDialog1_FileOk(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles SaveFileDialog1.FileOk
+        SaveControlImage(PictureBox_Split)
+        MyImage.Save(SaveFileDialog1.FileName, Imaging.ImageFormat.Jpeg)
     End Sub
 
     ''' <summary>アイコン1つを表示する（位置は分割画面の座標 － 補正値、画面の縮尺を掛ける）</summary>

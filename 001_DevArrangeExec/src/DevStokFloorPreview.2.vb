@@ -151,7 +151,7 @@ Partial Public Class DevStokFloorPreview
     End Function
 #End Region
 
-    Private Sub pf_search_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub pf_search_Click(sender As System.Object, e As System.EventArgs) Handles pf_search.Click
 
         ' Closes any existing list window first so MainProc holds only one instance.
         If DevArrangeExec.MainProc.cDevArrangeAllList2 Is Nothing = False Then
@@ -163,7 +163,7 @@ Partial Public Class DevStokFloorPreview
 
     End Sub
 
-    Private Sub Pf_Floor_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub Pf_Floor_Click(sender As System.Object, e As System.EventArgs) Handles Pf_Floor.Click
 
         ' Same single-instance rule for the diagram preview.
         If DevArrangeExec.MainProc.cDiagramDialogPreview Is Nothing = False Then
@@ -241,14 +241,14 @@ Partial Public Class DevStokFloorPreview
         Call Disp_DiagramSplit(Me.strRetPath, "")
 
     End Sub
-    Private Sub Cmb_DeviceChange_MouseClick(sender As System.Object, e As MouseEventArgs)
+    Private Sub Cmb_DeviceChange_MouseClick(sender As System.Object, e As MouseEventArgs) Handles Cmb_DeviceChange.MouseClick
         Dim strMsgText As String = ""
         'コンボボックスクリック時の処理
         If Me.IsInputWaiting(strMsgText, True) = True Then
             Exit Sub
         End If
     End Sub
-    Private Sub Cmb_DeviceChange_SelectedIndexChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub Cmb_DeviceChange_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles Cmb_DeviceChange.SelectedIndexChanged
         Dim strMsgText As String = ""
 
         '自動処理中

@@ -468,39 +468,39 @@ Partial Public Class DevStokFloorPreview
         End Try
     End Sub
 
-    Private Sub TxtScanInput_GotFocus(sender As Object, e As EventArgs)
+    Private Sub TxtScanInput_GotFocus(sender As Object, e As EventArgs) Handles TxtScanInput.GotFocus
         TxtScanInput.Select()
 
     End Sub
 
-    Private Sub TxtScanInput_Click(sender As Object, e As EventArgs)
+    Private Sub TxtScanInput_Click(sender As Object, e As EventArgs) Handles TxtScanInput.Click
         TxtScanInput.SelectAll()
     End Sub
 
-    Private Sub TxtIPAddress_GotFocus(sender As Object, e As EventArgs)
+    Private Sub TxtIPAddress_GotFocus(sender As Object, e As EventArgs) Handles TxtIPAddress.GotFocus
         TxtIPAddress.Select()
 
     End Sub
 
-    Private Sub TxtIPAddress_Click(sender As Object, e As EventArgs)
+    Private Sub TxtIPAddress_Click(sender As Object, e As EventArgs) Handles TxtIPAddress.Click
         TxtIPAddress.SelectAll()
     End Sub
 
-    Private Sub TxtDefaultGateway_GotFocus(sender As Object, e As EventArgs)
+    Private Sub TxtDefaultGateway_GotFocus(sender As Object, e As EventArgs) Handles TxtDefaultGateway.GotFocus
         TxtDefaultGateway.Select()
 
     End Sub
 
-    Private Sub TxtDefaultGateway_Click(sender As Object, e As EventArgs)
+    Private Sub TxtDefaultGateway_Click(sender As Object, e As EventArgs) Handles TxtDefaultGateway.Click
         TxtDefaultGateway.SelectAll()
     End Sub
 
-    Private Sub Label_GenData_MouseDown(sender As Object, e As MouseEventArgs)
+    Private Sub Label_GenData_MouseDown(sender As Object, e As MouseEventArgs) Handles Label_GenData.MouseDown
         ' The grab point inside the label is stored as a Size so it can be subtracted from a
         ' Point.
         Lbl_GenDataNewSize = New Size(e.X, e.Y)
     End Sub
-    Private Sub Label_GenData_MouseMove(sender As Object, e As MouseEventArgs)
+    Private Sub Label_GenData_MouseMove(sender As Object, e As MouseEventArgs) Handles Label_GenData.MouseMove
         Select Case e.Button
             Case MouseButtons.Left
                 ' The label follows the cursor while keeping the grab point under it.
@@ -510,7 +510,7 @@ Partial Public Class DevStokFloorPreview
         End Select
     End Sub
 
-    Private Sub Label_GenData_MouseUp(sender As Object, e As MouseEventArgs)
+    Private Sub Label_GenData_MouseUp(sender As Object, e As MouseEventArgs) Handles Label_GenData.MouseUp
 
         System.Windows.Forms.Cursor.Current = Cursors.Default
         Select Case e.Button

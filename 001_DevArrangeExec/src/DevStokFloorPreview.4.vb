@@ -142,7 +142,7 @@ Partial Class DevStokFloorPreview
         End If
     End Sub
 
-    Private Sub GridScan_CellMouseClick(ByVal sender As Object, ByVal e As DataGridViewCellMouseEventArgs)
+    Private Sub GridScan_CellMouseClick(ByVal sender As Object, ByVal e As DataGridViewCellMouseEventArgs) Handles GridScan.CellMouseClick
         Dim ClsCommon As New DevClassLib.ClassCommon
         Dim NameData As String = ""
         Dim NameKbn As String = ""
@@ -206,7 +206,7 @@ Partial Class DevStokFloorPreview
         Next
     End Sub
 
-    Private Sub TxtScanInput_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs)
+    Private Sub TxtScanInput_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles TxtScanInput.KeyDown
         Select Case e.KeyCode
             Case Keys.Return
                 ' A blank asset number is rejected. In "NewPlot" mode the lookup is skipped and
@@ -229,7 +229,7 @@ Partial Class DevStokFloorPreview
         End Select
     End Sub
 
-    Private Sub TxtIPAddress_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs)
+    Private Sub TxtIPAddress_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles TxtIPAddress.KeyDown
         Dim ClsCommon As New DevClassLib.ClassCommon
         Dim AddressParts(3) As String
 
@@ -262,7 +262,7 @@ Partial Class DevStokFloorPreview
         ClsCommon = Nothing
     End Sub
 
-    Private Sub TxtDefaultGateway_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs)
+    Private Sub TxtDefaultGateway_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles TxtDefaultGateway.KeyDown
         Dim ClsCommon As New DevClassLib.ClassCommon
         Dim AddressParts(3) As String
 

@@ -300,7 +300,7 @@ Partial Public Class DevStokFloorPreview
     End Sub
 
     '編集ウィンドウ割り込みOKボタン
-    Private Sub BtnScanOK_Click(sender As Object, e As System.EventArgs)
+    Private Sub BtnScanOK_Click(sender As Object, e As System.EventArgs) Handles BtnScanOK.Click
         '-------------------------------------------------------
         'アイコン入れ替え、仮登録、確定登録処理_真ん中
         '-------------------------------------------------------

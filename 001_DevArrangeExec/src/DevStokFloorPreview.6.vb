@@ -278,7 +278,7 @@ Partial Public Class DevStokFloorPreview
         Return wOther
     End Function
 
-    Private Sub BtnScanClose_Click(sender As Object, e As EventArgs)
+    Private Sub BtnScanClose_Click(sender As Object, e As EventArgs) Handles BtnScanClose.Click
         If R_BtnScanOkFg = "NewPlot" Then
             ' Only a "NewPlot" scan deletes a device. It is the one at index Icon_Count, the last
             ' icon.

@@ -248,19 +248,19 @@ Partial Public Class DevStokFloorPreview
         Cursor.Current = Cursors.Default
 
     End Sub
-    Private Sub Pf_Remarks1_Click(sender As Object, e As EventArgs)
+    Private Sub Pf_Remarks1_Click(sender As Object, e As EventArgs) Handles Pf_Remarks1.Click
         Cmb_RemarksDisp.SelectedIndex = 1
         Call Select_LabelSearchRemarks("1")
     End Sub
-    Private Sub Pf_Remarks2_Click(sender As Object, e As EventArgs)
+    Private Sub Pf_Remarks2_Click(sender As Object, e As EventArgs) Handles Pf_Remarks2.Click
         Cmb_RemarksDisp.SelectedIndex = 2
         Call Select_LabelSearchRemarks("2")
     End Sub
-    Private Sub Pf_Remarks3_Click(sender As Object, e As EventArgs)
+    Private Sub Pf_Remarks3_Click(sender As Object, e As EventArgs) Handles Pf_Remarks3.Click
         Cmb_RemarksDisp.SelectedIndex = 3
         Call Select_LabelSearchRemarks("3")
     End Sub
-    Private Sub Pf_RemarksClose_Click(sender As Object, e As EventArgs)
+    Private Sub Pf_RemarksClose_Click(sender As Object, e As EventArgs) Handles Pf_RemarksClose.Click
         Pf_RemarksSearch_Close()
     End Sub
     ''' <summary>
