@@ -93,6 +93,8 @@ Partial Public Class DevStokFloorPreview
         PlotRemarksInfo.Clear()
         ScanInfo.Clear()
         AdjustmentInfo.Clear()
+        GridScan_Init()                         '資産番号入力の表
+        Label_GenData.Hide()                    'アイコン設定で選んだ種別を出すまで隠す
 
         Cmb_DeviceChange.Items.AddRange({"アイコン切替1", "アイコン切替2", "アイコン切替3", "アイコン切替4"})
         Cmb_DeviceChange.SelectedIndex = Math.Max(0, Cmb_DeviceChange.FindStringExact(If(wSave.Length > 5, wSave(5), "")))
@@ -153,7 +155,7 @@ Partial Public Class DevStokFloorPreview
     Private Sub Icon_Disp(ByVal ix As Integer, ByVal iconTag As String, ByVal iconLeft As Integer, ByVal iconTop As Integer,
                           ByVal leftAdj As Integer, ByVal topAdj As Integer, ByVal departCode As String, ByVal deviceCode As String, ByVal iconInfo As String)
         If PictureBox_DevArrange(ix) Is Nothing Then
-            PictureBox_DevArrange(ix) = New PictureBox With {.Name = "PictureBox_DevArrange" & ix}
+            PictureBox_DevArrange(ix) = New PictureBox With {.Name = "PictureBox" & ix}
             Label_DevCode(ix) = New Label With {.Name = "Label_DevCode" & ix}
             AddHandler PictureBox_DevArrange(ix).MouseDoubleClick, AddressOf PictureBox_DevArrange_MouseDoubleClick
             AddHandler PictureBox_DevArrange(ix).MouseDown, AddressOf PictureBox_DevArrange_MouseDown

@@ -8,7 +8,7 @@ Imports DevClassLib
 ''' </summary>
 Public Class FloorScreensTests
 
-    Private Shared Function Setup() As String
+    Friend Shared Function Setup() As String
         DataAccessTests.FreshDb()
         Dim cnn As ADODB.Connection = Nothing
         Dim db As New ClassDB
