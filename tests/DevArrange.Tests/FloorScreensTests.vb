@@ -31,7 +31,7 @@ Public Class FloorScreensTests
     End Function
 
     ' メニューの項目を選んだとき（ItemClicked）と同じ
-    Private Shared Sub ItemClick(menu As ToolStrip, item As ToolStripItem)
+    Friend Shared Sub ItemClick(menu As ToolStrip, item As ToolStripItem)
         GetType(ToolStrip).GetMethod("OnItemClicked", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(menu, {New ToolStripItemClickedEventArgs(item)})
     End Sub
 
