@@ -110,4 +110,29 @@ Public Class StokTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub Names_PickAddAndDeleteAMakerName_FromTheScanGrid()
+        Using New DialogCloser(DialogResult.OK)
+            Dim stok As DevStokFloorPreview = OpenFloor()
+            Query("INSERT INTO M09_Name (namedivision, namecode, namename) VALUES ('S02', '0100', 'メーカA')")
+            Raise(Icon(stok, "A0000002"), "OnMouseDoubleClick", Mouse())
+            stok.GridScan.CurrentCell = stok.GridScan.Rows(2).Cells(1)
+            Raise(stok.GridScan, "OnCellMouseClick", New DataGridViewCellMouseEventArgs(1, 2, 5, 5, Mouse()))
+            Dim tree As DevStokNameTreeView = MainProc.cDevStokNameTreeView
+            Dim node As Func(Of String, TreeNode) = Function(t) tree.SelectionTreeView.Nodes(0).Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = t)
+            Dim click As Action(Of String, MouseButtons) = Sub(t, b) Raise(tree.SelectionTreeView, "OnNodeMouseClick", New TreeNodeMouseClickEventArgs(node(t), b, 1, 0, 0))
+            ' 右クリック → 参照追加 → 名前を入れて Enter
+            click("メーカA", MouseButtons.Right)
+            FloorScreensTests.ItemClick(tree.ContextMenuStrip1, tree.ContextMenuStrip1.Items.Cast(Of ToolStripItem).Single(Function(i) i.Text = "参照追加"))
+            tree.TextBox1.Text = "メーカB"
+            Key(tree.TextBox1, Keys.Enter)
+            click("メーカB", MouseButtons.Left)
+            Assert.Equal("メーカB", stok.GridScan.Rows(2).Cells(1).Value)
+            click("メーカA", MouseButtons.Right)
+            FloorScreensTests.ItemClick(tree.ContextMenuStrip1, tree.ContextMenuStrip1.Items.Cast(Of ToolStripItem).Single(Function(i) i.Text = "削除"))
+            Assert.Equal("S02|110|メーカB", Query("SELECT namedivision || '|' || namecode || '|' || namename FROM M09_Name WHERE namedivision = 'S02'"))
+            CloseAll()
+        End Using
+    End Sub
+
 End Class
