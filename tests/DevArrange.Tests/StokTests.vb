@@ -135,4 +135,22 @@ Public Class StokTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub Totals_FromTheMenu_CountDevicesAssetsAndChecked_ButTheTrialWritesNoExcelBook()
+        Using c As New DialogCloser(DialogResult.OK)
+            FloorScreensTests.Setup()
+            MainProc.cMenu.Show()
+            MainProc.cMenu.Pf_DevStokTotal.PerformClick()
+            Dim total As DevStokTotal = MainProc.cDevStokTotal
+            ' 総合計：台数 2、資産数 2、棚卸数 1
+            Dim row As DataGridViewRow = total.DepGridView.Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells(1).Value).Contains("総合計"))
+            Assert.Equal({"2", "2", "1"}, Enumerable.Range(2, 3).Select(Function(i) CStr(row.Cells(i).Value)).ToArray)
+            total.Pf_Cnt.PerformClick()
+            Assert.Equal({"試用版は【集計出力】ボタンは使用できません。"}, c.Texts)
+            Assert.Empty(Directory.GetFiles(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", "XslOut"), "棚卸集計表*"))
+            total.Pf_Close.PerformClick()
+            CloseAll()
+        End Using
+    End Sub
+
 End Class
