@@ -504,7 +504,7 @@ Public Class DevStokDialogPreview
                     cDevStokFloorPreview.Show()
                     Dim orgImage As Image = CreateImage(jpgFiles(i))
                     ' aFileName(0) is the text before the first dot, so "3F.plan.jpg" gives "3F".
-                    Dim myString() As String = jpgFiles(i).Split("\")
+                    Dim myString() As String = jpgFiles(i).Split("\"c, "/"c)
 
                     Dim cnt As Integer = myString.Length
                     Dim aFileName() As String = myString(cnt - 1).Split(".")

@@ -136,7 +136,7 @@ Public Class StokTests
     End Sub
 
     <Fact>
-    Public Sub Totals_FromTheMenu_CountDevicesAssetsAndChecked_ButTheTrialWritesNoExcelBook()
+    Public Sub Totals_FromTheMenu_CountDevicesAssetsAndChecked_AndTheTrialTurnsTheExcelOutputOff()
         Using c As New DialogCloser(DialogResult.OK)
             FloorScreensTests.Setup()
             MainProc.cMenu.Show()
@@ -145,10 +145,36 @@ Public Class StokTests
             ' 総合計：台数 2、資産数 2、棚卸数 1
             Dim row As DataGridViewRow = total.DepGridView.Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells(1).Value).Contains("総合計"))
             Assert.Equal({"2", "2", "1"}, Enumerable.Range(2, 3).Select(Function(i) CStr(row.Cells(i).Value)).ToArray)
-            total.Pf_Cnt.PerformClick()
             Assert.Equal({"試用版は【集計出力】ボタンは使用できません。"}, c.Texts)
-            Assert.Empty(Directory.GetFiles(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", "XslOut"), "棚卸集計表*"))
+            Assert.False(total.Pf_Cnt.Enabled)
             total.Pf_Close.PerformClick()
+            CloseAll()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub FloorList_TickAFloor_OpensItsListsAndTotals_AndSavesItsImage()
+        Using c As New DialogCloser(DialogResult.None)
+            ' 保存のダイアログは「保存」を押し、ほかは OK で閉じる
+            c.Before = Sub(f)
+                           Dim save As Button = f.Controls.Cast(Of Control).SelectMany(Function(x) x.Controls.Cast(Of Control).Concat({x})).OfType(Of Button).FirstOrDefault(Function(b) b.Text.Contains("Save") OrElse b.Text.Contains("保存"))
+                           If save IsNot Nothing Then save.PerformClick() Else f.DialogResult = DialogResult.OK
+                       End Sub
+            OpenFloor().Close()
+            Dim dlg As DevStokDialogPreview = MainProc.cDevStokDialogPreview
+            dlg.flpDialogList.Controls.Cast(Of Control).Single(Function(p) p.Controls.OfType(Of Label).Single.Text = "floor.jpg").Controls.OfType(Of CheckBox).Single.Checked = True
+            dlg.Pf_StokList.PerformClick()
+            Assert.Equal(2, MainProc.cDevStokList.MeisaiGridView.Rows.Count)
+            dlg.Pf_StokAllList.PerformClick()
+            Assert.Equal(2, MainProc.cDevArrangeAllList2.MeisaiGridView.Rows.Count)
+            dlg.Pf_StokTotalList.PerformClick()
+            Assert.True(MainProc.cDevStokTotal.Visible)
+            Dim dir As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", "JpegOut")
+            For Each w In Directory.GetFiles(dir, "floor-*")
+                File.Delete(w)
+            Next
+            dlg.Pf_JpegOutput.PerformClick()
+            Assert.Single(Directory.GetFiles(dir, "floor-フロア図面*"))
             CloseAll()
         End Using
     End Sub
