@@ -78,9 +78,8 @@ Partial Public Class DevStokFloorPreview
                 ' too.
                 If Me.DepartMaster(ix).Yobi5 = Nothing Then Continue For
                 Dim hold_deviceMaster As String = GetTargetSplitData(4, Me.DepartMaster(ix).Yobi5, "|")
-                ' The sixth backslash-separated segment of the diagram name is compared with field
-                ' 4 of Yobi5.
-                Dim hold_PlotDiagramname As String = GetTargetSplitData(5, Me.R_ParaDiagramName, "\")
+                ' The diagram's file name is compared with field 4 of Yobi5.
+                Dim hold_PlotDiagramname As String = Me.R_SplitName
                 If hold_deviceMaster = hold_PlotDiagramname Then
                     ' Val returns 0 for non-numeric text, so a malformed position field becomes 0
                     ' instead of raising an error.
@@ -447,7 +446,7 @@ Partial Public Class DevStokFloorPreview
 
             If Me.DepartMaster(ix).Yobi5 = Nothing Then Continue For
             Dim hold_deviceMaster As String = GetTargetSplitData(4, Me.DepartMaster(ix).Yobi5, "|")
-            Dim hold_PlotDiagramname As String = GetTargetSplitData(5, Me.R_ParaDiagramName, "\")
+            Dim hold_PlotDiagramname As String = Me.R_SplitName
             If hold_deviceMaster = hold_PlotDiagramname Then
                 Me.Floor_LeftPos = Val(GetTargetSplitData(0, Me.DepartMaster(ix).Yobi5, "|")) 'フロア位置 Left
                 Me.Floor_TopPos = Val(GetTargetSplitData(1, Me.DepartMaster(ix).Yobi5, "|"))  'フロア位置 Top

@@ -42,8 +42,9 @@ Public Class StokTests
     End Function
 
     ' メニュー → 棚卸管理 → フロアの絵をダブルクリック（開く画面を返す）
-    Private Shared Function OpenFloor() As DevStokFloorPreview
+    Private Shared Function OpenFloor(Optional sql As String = Nothing) As DevStokFloorPreview
         FloorScreensTests.Setup()
+        If sql IsNot Nothing Then Query(sql)
         MainProc.cMenu.Show()
         MainProc.cMenu.Pf_DevStokDialogPreview.PerformClick()
         Dim lbl As Label = MainProc.cDevStokDialogPreview.flpDialogList.Controls.Cast(Of Control).SelectMany(Function(p) p.Controls.OfType(Of Label)).Single(Function(l) l.Text = "floor.jpg")
@@ -175,6 +176,26 @@ Public Class StokTests
             Next
             dlg.Pf_JpegOutput.PerformClick()
             Assert.Single(Directory.GetFiles(dir, "floor-フロア図面*"))
+            CloseAll()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub NewDevice_PickATypeInIconSettings_DropItInTheDepartment_AndRegisterItsAssetNo()
+        Using New DialogCloser(DialogResult.OK)
+            ' 端末種別のアイコンの色と大きさ（新しい端末のアイコン情報になる）
+            Dim stok As DevStokFloorPreview = OpenFloor("UPDATE M90_Config SET yobi12 = 'White', yobi13 = 'Black', yobi17 = '24', yobi18 = '32' WHERE configname = 'DevIcon'")
+            stok.Pf_IconPlot.PerformClick()
+            Dim plot As DevStokIconPlot = MainProc.cDevStokIconPlot
+            Raise(plot.DevTreeView, "OnNodeMouseClick", New TreeNodeMouseClickEventArgs(plot.DevTreeView.Nodes(0), MouseButtons.Left, 1, 0, 0))
+            Assert.True(stok.Label_GenData.Visible)
+            ' 部署 D001（図面の 20,30 から 400x300）の空いた所へ持って行って離す
+            stok.Label_GenData.Location = New Point(stok.Panel_Base2.Left + stok.PictureBox_Split.Left + 350, stok.Panel_Base2.Top + stok.PictureBox_Split.Top + 80)
+            Raise(stok.Label_GenData, "OnMouseUp", Mouse())
+            Assert.True(stok.PnlScanInput.Visible)
+            stok.TxtScanInput.Text = "NEW5"
+            stok.BtnScanOK.PerformClick()
+            Assert.Equal("00000001|D001|PC|NEW5|*", Query("SELECT arrangecode || '|' || departcode || '|' || devicetype || '|' || assetno || '|' || yobi5 FROM M01_DevArrange WHERE arrangecode NOT LIKE 'A%'"))
             CloseAll()
         End Using
     End Sub
