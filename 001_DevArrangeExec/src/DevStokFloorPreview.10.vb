@@ -649,14 +649,14 @@ Partial Public Class DevStokFloorPreview
         With ShapeArrange(ShapeTargetIndex)
             Dim l As Integer = .ShapeLeft, t As Integer = .ShapeTop, w As Integer = .ShapeWidth, h As Integer = .ShapeHeight
             If sender Is ShapeHandleR Then
-                w = Math.Max(ShapeMinSize, targetControl.Left + targetControl.Width \ 2 - .ShapeLeft)
+                w = Math.Max(ShapeMinSize, CInt(targetControl.Left + targetControl.Width / 2) - .ShapeLeft)
                 If .IsFixedAspect Then h = w * .ShapeHeight \ .ShapeWidth : t = .ShapeTop - (h - .ShapeHeight) \ 2
             Else
                 If sender Is ShapeHandleU Then
-                    t = Math.Min(targetControl.Top + targetControl.Height \ 2, .ShapeTop + .ShapeHeight - ShapeMinSize)
+                    t = Math.Min(CInt(targetControl.Top + targetControl.Height / 2), .ShapeTop + .ShapeHeight - ShapeMinSize)
                     h = .ShapeTop + .ShapeHeight - t
                 Else
-                    h = Math.Max(ShapeMinSize, targetControl.Top + targetControl.Height \ 2 - .ShapeTop)
+                    h = Math.Max(ShapeMinSize, CInt(targetControl.Top + targetControl.Height / 2) - .ShapeTop)
                 End If
                 If .IsFixedAspect Then w = h * .ShapeWidth \ .ShapeHeight : l = .ShapeLeft - (w - .ShapeWidth) \ 2
             End If
@@ -665,10 +665,10 @@ Partial Public Class DevStokFloorPreview
             ShapeFrameR.SetBounds(l + w, t, ShapeFrameR.Width, h)
             ShapeFrameU.SetBounds(l, t, w, ShapeFrameU.Height)
             ShapeFrameD.SetBounds(l, t + h, w, ShapeFrameD.Height)
-            ShapeHandleL.Location = New Point(l - ShapeHandleL.Width \ 2, t + h \ 2 - ShapeHandleL.Height \ 2)
-            ShapeHandleR.Location = New Point(l + w - ShapeHandleR.Width \ 2, ShapeHandleL.Top)
-            ShapeHandleU.Location = New Point(l + w \ 2 - ShapeHandleU.Width \ 2, t - ShapeHandleU.Height \ 2)
-            ShapeHandleD.Location = New Point(ShapeHandleU.Left, t + h - ShapeHandleD.Height \ 2)
+            ShapeHandleL.Location = New Point(CInt(l - ShapeHandleL.Width / 2), CInt(t + h / 2 - ShapeHandleL.Height / 2))
+            ShapeHandleR.Location = New Point(CInt(l + w - ShapeHandleR.Width / 2), ShapeHandleL.Top)
+            ShapeHandleU.Location = New Point(CInt(l + w / 2 - ShapeHandleU.Width / 2), CInt(t - ShapeHandleU.Height / 2))
+            ShapeHandleD.Location = New Point(ShapeHandleU.Left, CInt(t + h - ShapeHandleD.Height / 2))
         End With
     End Sub
 
