@@ -48,6 +48,7 @@ Partial Public Class DevStokFloorPreview
         For i As Integer = 0 To Icon_Count
             RemarksInfo(i).HideCtrl()
             Label_DevCode(i).Hide()
+            PictureBox_DevArrange(i).Hide()             '描き直すアイコンは Icon_Disp がまた出す
         Next
     End Sub
 

@@ -45,6 +45,10 @@ Public Class StokTests
     Private Shared Function OpenFloor(Optional sql As String = Nothing) As DevStokFloorPreview
         FloorScreensTests.Setup()
         If sql IsNot Nothing Then Query(sql)
+        ' 前のテストが保存した画面の状態（アイコン切替など）は使わない
+        For Each w In Directory.GetFiles(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", "Config"), "*-DevStokFloorPreview*.INI")
+            File.Delete(w)
+        Next
         MainProc.cMenu.Show()
         MainProc.cMenu.Pf_DevStokDialogPreview.PerformClick()
         Dim lbl As Label = MainProc.cDevStokDialogPreview.flpDialogList.Controls.Cast(Of Control).SelectMany(Function(p) p.Controls.OfType(Of Label)).Single(Function(l) l.Text = "floor.jpg")
@@ -57,6 +61,7 @@ Public Class StokTests
             If f IsNot MainProc.cMenu AndAlso f IsNot MainProc.cDevArrange Then f.Close()
         Next
         MainProc.cMenu.Hide()
+        MainProc.cDevStokFloorPreview = Nothing
     End Sub
 
     <Fact>
@@ -225,6 +230,53 @@ Public Class StokTests
             Raise(stok.ShapeHandleR, "OnMouseUp", Mouse(x:=-18))
             Assert.Equal("556|416|120|120", size())
             Assert.Equal(New Rectangle(556, 416, 120, 120), shape.Bounds)
+            CloseAll()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Display_HalfScaleRedrawsTheDrawingAndIcons_AndLayout2ShowsItsOwnIcons()
+        Using New DialogCloser(DialogResult.OK)
+            Dim stok As DevStokFloorPreview = OpenFloor()
+            Assert.Equal(214, Icon(stok, "A0000002").Left)
+            stok.Cmb_DispScaling.SelectedItem = "50%"
+            Assert.Equal(New Size(400, 300), stok.PictureBox_Split.Size)
+            Assert.Equal(107, Icon(stok, "A0000002").Left)
+            stok.Cmb_DeviceChange.SelectedItem = "アイコン切替2"
+            Assert.Empty(stok.PictureBox_Split.Controls.OfType(Of PictureBox).Where(Function(p) p.Visible AndAlso p.Tag IsNot Nothing AndAlso p.Tag.ToString.StartsWith("A000")))
+            CloseAll()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Buttons_ListAndFloor_OpenTheRidgeListAndTheFloorChooser_AndCloseKeepsTheScroll()
+        Using New DialogCloser(DialogResult.OK)
+            Dim stok As DevStokFloorPreview = OpenFloor()
+            stok.pf_search.PerformClick()
+            Assert.Equal(2, MainProc.cDevArrangeAllList2.MeisaiGridView.Rows.Count)
+            stok.Pf_Floor.PerformClick()
+            Assert.True(MainProc.cDiagramDialogPreview.Visible)
+            Dim ini As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", "Config", Net.Dns.GetHostName & "-DevStokFloorPreview~Scroll.INI")
+            File.Delete(ini)
+            stok.Pf_Close.PerformClick()
+            Assert.True(stok.IsDisposed)
+            Assert.Contains("floor.jpg|", File.ReadAllText(ini))
+            CloseAll()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Comments_TheCategoryButtonsPickTheComment_AndMinusClosesThePanel()
+        Using New DialogCloser(DialogResult.OK)
+            Dim stok As DevStokFloorPreview = OpenFloor()
+            stok.Pf_RemarksSearch.PerformClick()
+            stok.Pf_Remarks3.PerformClick()
+            Assert.Equal(3, stok.Cmb_RemarksDisp.SelectedIndex)
+            stok.Pf_Remarks2.PerformClick()
+            Assert.Equal(2, stok.Cmb_RemarksDisp.SelectedIndex)
+            stok.Pf_RemarksClose.PerformClick()
+            Assert.False(stok.Pf_Remarks1.Visible)
+            Assert.True(stok.Cmb_RemarksDisp.Visible)
             CloseAll()
         End Using
     End Sub
