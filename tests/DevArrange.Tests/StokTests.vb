@@ -281,4 +281,28 @@ Public Class StokTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub MoveAndPurge_DragAnIconInsideItsDepartment_ThenPurgeItFromTheIconMenu()
+        Using New DialogCloser(DialogResult.OK)
+            ' 絵のアイコン（アイコン情報の18番目が絵のファイル）
+            Dim png As String = Path.Combine(Path.GetTempPath(), "stok_icon.png")
+            Using b As New Bitmap(24, 32)
+                b.Save(png, Imaging.ImageFormat.Png)
+            End Using
+            Dim stok As DevStokFloorPreview = OpenFloor("UPDATE M01_DevArrange SET other = 'A0000002|White|Black| |||PC||9|24|32|PC|パソコン||||||" & png & "' WHERE arrangecode = 'A0000002'")
+            Dim pic As PictureBox = Icon(stok, "A0000002")
+            Cursor.Position = New Point(500, 400)
+            Raise(pic, "OnMouseDown", Mouse())
+            Cursor.Position = New Point(530, 420)
+            Raise(pic, "OnMouseMove", Mouse())
+            Raise(pic, "OnMouseUp", Mouse())
+            Assert.Equal("250|290", Query("SELECT SplitIconLeft || '|' || SplitIconTop FROM M01_DevArrange WHERE arrangecode = 'A0000002'"))
+            Raise(pic, "OnMouseDown", Mouse(MouseButtons.Right))
+            FloorScreensTests.ItemClick(stok.ContextMenuStrip3, stok.ContextMenuStrip3.Items.Cast(Of ToolStripItem).Single(Function(i) i.Text = "完全削除"))
+            Assert.False(pic.Visible)
+            Assert.Equal("A0000001", Query("SELECT arrangecode FROM M01_DevArrange"))
+            CloseAll()
+        End Using
+    End Sub
+
 End Class
