@@ -145,6 +145,13 @@ Partial Public Class DevStokFloorPreview
         PictureBox_Split_Trim()
     End Sub
 
+    ''' <summary>微調整中（KeyPreview）：矢印キーでアイコンを1ドットずつ動かし、Enter で保存して終える</summary>
+    Private Sub Me_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
+        If AdjustmentInfo.Mode <> "Icon" Then Exit Sub
+        If e.KeyCode = Keys.Enter Then Icon_AdjustmentFixed() Else Icon_AdjustmentMove(e)
+        e.Handled = True
+    End Sub
+
     ''' <summary>保存先を選んだら図面全体の姿をJPEGで書く</summary>
     Private Sub SaveFileDialog1_FileOk(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles SaveFileDialog1.FileOk
         SaveControlImage(PictureBox_Split)

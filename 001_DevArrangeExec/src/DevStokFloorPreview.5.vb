@@ -557,7 +557,8 @@ Partial Public Class DevStokFloorPreview
             '更新SQL設定
             Me.lstrSQL = "UPDATE M01_DevArrange SET "
             For ix As Integer = 0 To ItemCnt - 1
-                If ix > 0 Then lstrSQL &= ", "
+                If itemList(ix * 2) = "" Then Continue For     '空の項目名（呼出し側の埋め草）は飛ばす
+                If Not lstrSQL.EndsWith("SET ") Then lstrSQL &= ", "
                 ' Even entries are placed in the SQL text as column names, so they must be fixed
                 ' strings from this code. Odd entries are sent only as parameters.
                 lstrSQL = lstrSQL & itemList(ix * 2) & " = ?"

@@ -282,7 +282,7 @@ Public Class StokTests
     End Sub
 
     <Fact>
-    Public Sub MoveAndPurge_DragAnIconInsideItsDepartment_ThenPurgeItFromTheIconMenu()
+    Public Sub MoveAdjustAndPurge_DragAnIconInItsDepartment_NudgeItWithTheArrowKeys_ThenPurgeIt()
         Using New DialogCloser(DialogResult.OK)
             ' 絵のアイコン（アイコン情報の18番目が絵のファイル）
             Dim png As String = Path.Combine(Path.GetTempPath(), "stok_icon.png")
@@ -297,6 +297,13 @@ Public Class StokTests
             Raise(pic, "OnMouseMove", Mouse())
             Raise(pic, "OnMouseUp", Mouse())
             Assert.Equal("250|290", Query("SELECT SplitIconLeft || '|' || SplitIconTop FROM M01_DevArrange WHERE arrangecode = 'A0000002'"))
+            ' 微調整：矢印キーで1ドットずつ、Enter で保存
+            Raise(pic, "OnMouseDown", Mouse(MouseButtons.Right))
+            FloorScreensTests.ItemClick(stok.ContextMenuStrip3, stok.ContextMenuStrip3.Items.Cast(Of ToolStripItem).Single(Function(i) i.Text = "微調整"))
+            For Each k In {Keys.Right, Keys.Right, Keys.Down, Keys.Enter}
+                Key(stok, k)
+            Next
+            Assert.Equal("252|291", Query("SELECT SplitIconLeft || '|' || SplitIconTop FROM M01_DevArrange WHERE arrangecode = 'A0000002'"))
             Raise(pic, "OnMouseDown", Mouse(MouseButtons.Right))
             FloorScreensTests.ItemClick(stok.ContextMenuStrip3, stok.ContextMenuStrip3.Items.Cast(Of ToolStripItem).Single(Function(i) i.Text = "完全削除"))
             Assert.False(pic.Visible)
