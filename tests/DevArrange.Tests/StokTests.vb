@@ -117,7 +117,7 @@ Public Class StokTests
     End Sub
 
     <Fact>
-    Public Sub Names_PickAddAndDeleteAMakerName_FromTheScanGrid()
+    Public Sub Names_PickAddChangeAndDeleteAMakerName_FromTheScanGrid()
         Using New DialogCloser(DialogResult.OK)
             Dim stok As DevStokFloorPreview = OpenFloor()
             Query("INSERT INTO M09_Name (namedivision, namecode, namename) VALUES ('S02', '0100', 'メーカA')")
@@ -134,9 +134,13 @@ Public Class StokTests
             Key(tree.TextBox1, Keys.Enter)
             click("メーカB", MouseButtons.Left)
             Assert.Equal("メーカB", stok.GridScan.Rows(2).Cells(1).Value)
+            click("メーカB", MouseButtons.Right)
+            FloorScreensTests.ItemClick(tree.ContextMenuStrip1, tree.ContextMenuStrip1.Items.Cast(Of ToolStripItem).Single(Function(i) i.Text = "修正"))
+            tree.TextBox1.Text = "メーカC"
+            Key(tree.TextBox1, Keys.Enter)
             click("メーカA", MouseButtons.Right)
             FloorScreensTests.ItemClick(tree.ContextMenuStrip1, tree.ContextMenuStrip1.Items.Cast(Of ToolStripItem).Single(Function(i) i.Text = "削除"))
-            Assert.Equal("S02|110|メーカB", Query("SELECT namedivision || '|' || namecode || '|' || namename FROM M09_Name WHERE namedivision = 'S02'"))
+            Assert.Equal("S02|110|メーカC", Query("SELECT namedivision || '|' || namecode || '|' || namename FROM M09_Name WHERE namedivision = 'S02'"))
             CloseAll()
         End Using
     End Sub
