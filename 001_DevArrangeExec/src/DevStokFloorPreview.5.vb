@@ -78,9 +78,8 @@ Partial Public Class DevStokFloorPreview
                 ' too.
                 If Me.DepartMaster(ix).Yobi5 = Nothing Then Continue For
                 Dim hold_deviceMaster As String = GetTargetSplitData(4, Me.DepartMaster(ix).Yobi5, "|")
-                ' The sixth backslash-separated segment of the diagram name is compared with field
-                ' 4 of Yobi5.
-                Dim hold_PlotDiagramname As String = GetTargetSplitData(5, Me.R_ParaDiagramName, "\")
+                ' The diagram's file name is compared with field 4 of Yobi5.
+                Dim hold_PlotDiagramname As String = Me.R_SplitName
                 If hold_deviceMaster = hold_PlotDiagramname Then
                     ' Val returns 0 for non-numeric text, so a malformed position field becomes 0
                     ' instead of raising an error.
@@ -300,7 +299,7 @@ Partial Public Class DevStokFloorPreview
     End Sub
 
     '編集ウィンドウ割り込みOKボタン
-    Private Sub BtnScanOK_Click(sender As Object, e As System.EventArgs)
+    Private Sub BtnScanOK_Click(sender As Object, e As System.EventArgs) Handles BtnScanOK.Click
         '-------------------------------------------------------
         'アイコン入れ替え、仮登録、確定登録処理_真ん中
         '-------------------------------------------------------
@@ -447,7 +446,7 @@ Partial Public Class DevStokFloorPreview
 
             If Me.DepartMaster(ix).Yobi5 = Nothing Then Continue For
             Dim hold_deviceMaster As String = GetTargetSplitData(4, Me.DepartMaster(ix).Yobi5, "|")
-            Dim hold_PlotDiagramname As String = GetTargetSplitData(5, Me.R_ParaDiagramName, "\")
+            Dim hold_PlotDiagramname As String = Me.R_SplitName
             If hold_deviceMaster = hold_PlotDiagramname Then
                 Me.Floor_LeftPos = Val(GetTargetSplitData(0, Me.DepartMaster(ix).Yobi5, "|")) 'フロア位置 Left
                 Me.Floor_TopPos = Val(GetTargetSplitData(1, Me.DepartMaster(ix).Yobi5, "|"))  'フロア位置 Top
@@ -558,7 +557,8 @@ Partial Public Class DevStokFloorPreview
             '更新SQL設定
             Me.lstrSQL = "UPDATE M01_DevArrange SET "
             For ix As Integer = 0 To ItemCnt - 1
-                If ix > 0 Then lstrSQL &= ", "
+                If itemList(ix * 2) = "" Then Continue For     '空の項目名（呼出し側の埋め草）は飛ばす
+                If Not lstrSQL.EndsWith("SET ") Then lstrSQL &= ", "
                 ' Even entries are placed in the SQL text as column names, so they must be fixed
                 ' strings from this code. Odd entries are sent only as parameters.
                 lstrSQL = lstrSQL & itemList(ix * 2) & " = ?"
