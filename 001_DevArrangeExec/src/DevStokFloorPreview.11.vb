@@ -20,7 +20,11 @@ Partial Public Class DevStokFloorPreview
         FLoad_sw = "On"                         'InitializeComponent の既定値で選択の処理が動かないように
         InitializeComponent()
         Controls.AddRange({pf_search, Pf_Floor})
-        R_StokSyori = "On"                      '棚卸チェックの画面（資産番号入力を使う）
+        '棚卸管理は試用版（架空の施設）では使えない（DevStokTotal の試用版制御と同じ施設名で判定）
+        Dim wDepartInfo As New ClassConfig
+        wDepartInfo.KeyD_Config.M90_configname = "DepartInfo"
+        wDepartInfo.ConfigSelect(19, wDepartInfo.KeyD_Config, "")
+        R_StokSyori = If(wDepartInfo.Get_Back_Config(0).M90_yobi1 = "架空の施設", "", "On")
         R_ParaArrangeCode = ParaArrangeCode
         R_ParaDevChange = ParaDevChange
         R_ParaDiagramName = ParaDiagramName.Replace(IO.Path.DirectorySeparatorChar, "\"c)

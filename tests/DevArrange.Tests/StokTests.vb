@@ -65,53 +65,15 @@ Public Class StokTests
     End Sub
 
     <Fact>
-    Public Sub StockCheck_DoubleClickAnIcon_TypeTheAssetNo_Register_MarksTheDeviceChecked()
-        Using New DialogCloser(DialogResult.OK)
-            Dim stok As DevStokFloorPreview = OpenFloor()
-            Raise(Icon(stok, "A0000002"), "OnMouseDoubleClick", Mouse())
-            Assert.True(stok.PnlScanInput.Visible)
-            stok.TxtScanInput.Text = "NEW9"
-            Key(stok.TxtScanInput, Keys.Return)
-            stok.BtnScanOK.PerformClick()
-            Assert.False(stok.PnlScanInput.Visible)
-            Assert.Equal("NEW9|*", Query("SELECT assetno || '|' || yobi5 FROM M01_DevArrange WHERE arrangecode = 'A0000002'"))
-            Assert.Equal(Color.Red, Icon(stok, "A0000002").BackColor)
-            CloseAll()
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub Replacement_ScanTheAssetNoOfAnotherDevice_MovesItHere_AndKeepsTheOldDeviceUnderZZZZ()
-        Using New DialogCloser(DialogResult.OK)
-            Dim stok As DevStokFloorPreview = OpenFloor()
-            ' 右クリックのメニュー「資産番号入力」から
-            Raise(Icon(stok, "A0000002"), "OnMouseDown", Mouse(MouseButtons.Right))
-            FloorScreensTests.ItemClick(stok.ContextMenuStrip3, stok.ContextMenuStrip3.Items.Cast(Of ToolStripItem).Single(Function(i) i.Text = "資産番号入力"))
-            stok.RadioIconChangeOK.Checked = True
-            stok.TxtScanInput.Text = "AS1"
-            Key(stok.TxtScanInput, Keys.Return)
-            Key(stok.TxtDefaultGateway, Keys.F5)
-            Assert.Equal("A0000001|D001||;A0000002|D001|AS1|*;00000001|ZZZZ|AS2|", Query("SELECT arrangecode || '|' || departcode || '|' || assetno || '|' || yobi5 FROM M01_DevArrange ORDER BY departcode, arrangecode"))
-            CloseAll()
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub AddressInput_FillsTheMissingOctetsFromTheReference_AndRejectsAZeroOctet()
+    Public Sub StockCheck_OnTheTrialDatabase_IsRefused_ByDoubleClickAndByTheMenu()
         Using c As New DialogCloser(DialogResult.OK)
             Dim stok As DevStokFloorPreview = OpenFloor()
-            Raise(Icon(stok, "A0000001"), "OnMouseDoubleClick", Mouse())
-            stok.Lbl_IPAddress.Text = "192.168.3.40"
-            For Each w In {"41|192.168.003.041", "4.7|192.168.004.007", "0|"}
-                stok.TxtIPAddress.Text = w.Split("|"c)(0)
-                Key(stok.TxtIPAddress, Keys.Return)
-                Assert.Equal(w.Split("|"c)(1), stok.TxtIPAddress.Text)
-            Next
-            Assert.Equal({"入力された形式が違います。再入力してください。"}, c.Texts)
-            ' Esc で閉じる（登録しない）
-            Key(stok.TxtScanInput, Keys.Escape)
+            Raise(Icon(stok, "A0000002"), "OnMouseDoubleClick", Mouse())
+            Raise(Icon(stok, "A0000002"), "OnMouseDown", Mouse(MouseButtons.Right))
+            FloorScreensTests.ItemClick(stok.ContextMenuStrip3, stok.ContextMenuStrip3.Items.Cast(Of ToolStripItem).Single(Function(i) i.Text = "資産番号入力"))
+            Assert.Equal({"このバージョンで棚卸管理は使用できません。", "このバージョンで棚卸管理は使用できません。"}, c.Texts)
             Assert.False(stok.PnlScanInput.Visible)
-            Assert.Equal("", Query("SELECT yobi6 FROM M01_DevArrange WHERE arrangecode = 'A0000001'"))
+            Assert.Equal("AS2|", Query("SELECT assetno || '|' || yobi5 FROM M01_DevArrange WHERE arrangecode = 'A0000002'"))
             CloseAll()
         End Using
     End Sub
