@@ -105,6 +105,7 @@ Partial Public Class DevArrangeFloorCircle
         Disp_Room()
         Disp_DiagramIcon()
         FLoad_sw = "Off"
+        Cmb_RemarksDisp_SelectedIndexChanged(Nothing, Nothing)
         Cursor.Current = Cursors.Default
     End Sub
 
@@ -232,5 +233,77 @@ Partial Public Class DevArrangeFloorCircle
     Private Function SaveFloorImageMap(Optional ByVal saveMode As String = "Floor", Optional ByVal msgFlg As Boolean = True, Optional ByVal fileName As String = "") As Boolean
         Return SaveFloorImage(PictureBox_Split, If(fileName = "", FloorImageName(R_RidgeCode, R_SplitName, "Map"), fileName), msgFlg)
     End Function
+
+    ''' <summary>図面を左ドラッグで動かす</summary>
+    Private Sub PictureBox_Split_MouseDown(sender As Object, e As MouseEventArgs) Handles PictureBox_Split.MouseDown
+        If e.Button = MouseButtons.Left Then bDrag = True : ptDragStart = e.Location
+    End Sub
+
+    Private Sub PictureBox_Split_MouseMove(sender As Object, e As MouseEventArgs) Handles PictureBox_Split.MouseMove
+        If bDrag AndAlso e.Button = MouseButtons.Left Then PictureBox_Split.Location += New Size(e.X - ptDragStart.X, e.Y - ptDragStart.Y)
+    End Sub
+
+    Private Sub PictureBox_Split_MouseUp(sender As Object, e As MouseEventArgs) Handles PictureBox_Split.MouseUp
+        bDrag = False
+    End Sub
+
+    ''' <summary>右クリック：表示イメージ出力のメニュー（Shift を押しながらは部署移動のメニュー）</summary>
+    Private Sub PictureBox_Split_MouseClick(sender As Object, e As MouseEventArgs) Handles PictureBox_Split.MouseClick
+        If e.Button = MouseButtons.Right Then Call If(Control.ModifierKeys = Keys.Shift, ContextMenuStrip1, ContextMenuStrip4).Show(Cursor.Position)
+    End Sub
+
+    ''' <summary>部署囲い非表示：部署名と囲いを隠す。外すと描き直す</summary>
+    Private Sub Check_Depart_CheckedChanged(sender As Object, e As EventArgs) Handles Check_Depart.CheckedChanged
+        If FLoad_sw = "On" Then Exit Sub
+        If Not Check_Depart.Checked Then Depart_Square() : Exit Sub
+        For Each c As Control In Label_Depart.Cast(Of Control).Concat(PicBox_DepartSquare)
+            c.Visible = False
+        Next
+    End Sub
+
+    Private Sub PrintDocument1_PrintPage(ByVal sender As Object, ByVal e As Printing.PrintPageEventArgs) Handles PrintDocument1.PrintPage
+        e.Graphics.DrawImage(MyImage, New Rectangle(60, 40, p_Width, p_Height))
+    End Sub
+
+    ''' <summary>選んだファイルに図面全体をJPEGで保存する</summary>
+    Private Sub SaveFileDialog1_FileOk(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles SaveFileDialog1.FileOk
+        SaveFloorImage(PictureBox_Split, SaveFileDialog1.FileName, False)
+    End Sub
+
+    Private Sub Cmb_DeviceChange_MouseClick(sender As Object, e As MouseEventArgs) Handles Cmb_DeviceChange.MouseClick
+        IsInputWaiting("", True)
+    End Sub
+
+    ''' <summary>アイコン切替：選んだ切替のアイコンとコメントで描き直す</summary>
+    Private Sub Cmb_DeviceChange_SelectedIndexChanged(sender As Object, e As EventArgs) Handles Cmb_DeviceChange.SelectedIndexChanged
+        If FLoad_sw = "On" OrElse IsInputWaiting("", True) Then Exit Sub
+        R_DeviceChange = Mid(Cmb_DeviceChange.Text, 7, 1)
+        Disp_DiagramIcon("Off")
+        Cmb_RemarksDisp_SelectedIndexChanged(sender, e)
+    End Sub
+
+    ''' <summary>コメント欄の切替：選んだ欄のコメントを各アイコンに出す</summary>
+    Private Sub Cmb_RemarksDisp_SelectedIndexChanged(sender As Object, e As EventArgs) Handles Cmb_RemarksDisp.SelectedIndexChanged
+        If FLoad_sw = "On" Then Exit Sub
+        For i As Integer = 0 To Icon_Count
+            RemarksInfo(i).HideCtrl()
+        Next
+        For Each r As Object() In Floor_Remarks(R_SplitName, R_DeviceChange, Cmb_RemarksDisp.SelectedIndex)
+            Disp_Label_RemarksSetMain("Label", r(0), r(1), r(2), r(3), r(4))
+        Next
+    End Sub
+
+    ''' <summary>コメント入力：Enter で選んでいる欄に保存（空なら消す。新しい欄はアイコンの右下に置く）、Esc でやめる</summary>
+    Private Sub TextBox1_KeyDown(sender As Object, e As KeyEventArgs) Handles TextBox1.KeyDown
+        If e.KeyCode <> Keys.Enter AndAlso e.KeyCode <> Keys.Escape Then Exit Sub
+        If e.KeyCode = Keys.Enter AndAlso Remarks_Room_Flg = "Remarks" AndAlso PlotRemarksInfo.IconIndex <> -1 AndAlso Cmb_RemarksDisp.SelectedIndex > 0 Then
+            Use_Remarks(PlotRemarksInfo.Yobi0)
+            Dim pic As PictureBox = PictureBox_DevArrange(PlotRemarksInfo.IconIndex)
+            Update_Remarks(PlotRemarksInfo.ArrangeCode, "yobi0", If(Floor_RemarksText(TextBox1).Trim = "", Set_Remarks("", "", ""),
+                           Set_Remarks(PlotRemarksInfo.IconTop + pic.Height * 2, PlotRemarksInfo.IconLeft + pic.Width * 2, TextBox1.Text, If(R_RemarksName(Cmb_RemarksDisp.SelectedIndex - 1) = "", "", "Upd"))))
+        End If
+        TextBox1.Hide()
+        Cmb_RemarksDisp_SelectedIndexChanged(sender, e)
+    End Sub
 
 End Class

@@ -447,7 +447,7 @@ Partial Public Class DevArrangeFloorPlot
         Return strRemarks
     End Function
 
-    Private Sub Cmb_DevCode_SelectedIndexChanged(sender As Object, e As EventArgs)
+    Private Sub Cmb_DevCode_SelectedIndexChanged(sender As Object, e As EventArgs) Handles Cmb_DevCode.SelectedIndexChanged
         If FLoad_sw <> "On" Then
 
             '2026.01.21 画面切り替え中にコンボボックスが動かないよう追加

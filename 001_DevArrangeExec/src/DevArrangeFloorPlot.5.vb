@@ -82,6 +82,7 @@ Partial Public Class DevArrangeFloorPlot
         Depart_Square()
         Disp_DiagramIcon()
         FLoad_sw = "Off"
+        Cmb_RemarksDisp_SelectedIndexChanged(Nothing, Nothing)
         Cursor.Current = Cursors.Default
     End Sub
 
@@ -278,6 +279,171 @@ Partial Public Class DevArrangeFloorPlot
             Floor_RemarksLabel(PictureBox_Split, PictureBox_DevArrange(paraIcon_Count), .LblRemarks, .LblRemarksBack, .PicTate, .PicTateBack, .PicYoko, .PicYokoBack,
                                paraRemarks, Label_Pos_Top, Label_Pos_Left, R_IconBackColor, R_IconForeColor)
         End With
+    End Sub
+
+    ''' <summary>図面を左ドラッグで動かす</summary>
+    Private Sub PictureBox_Split_MouseDown(sender As Object, e As MouseEventArgs) Handles PictureBox_Split.MouseDown
+        If e.Button = MouseButtons.Left Then bDrag = True : ptDragStart = e.Location
+    End Sub
+
+    Private Sub PictureBox_Split_MouseMove(sender As Object, e As MouseEventArgs) Handles PictureBox_Split.MouseMove
+        If bDrag AndAlso e.Button = MouseButtons.Left Then PictureBox_Split.Location += New Size(e.X - ptDragStart.X, e.Y - ptDragStart.Y)
+    End Sub
+
+    Private Sub PictureBox_Split_MouseUp(sender As Object, e As MouseEventArgs) Handles PictureBox_Split.MouseUp
+        bDrag = False
+    End Sub
+
+    ''' <summary>右クリック：表示イメージ出力のメニュー（Shift を押しながらは部署移動、Ctrl を押しながらは図面の色のメニュー）</summary>
+    Private Sub PictureBox_Split_MouseClick(sender As Object, e As MouseEventArgs) Handles PictureBox_Split.MouseClick
+        If e.Button = MouseButtons.Right Then Call If(Control.ModifierKeys = Keys.Shift, ContextMenuStrip1, If(Control.ModifierKeys = Keys.Control, ContextMenuStrip2, ContextMenuStrip4)).Show(Cursor.Position)
+    End Sub
+
+    ''' <summary>部署囲い非表示：部署名と囲いを隠す。外すと描き直す</summary>
+    Private Sub Check_Depart_CheckedChanged(sender As Object, e As EventArgs) Handles Check_Depart.CheckedChanged
+        If FLoad_sw = "On" Then Exit Sub
+        If Not Check_Depart.Checked Then Depart_Square() : Exit Sub
+        For Each c As Control In Label_Depart.Cast(Of Control).Concat(PicBox_DepartSquare)
+            c.Visible = False
+        Next
+    End Sub
+
+    Private Sub PrintDocument1_PrintPage(ByVal sender As Object, ByVal e As Printing.PrintPageEventArgs) Handles PrintDocument1.PrintPage
+        e.Graphics.DrawImage(MyImage, New Rectangle(60, 40, p_Width, p_Height))
+    End Sub
+
+    ''' <summary>選んだファイルに図面全体をJPEGで保存する</summary>
+    Private Sub SaveFileDialog1_FileOk(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles SaveFileDialog1.FileOk
+        SaveFloorImage(PictureBox_Split, SaveFileDialog1.FileName, False)
+    End Sub
+
+    Private Sub Cmb_DeviceChange_MouseClick(sender As Object, e As MouseEventArgs) Handles Cmb_DeviceChange.MouseClick
+        IsInputWaiting("", True)
+    End Sub
+
+    ''' <summary>アイコン切替：選んだ切替のアイコンとコメントで描き直す</summary>
+    Private Sub Cmb_DeviceChange_SelectedIndexChanged(sender As Object, e As EventArgs) Handles Cmb_DeviceChange.SelectedIndexChanged
+        If FLoad_sw = "On" OrElse IsInputWaiting("", True) Then Exit Sub
+        R_DeviceChange = Mid(Cmb_DeviceChange.Text, 7, 1)
+        Disp_DiagramIcon("Off")
+        Cmb_RemarksDisp_SelectedIndexChanged(sender, e)
+    End Sub
+
+    ''' <summary>コメント欄の切替：選んだ欄のコメントを各アイコンに出す</summary>
+    Private Sub Cmb_RemarksDisp_SelectedIndexChanged(sender As Object, e As EventArgs) Handles Cmb_RemarksDisp.SelectedIndexChanged
+        If FLoad_sw = "On" Then Exit Sub
+        For i As Integer = 0 To Icon_Count
+            RemarksInfo(i).HideCtrl()
+        Next
+        For Each r As Object() In Floor_Remarks(R_SplitName, R_DeviceChange, Cmb_RemarksDisp.SelectedIndex)
+            Disp_Label_RemarksSetMain("Label", r(0), r(1), r(2), r(3), r(4))
+        Next
+    End Sub
+
+    ''' <summary>コメント入力：Enter で選んでいる欄に保存（空なら消す。新しい欄はアイコンの右下に置く）、Esc でやめる</summary>
+    Private Sub TextBox1_KeyDown(sender As Object, e As KeyEventArgs) Handles TextBox1.KeyDown
+        If e.KeyCode <> Keys.Enter AndAlso e.KeyCode <> Keys.Escape Then Exit Sub
+        If e.KeyCode = Keys.Enter AndAlso Remarks_Room_Flg = "Remarks" AndAlso PlotRemarksInfo.IconIndex <> -1 AndAlso Cmb_RemarksDisp.SelectedIndex > 0 Then
+            Use_Remarks(PlotRemarksInfo.Yobi0)
+            Dim pic As PictureBox = PictureBox_DevArrange(PlotRemarksInfo.IconIndex)
+            Update_Remarks(PlotRemarksInfo.ArrangeCode, "yobi0", If(Floor_RemarksText(TextBox1).Trim = "", Set_Remarks("", "", ""),
+                           Set_Remarks(PlotRemarksInfo.IconTop + pic.Height * 2, PlotRemarksInfo.IconLeft + pic.Width * 2, TextBox1.Text, If(R_RemarksName(Cmb_RemarksDisp.SelectedIndex - 1) = "", "", "Upd"))))
+        End If
+        TextBox1.Hide()
+        Cmb_RemarksDisp_SelectedIndexChanged(sender, e)
+    End Sub
+
+    ''' <summary>図面色設定：選んだ色で図面を描き直す</summary>
+    Private Sub Pf_Color_Click(sender As Object, e As EventArgs) Handles Pf_Color.Click
+        Dim w() As String = Floor_ColorMatrix()
+        If w Is Nothing Then Exit Sub
+        R_MATRIX00 = w(0) : R_MATRIX11 = w(1) : R_MATRIX22 = w(2)
+        Disp_DiagramSplit(strRetPath)
+    End Sub
+
+    ''' <summary>透過率設定：透過率の一覧を開く（選ぶと描き直す）</summary>
+    Private Sub Pf_MatrixOnly_Click(sender As Object, e As EventArgs) Handles Pf_MatrixOnly.Click
+        Cmb_MATRIX33.DroppedDown = True
+        FLoad_Cmb_MATRIX33 = "Off"
+    End Sub
+
+    ''' <summary>設定を戻す：図面設定の色・透過率で描き直す</summary>
+    Private Sub Pf_SetBack_Click(sender As Object, e As EventArgs) Handles Pf_SetBack.Click
+        R_MATRIX00 = Diagram_config(0).M90_yobi34 : R_MATRIX11 = Diagram_config(0).M90_yobi35
+        R_MATRIX22 = Diagram_config(0).M90_yobi36 : R_MATRIX33 = Diagram_config(0).M90_yobi37
+        Disp_DiagramSplit(strRetPath)
+    End Sub
+
+    Private Sub Cmb_MATRIX33_MouseClick(sender As Object, e As MouseEventArgs) Handles Cmb_MATRIX33.MouseClick
+        FLoad_Cmb_MATRIX33 = "Off"
+    End Sub
+
+    ''' <summary>透過率を選んだら（利用者の操作のときだけ）図面を描き直す</summary>
+    Private Sub Cmb_MATRIX33_SelectedIndexChanged(sender As Object, e As EventArgs) Handles Cmb_MATRIX33.SelectedIndexChanged
+        If FLoad_Cmb_MATRIX33 <> "Off" Then Exit Sub
+        FLoad_Cmb_MATRIX33 = "On"
+        R_MATRIX33 = Cmb_MATRIX33.Text
+        Disp_DiagramSplit(strRetPath)
+    End Sub
+
+    ''' <summary>図面の色のメニュー（設定マスタ登録は今の色・透過率を図面設定に保存する）</summary>
+    Private Sub ContextMenuStrip2_ItemClicked(sender As Object, e As ToolStripItemClickedEventArgs) Handles ContextMenuStrip2.ItemClicked
+        Select Case e.ClickedItem.Text
+            Case "図面色設定" : Pf_Color_Click(sender, e)
+            Case "透過率設定" : Pf_MatrixOnly_Click(sender, e)
+            Case "設定を戻す" : Pf_SetBack_Click(sender, e)
+            Case "設定マスタ登録" : Floor_SaveMatrix(R_MATRIX00, R_MATRIX11, R_MATRIX22, R_MATRIX33)
+        End Select
+    End Sub
+
+    ''' <summary>部署移動のメニュー：この画面は部署を動かさないので、元に戻すは描き直すだけ</summary>
+    Private Sub ContextMenuStrip1_ItemClicked(sender As Object, e As ToolStripItemClickedEventArgs) Handles ContextMenuStrip1.ItemClicked
+        If e.ClickedItem.Text = "移動を元に戻す" Then Depart_Square() : Disp_DiagramIcon()
+    End Sub
+
+    ''' <summary>アイコンのメニュー：詳細入力（ContextMenuStrip3.Tag のアイコン）</summary>
+    Private Sub ContextMenuStrip3_ItemClicked(sender As Object, e As ToolStripItemClickedEventArgs) Handles ContextMenuStrip3.ItemClicked
+        If e.ClickedItem.Text <> "詳細入力" OrElse IsInputWaiting("", True) Then Exit Sub
+        cDetailInput?.Close()
+        cDetailInput = New DetailInput With {.TargetDevice = GetTargetSplitData(0, ContextMenuStrip3.Tag.ToString)}
+        cDetailInput.Show()
+    End Sub
+
+    ''' <summary>表示イメージ出力：見えている範囲と図面全体をJPEGに保存する</summary>
+    Private Sub ContextMenuStrip4_ItemClicked(sender As Object, e As ToolStripItemClickedEventArgs) Handles ContextMenuStrip4.ItemClicked
+        If e.ClickedItem.Text <> "表示イメージ出力" Then Exit Sub
+        SaveFloorImage(Panel_Base2, FloorImageName(R_RidgeCode, R_SplitName, "Client"), False)
+        SaveFloorImage(PictureBox_Split, FloorImageName(R_RidgeCode, R_SplitName, "Map"), True)
+    End Sub
+
+    ''' <summary>コメントのメニュー：変更は入力欄を開き、削除は選んでいる欄を消す（DevArrangeFloorCircle と同じ）</summary>
+    Private Sub ContextMenuStrip5_ItemClicked(sender As Object, e As ToolStripItemClickedEventArgs) Handles ContextMenuStrip5.ItemClicked
+        If PlotRemarksInfo.IconIndex = -1 Then Exit Sub
+        Select Case e.ClickedItem.Text
+            Case "アイコンコメント変更"
+                Dim pic As PictureBox = PictureBox_DevArrange(PlotRemarksInfo.IconIndex)
+                TextBox1.Text = Remarks_CrLfRemove(RemarksInfo(PlotRemarksInfo.IconIndex).LblRemarks.Text)
+                Input_Remarks("Remarks", Panel_Base2.Top + PictureBox_Split.Top + pic.Top, Panel_Base2.Left + PictureBox_Split.Left + pic.Right + 2, 50, 400)
+                Label_Remarks_Clear(PlotRemarksInfo.IconIndex)
+            Case "アイコンコメント削除"
+                Use_Remarks(PlotRemarksInfo.Yobi0)
+                Update_Remarks(PlotRemarksInfo.ArrangeCode, "yobi0", Set_Remarks("", "", ""))
+                Label_Remarks_Clear(PlotRemarksInfo.IconIndex)
+        End Select
+    End Sub
+
+    Private Sub Label_GenData_MouseDown(sender As Object, e As MouseEventArgs) Handles Label_GenData.MouseDown
+        Lbl_GenDataNewSize = New Size(e.X, e.Y)
+    End Sub
+
+    Private Sub Label_GenData_MouseMove(sender As Object, e As MouseEventArgs) Handles Label_GenData.MouseMove
+        If e.Button = MouseButtons.Left Then Label_GenData.Location = PointToClient(Cursor.Position) - Lbl_GenDataNewSize
+    End Sub
+
+    ''' <summary>一覧の行のラベルを離した所のアイコンに置く</summary>
+    Private Sub Label_GenData_MouseUp(sender As Object, e As MouseEventArgs) Handles Label_GenData.MouseUp
+        If e.Button = MouseButtons.Left Then Label_GenData_To_Device()
+        Label_GenData_Hide()
     End Sub
 
 End Class

@@ -98,7 +98,7 @@ Partial Public Class DevArrangeFloorPreview
     End Select
 
   End Sub
-  Private Sub ContextMenuStrip5_ItemClicked(sender As Object, e As ToolStripItemClickedEventArgs)
+  Private Sub ContextMenuStrip5_ItemClicked(sender As Object, e As ToolStripItemClickedEventArgs) Handles ContextMenuStrip5.ItemClicked
 
     Dim wTitle = e.ClickedItem.Text
     Select Case wTitle

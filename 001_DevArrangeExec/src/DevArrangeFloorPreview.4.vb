@@ -206,7 +206,7 @@ Partial Public Class DevArrangeFloorPreview
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     ''' <remarks></remarks>
-    Private Sub Pf_RemarksSearch_Click(sender As Object, e As EventArgs)
+    Private Sub Pf_RemarksSearch_Click(sender As Object, e As EventArgs) Handles Pf_RemarksSearch.Click
         'コメント検索ビューを表示
         '編集モード時（縮尺率　R_splitRatio = 1）のみ実行
         If R_SplitRatio <> 1 Then

@@ -149,7 +149,7 @@ Partial Public Class DevArrangeFloorPreview
 #Region "Icon選択時表示"
 
     'label_DevCode'選択index更新
-    Private Sub Cmb_DevCode_SelectedIndexChanged(sender As Object, e As EventArgs)
+    Private Sub Cmb_DevCode_SelectedIndexChanged(sender As Object, e As EventArgs) Handles Cmb_DevCode.SelectedIndexChanged
 
         '用紙読み込み中は選択変更処理をスルーさせる
         If FLoad_sw <> "On" Then

@@ -255,7 +255,7 @@ Partial Public Class DevArrangeFloorPreview
         End Select
     End Sub
 
-    Private Sub ShapeMenu_ItemClicked(sender As Object, e As ToolStripItemClickedEventArgs)
+    Private Sub ShapeMenu_ItemClicked(sender As Object, e As ToolStripItemClickedEventArgs) Handles ShapeMenu.ItemClicked
         Select Case e.ClickedItem.Text
             Case "サイズ変更中止"
                 ShapeHandle_Init("Clear", -1)
@@ -379,7 +379,7 @@ Partial Public Class DevArrangeFloorPreview
         End Select
     End Sub
 
-    Private Sub ShapeHandleL_MouseDown(sender As Object, e As MouseEventArgs)
+    Private Sub ShapeHandleL_MouseDown(sender As Object, e As MouseEventArgs) Handles ShapeHandleL.MouseDown
         With e
             Select Case .Button
                 Case MouseButtons.Left
@@ -389,7 +389,7 @@ Partial Public Class DevArrangeFloorPreview
             End Select
         End With
     End Sub
-    Private Sub ShapeHandleL_MouseMove(sender As Object, e As MouseEventArgs)
+    Private Sub ShapeHandleL_MouseMove(sender As Object, e As MouseEventArgs) Handles ShapeHandleL.MouseMove
         With e
             Select Case .Button
                 Case MouseButtons.Left
@@ -452,7 +452,7 @@ Partial Public Class DevArrangeFloorPreview
         End With
     End Sub
 
-    Private Sub ShapeHandleL_MouseUp(sender As Object, e As MouseEventArgs)
+    Private Sub ShapeHandleL_MouseUp(sender As Object, e As MouseEventArgs) Handles ShapeHandleL.MouseUp, ShapeHandleR.MouseUp
         With e
             Select Case .Button
                 Case MouseButtons.Left
@@ -491,7 +491,7 @@ Partial Public Class DevArrangeFloorPreview
 
     End Sub
 
-    Private Sub ShapeHandleR_MouseDown(sender As Object, e As MouseEventArgs)
+    Private Sub ShapeHandleR_MouseDown(sender As Object, e As MouseEventArgs) Handles ShapeHandleR.MouseDown
         With e
             Select Case .Button
                 Case MouseButtons.Left

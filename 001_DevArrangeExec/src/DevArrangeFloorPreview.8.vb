@@ -379,6 +379,110 @@ Partial Public Class DevArrangeFloorPreview
         End With
     End Sub
 
+    ''' <summary>図面を左ドラッグで動かす</summary>
+    Private Sub PictureBox_Split_MouseDown(sender As Object, e As MouseEventArgs) Handles PictureBox_Split.MouseDown
+        If e.Button = MouseButtons.Left Then bDrag = True : ptDragStart = e.Location
+    End Sub
+
+    Private Sub PictureBox_Split_MouseMove(sender As Object, e As MouseEventArgs) Handles PictureBox_Split.MouseMove
+        If bDrag AndAlso e.Button = MouseButtons.Left Then PictureBox_Split.Location += New Size(e.X - ptDragStart.X, e.Y - ptDragStart.Y)
+    End Sub
+
+    Private Sub PictureBox_Split_MouseUp(sender As Object, e As MouseEventArgs) Handles PictureBox_Split.MouseUp
+        bDrag = False
+    End Sub
+
+    ''' <summary>右クリック：表示イメージ出力のメニュー（Shift を押しながらは部署移動、Ctrl を押しながらは図面の色のメニュー）</summary>
+    Private Sub PictureBox_Split_MouseClick(sender As Object, e As MouseEventArgs) Handles PictureBox_Split.MouseClick
+        If e.Button = MouseButtons.Right Then Call If(Control.ModifierKeys = Keys.Shift, ContextMenuStrip1, If(Control.ModifierKeys = Keys.Control, ContextMenuStrip2, ContextMenuStrip4)).Show(Cursor.Position)
+    End Sub
+
+    ''' <summary>部署囲い非表示：部署名と囲いを隠す。外すと描き直す</summary>
+    Private Sub Check_Depart_CheckedChanged(sender As Object, e As EventArgs) Handles Check_Depart.CheckedChanged
+        If FLoad_sw = "On" Then Exit Sub
+        If Not Check_Depart.Checked Then Depart_Square() : Exit Sub
+        For Each c As Control In Label_Depart.Cast(Of Control).Concat(PicBox_DepartSquare)
+            c.Visible = False
+        Next
+    End Sub
+
+    ''' <summary>選んだファイルに図面全体をJPEGで保存する</summary>
+    Private Sub SaveFileDialog1_FileOk(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles SaveFileDialog1.FileOk
+        SaveFloorImage(PictureBox_Split, SaveFileDialog1.FileName, False)
+    End Sub
+
+    ''' <summary>図面色設定：選んだ色で図面を描き直す</summary>
+    Private Sub Pf_Color_Click(sender As Object, e As EventArgs) Handles Pf_Color.Click
+        Dim w() As String = Floor_ColorMatrix()
+        If w Is Nothing Then Exit Sub
+        R_MATRIX00 = w(0) : R_MATRIX11 = w(1) : R_MATRIX22 = w(2)
+        Disp_DiagramSplit(strRetPath)
+    End Sub
+
+    ''' <summary>透過率設定：透過率の一覧を開く（選ぶと描き直す）</summary>
+    Private Sub Pf_MatrixOnly_Click(sender As Object, e As EventArgs) Handles Pf_MatrixOnly.Click
+        Cmb_MATRIX33.DroppedDown = True
+        FLoad_Cmb_MATRIX33 = "Off"
+    End Sub
+
+    ''' <summary>設定を戻す：図面設定の色・透過率で描き直す</summary>
+    Private Sub Pf_SetBack_Click(sender As Object, e As EventArgs) Handles Pf_SetBack.Click
+        R_MATRIX00 = Diagram_config(0).M90_yobi34 : R_MATRIX11 = Diagram_config(0).M90_yobi35
+        R_MATRIX22 = Diagram_config(0).M90_yobi36 : R_MATRIX33 = Diagram_config(0).M90_yobi37
+        Disp_DiagramSplit(strRetPath)
+    End Sub
+
+    Private Sub Cmb_MATRIX33_MouseClick(sender As Object, e As MouseEventArgs) Handles Cmb_MATRIX33.MouseClick
+        FLoad_Cmb_MATRIX33 = "Off"
+    End Sub
+
+    ''' <summary>透過率を選んだら（利用者の操作のときだけ）図面を描き直す</summary>
+    Private Sub Cmb_MATRIX33_SelectedIndexChanged(sender As Object, e As EventArgs) Handles Cmb_MATRIX33.SelectedIndexChanged
+        If FLoad_Cmb_MATRIX33 <> "Off" Then Exit Sub
+        FLoad_Cmb_MATRIX33 = "On"
+        R_MATRIX33 = Cmb_MATRIX33.Text
+        Disp_DiagramSplit(strRetPath)
+    End Sub
+
+    ''' <summary>図面の色のメニュー（設定マスタ登録は今の色・透過率を図面設定に保存する）</summary>
+    Private Sub ContextMenuStrip2_ItemClicked(sender As Object, e As ToolStripItemClickedEventArgs) Handles ContextMenuStrip2.ItemClicked
+        Select Case e.ClickedItem.Text
+            Case "図面色設定" : Pf_Color_Click(sender, e)
+            Case "透過率設定" : Pf_MatrixOnly_Click(sender, e)
+            Case "設定を戻す" : Pf_SetBack_Click(sender, e)
+            Case "設定マスタ登録" : Floor_SaveMatrix(R_MATRIX00, R_MATRIX11, R_MATRIX22, R_MATRIX33)
+        End Select
+    End Sub
+
+    ''' <summary>フロア：フロア図面の選択（DiagramDialogPreview）を開く</summary>
+    Private Sub Pf_Floor_Click(sender As Object, e As EventArgs) Handles Pf_Floor.Click
+        Open_Form(cDiagramDialogPreview, Function() New DiagramDialogPreview(""))
+    End Sub
+
+    ''' <summary>ダブルクリックで図面を左上に戻す</summary>
+    Private Sub Panel_Base2_MouseDoubleClick(sender As Object, e As MouseEventArgs) Handles Panel_Base2.MouseDoubleClick
+        PictureBox_Split.Location = Point.Empty
+    End Sub
+
+    ''' <summary>コメント入力：Enter で選んでいる欄に保存（空なら消す。新しい欄はアイコンの右下に置く）、Esc でやめる</summary>
+    Private Sub TextBox1_KeyDown(sender As Object, e As KeyEventArgs) Handles TextBox1.KeyDown
+        If e.KeyCode <> Keys.Enter AndAlso e.KeyCode <> Keys.Escape Then Exit Sub
+        If e.KeyCode = Keys.Enter AndAlso Remarks_Room_Flg = "Remarks" AndAlso PlotRemarksInfo.IconIndex <> -1 AndAlso R_RemarksPos > 0 Then
+            Use_Remarks(PlotRemarksInfo.Yobi0)
+            Dim pic As PictureBox = PictureBox_DevArrange(PlotRemarksInfo.IconIndex)
+            Update_Remarks(PlotRemarksInfo.ArrangeCode, "yobi0", If(Floor_RemarksText(TextBox1).Trim = "", Set_Remarks("", "", ""),
+                           Set_Remarks(PlotRemarksInfo.IconTop + pic.Height * 2, PlotRemarksInfo.IconLeft + pic.Width * 2, TextBox1.Text, If(R_RemarksName(R_RemarksPos - 1) = "", "", "Upd"))))
+        End If
+        TextBox1.Hide()
+        Disp_Remarks()
+    End Sub
+
+    ''' <summary>定型文の変更：Enter で名称マスタに保存して一覧を出し直す、Esc でやめる</summary>
+    Private Sub TextBox5_KeyDown(sender As Object, e As KeyEventArgs) Handles TextBox5.KeyDown
+        If e.KeyCode = Keys.Enter Then Update_Name(GetTargetSplitData(2, TextBox5.Tag.ToString), "namename", Floor_RemarksText(TextBox5))
+        If e.KeyCode = Keys.Enter OrElse e.KeyCode = Keys.Escape Then TextBox5.Top = -100 : Select_LabelSearchRemarks(Cmb_RemarksDisp.SelectedIndex)
+    End Sub
+
     ''' <summary>付箋の残りの部分（DevArrangeFloorCircle と同じ）</summary>
     Partial Private Structure RemarksInfoType
         Dim Status As Integer
