@@ -325,6 +325,9 @@ Partial Public Class DevArrangeFloorPlot
     Private Sub Cmb_DeviceChange_SelectedIndexChanged(sender As Object, e As EventArgs) Handles Cmb_DeviceChange.SelectedIndexChanged
         If FLoad_sw = "On" OrElse IsInputWaiting("", True) Then Exit Sub
         R_DeviceChange = Mid(Cmb_DeviceChange.Text, 7, 1)
+        For i As Integer = 0 To Icon_Count
+            PictureBox_DevArrange(i).Hide()
+        Next
         Disp_DiagramIcon("Off")
         Cmb_RemarksDisp_SelectedIndexChanged(sender, e)
     End Sub

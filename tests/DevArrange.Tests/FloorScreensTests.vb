@@ -8,7 +8,7 @@ Imports DevClassLib
 ''' </summary>
 Public Class FloorScreensTests
 
-    Private Shared Function Setup() As String
+    Friend Shared Function Setup() As String
         DataAccessTests.FreshDb()
         Dim cnn As ADODB.Connection = Nothing
         Dim db As New ClassDB
@@ -31,11 +31,11 @@ Public Class FloorScreensTests
     End Function
 
     ' メニューの項目を選んだとき（ItemClicked）と同じ
-    Private Shared Sub ItemClick(menu As ToolStrip, item As ToolStripItem)
+    Friend Shared Sub ItemClick(menu As ToolStrip, item As ToolStripItem)
         GetType(ToolStrip).GetMethod("OnItemClicked", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(menu, {New ToolStripItemClickedEventArgs(item)})
     End Sub
 
-    Private Shared Function Icons(floor As Control) As PictureBox()
+    Friend Shared Function Icons(floor As Control) As PictureBox()
         Return floor.Controls.OfType(Of PictureBox).Where(Function(p) p.Tag IsNot Nothing AndAlso p.Tag.ToString.StartsWith("A000000")).ToArray
     End Function
 

@@ -1,0 +1,71 @@
+Imports System.Drawing
+Imports System.Reflection
+Imports DevArrangeExec
+Imports DevClassLib
+
+''' <summary>
+''' フロア図面（丸・情報設定・Preview）の画面の仕事：コメント、部署囲い、アイコン切替、図面の移動、
+''' 色・透過率、一覧の行のプロット、定型文、図面の選択と出力。データは FloorScreensTests.Setup のもの。
+''' </summary>
+Public Class FloorJobsTests
+
+    Private Shared Function Sql(wSql As String) As String
+        Dim cnn As ADODB.Connection = Nothing
+        Dim db As New ClassDB
+        db.DB_Connect(cnn, "", "")
+        Dim rs As ADODB.Recordset = cnn.Execute(wSql)
+        Dim w As String = If(wSql.StartsWith("SELECT") AndAlso Not rs.EOF, CStr(rs.Fields(0).Value), "")
+        db.DB_Disconnect(cnn)
+        Return w
+    End Function
+
+    ' コントロールのイベントを起こす（OnMouseDown, OnKeyDown など）
+    Private Shared Sub Raise(c As Object, wMethod As String, args As EventArgs)
+        c.GetType().GetMethod(wMethod, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {args})
+    End Sub
+
+    Private Shared Sub Choose(menu As ContextMenuStrip, text As String)
+        FloorScreensTests.ItemClick(menu, menu.Items.Cast(Of ToolStripItem).First(Function(i) i.Text = text))
+    End Sub
+
+    Private Shared Function Remark(floor As PictureBox, text As String) As Label
+        Return floor.Controls.OfType(Of Label).SingleOrDefault(Function(l) l.Name.StartsWith("Label_Remarks") AndAlso l.Text = text AndAlso l.Visible)
+    End Function
+
+    <Fact>
+    Public Sub Circle_ShowsAndEditsComments_HidesDepartmentFrames_SwitchesIconLayout_AndPansTheFloor()
+        FloorScreensTests.Setup()
+        Sql("UPDATE M01_DevArrange SET yobi0 = '300|250|古い|||||||||' WHERE ArrangeCode = 'A0000002'")
+        Using New DialogCloser(DialogResult.OK)
+            Dim c As New DevArrangeFloorCircle("A0000002", "1", "", "", "")
+            c.Show()
+            ' コメントの札を右クリック → 変更 → 入力して Enter で保存
+            Raise(Remark(c.PictureBox_Split, "古い"), "OnMouseDown", New MouseEventArgs(MouseButtons.Right, 1, 0, 0, 0))
+            Choose(c.ContextMenuStrip5, "アイコンコメント変更")
+            Assert.Equal("古い", c.TextBox1.Text)
+            c.TextBox1.Text = "新しい"
+            Raise(c.TextBox1, "OnKeyDown", New KeyEventArgs(Keys.Enter))
+            Assert.StartsWith("300|250|新しい|", Sql("SELECT yobi0 FROM M01_DevArrange WHERE ArrangeCode = 'A0000002'"))
+            Assert.NotNull(Remark(c.PictureBox_Split, "新しい"))
+            c.Cmb_RemarksDisp.SelectedIndex = 2
+            Assert.Null(Remark(c.PictureBox_Split, "新しい"))
+            ' 部署囲い非表示
+            Dim depart As Func(Of Label) = Function() c.PictureBox_Split.Controls.OfType(Of Label).FirstOrDefault(Function(l) l.Text.Contains("総務課") AndAlso l.Visible)
+            c.Check_Depart.Checked = True
+            Assert.Null(depart())
+            c.Check_Depart.Checked = False
+            Assert.NotNull(depart())
+            ' アイコン切替2 には端末が無い
+            c.Cmb_DeviceChange.SelectedIndex = 1
+            Assert.Empty(FloorScreensTests.Icons(c.PictureBox_Split).Where(Function(p) p.Visible))
+            ' 左ドラッグで図面が動く
+            Dim at As Point = c.PictureBox_Split.Location
+            Raise(c.PictureBox_Split, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 10, 10, 0))
+            Raise(c.PictureBox_Split, "OnMouseMove", New MouseEventArgs(MouseButtons.Left, 0, 30, 40, 0))
+            Raise(c.PictureBox_Split, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 30, 40, 0))
+            Assert.Equal(at + New Size(20, 30), c.PictureBox_Split.Location)
+            c.Pf_Close.PerformClick()
+        End Using
+    End Sub
+
+End Class
