@@ -102,6 +102,7 @@ Module FloorProc
 
     ''' <summary>コントロールの見えている姿をJPEGに保存する</summary>
     Public Function SaveFloorImage(ByVal target As Control, ByVal fileName As String, ByVal msgFlg As Boolean) As Boolean
+        fileName = fileName.Replace("\"c, IO.Path.DirectorySeparatorChar)
         Try
             IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(IO.Path.GetFullPath(fileName)))
             Using bmp As New Bitmap(target.Width, target.Height)

@@ -68,4 +68,36 @@ Public Class FloorJobsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub Plot_DropsAListRowOnAnIcon_SavesItWithThePlaceName_AndExportsTheView()
+        Dim jpg As String = FloorScreensTests.Setup()
+        Using closer As New DialogCloser(DialogResult.Yes)
+            cDevArrangeFloorPlot = New DevArrangeFloorPlot("", "", jpg, "")
+            Dim p As DevArrangeFloorPlot = cDevArrangeFloorPlot
+            p.Show()
+            p.pf_search.PerformClick()
+            ' 一覧の1行目（AS1）を押し、出たラベルを A0000002 のアイコンの上で離す
+            Dim grid As DataGridView = cDevArrangeAllListPlot.MeisaiGridView
+            Raise(grid, "OnCellMouseDown", New DataGridViewCellMouseEventArgs(0, 0, 1, 1, New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0)))
+            Assert.True(p.Label_GenData.Visible)
+            Dim icon As PictureBox = FloorScreensTests.Icons(p.PictureBox_Split).Single(Function(i) i.Tag.ToString.StartsWith("A0000002"))
+            p.Label_GenData.Location = p.Panel_Base2.Location + p.PictureBox_Split.Location + icon.Location + New Size(2, 2)
+            Raise(p.Label_GenData, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+            Assert.True(p.CmbLocation.Enabled)
+            p.CmbLocation.Text = "3F東"
+            Raise(p.CmbLocation, "OnKeyDown", New KeyEventArgs(Keys.Enter))
+            Assert.Equal("AS1|3F東", Sql("SELECT assetno || '|' || yobi9 FROM M01_DevArrange WHERE ArrangeCode = 'A0000002'"))
+            Assert.Equal(Color.LightGray, grid.Rows(0).DefaultCellStyle.BackColor)
+            ' 右クリックのメニュー：表示イメージ出力は見えている範囲と図面全体を画像出力先に保存する
+            Dim dir As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", "JpegOut")
+            Dim before As Integer = If(Directory.Exists(dir), Directory.GetFiles(dir).Length, 0)
+            Raise(p.PictureBox_Split, "OnMouseClick", New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0))
+            Assert.True(p.ContextMenuStrip4.Visible)
+            Choose(p.ContextMenuStrip4, "表示イメージ出力")
+            Assert.Equal(before + 2, Directory.GetFiles(dir).Length)
+            cDevArrangeAllListPlot.Close()
+            p.Pf_Close.PerformClick()
+        End Using
+    End Sub
+
 End Class
