@@ -100,4 +100,53 @@ Public Class FloorJobsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub Preview_PastesAndEditsTemplateComments_SetsColourAndTransparency_AndOpensTheFloorList()
+        Dim jpg As String = FloorScreensTests.Setup()
+        Sql("INSERT INTO M09_Name (namedivision, namecode, linkdivision1, namename) VALUES ('K04', '01', '1', '定型文A')")
+        Using closer As New DialogCloser(DialogResult.OK)
+            ' 色の設定では赤の色見本を選んで OK
+            closer.Before = Sub(f)
+                                If Not TypeOf f Is DevArrangeExec.ColorDialog Then Return
+                                Dim all As Func(Of Control, IEnumerable(Of Control)) = Nothing
+                                all = Function(c) c.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(all(x)))
+                                Raise(all(f).OfType(Of ColorChip).First(Function(c) c.Text = "Red" AndAlso c.Parent.Name = "flpColorCollection1"), "OnClick", EventArgs.Empty)
+                                Raise(CType(f, DevArrangeExec.ColorDialog).Pf_OK, "OnClick", EventArgs.Empty)
+                            End Sub
+            Dim v As New DevArrangeFloorPreview("", "", jpg, "")
+            v.Show()
+            ' コメント検索：定型文を右クリックで直して Enter、左ドラッグで A0000001 のアイコンに置いて Enter
+            v.Pf_RemarksSearch.PerformClick()
+            Dim tpl As Label = v.Controls.OfType(Of Label).Single(Function(l) l.Name.StartsWith("Label_SearchRemarks") AndAlso l.Visible)
+            Raise(tpl, "OnMouseDown", New MouseEventArgs(MouseButtons.Right, 1, 0, 0, 0))
+            v.TextBox5.Text = "定型文B"
+            Raise(v.TextBox5, "OnKeyDown", New KeyEventArgs(Keys.Enter))
+            Assert.Equal("定型文B", Sql("SELECT namename FROM M09_Name WHERE namedivision = 'K04' AND namecode = '01'"))
+            Assert.Equal("定型文B", tpl.Text)
+            Raise(tpl, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+            Dim icon As PictureBox = FloorScreensTests.Icons(v.PictureBox_Split).Single(Function(i) i.Tag.ToString.StartsWith("A0000001"))
+            tpl.Location = v.Panel_Base2.Location + v.PictureBox_Split.Location + icon.Location + New Size(2, 2)
+            Raise(tpl, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+            Assert.Equal("定型文B", v.TextBox1.Text)
+            Raise(v.TextBox1, "OnKeyDown", New KeyEventArgs(Keys.Enter))
+            Assert.Equal("定型文B", Sql("SELECT yobi0 FROM M01_DevArrange WHERE ArrangeCode = 'A0000001'").Split("|"c)(2))
+            Assert.NotNull(Remark(v.PictureBox_Split, "定型文B"))
+            ' Ctrl＋右クリックで図面の色のメニュー：色（選んだ色の係数）、透過率、戻す、設定マスタ登録
+            Raise(v.PictureBox_Split, "OnMouseClick", New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0))
+            Choose(v.ContextMenuStrip2, "図面色設定")
+            Assert.Equal({"1.0", "0.0"}, {v.Cmb_MATRIX00.Text, v.Cmb_MATRIX11.Text})
+            Choose(v.ContextMenuStrip2, "設定を戻す")
+            Assert.Equal("1.0", v.Cmb_MATRIX11.Text)
+            Choose(v.ContextMenuStrip2, "透過率設定")
+            v.Cmb_MATRIX33.SelectedIndex = 5
+            Choose(v.ContextMenuStrip2, "設定マスタ登録")
+            Assert.Equal("0.5", Sql("SELECT yobi37 FROM M90_Config WHERE configname = 'Diagram'"))
+            ' フロア：フロア図面の選択を開く（ボタンは設計で隠れている）
+            Raise(v.Pf_Floor, "OnClick", EventArgs.Empty)
+            Assert.True(cDiagramDialogPreview.Visible)
+            cDiagramDialogPreview.Pf_Close.PerformClick()
+            v.Pf_Close.PerformClick()
+        End Using
+    End Sub
+
 End Class
