@@ -149,4 +149,24 @@ Public Class FloorJobsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub DiagramDialog_FromTheMenu_ListsTheFloors_OpensOne_AndOffersToSaveTheTickedOnes()
+        FloorScreensTests.Setup()
+        Using closer As New DialogCloser(DialogResult.None)
+            ' 確認は OK、保存のダイアログはやめる
+            closer.Before = Sub(f) f.DialogResult = If(closer.Texts.Last.Contains("を出力します"), DialogResult.OK, DialogResult.Cancel)
+            cMenu.Show()
+            cMenu.Pf_DiagramDialogPreview.PerformClick()
+            Dim floor As Label = cDiagramDialogPreview.flpDialogList.Controls.Cast(Of Control).SelectMany(Function(p) p.Controls.OfType(Of Label)).Single(Function(l) l.Text.Contains("floor"))
+            Raise(floor, "OnDoubleClick", New MouseEventArgs(MouseButtons.Left, 2, 0, 0, 0))
+            Assert.Equal(2, FloorScreensTests.Icons(cDevArrangeFloorPreview.PictureBox_Split).Length)
+            cDevArrangeFloorPreview.Pf_Close.PerformClick()
+            floor.Parent.Controls.OfType(Of CheckBox).Single.Checked = True
+            cDiagramDialogPreview.Pf_JpegOutput.PerformClick()
+            Assert.Equal({"floor.jpgを出力します。", "PNG,TIF,JPEGファイルの保存"}, closer.Texts)
+            cDiagramDialogPreview.Pf_Close.PerformClick()
+            cMenu.Hide()
+        End Using
+    End Sub
+
 End Class
