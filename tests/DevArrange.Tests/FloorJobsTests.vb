@@ -169,4 +169,62 @@ Public Class FloorJobsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub CommentInput_BlocksALayoutChange_EscKeepsTheComment_CutsLongText_AndEmptyTextClearsTheSlot()
+        FloorScreensTests.Setup()
+        Sql("UPDATE M01_DevArrange SET yobi0 = '300|250|古い|||||||||' WHERE ArrangeCode = 'A0000002'")
+        Using closer As New DialogCloser(DialogResult.OK)
+            Dim c As New DevArrangeFloorCircle("A0000002", "1", "", "", "")
+            c.Show()
+            Dim label As Label = c.PictureBox_Split.Controls.OfType(Of Label).Single(Function(l) l.Name = "Label_Remarks" & c.GetIconIndex("A0000002"))
+            Dim edit = Sub(text As String, key As Keys)
+                           Raise(label, "OnMouseDown", New MouseEventArgs(MouseButtons.Right, 1, 0, 0, 0))
+                           Choose(c.ContextMenuStrip5, "アイコンコメント変更")
+                           c.TextBox1.Text = text
+                           Raise(c.TextBox1, "OnKeyDown", New KeyEventArgs(key))
+                       End Sub
+            Dim slot As Func(Of String) = Function() Sql("SELECT yobi0 FROM M01_DevArrange WHERE ArrangeCode = 'A0000002'").Split("|"c)(2)
+            ' 入力中はアイコン切替を受け付けない
+            Raise(label, "OnMouseDown", New MouseEventArgs(MouseButtons.Right, 1, 0, 0, 0))
+            Choose(c.ContextMenuStrip5, "アイコンコメント変更")
+            c.Cmb_DeviceChange.SelectedIndex = 1
+            Assert.Contains("コメントの入力中です。入力を終了してください。", closer.Texts)
+            Assert.Equal(2, FloorScreensTests.Icons(c.PictureBox_Split).Count(Function(p) p.Visible))
+            Raise(c.TextBox1, "OnKeyDown", New KeyEventArgs(Keys.Escape))
+            Assert.False(c.TextBox1.Visible)
+            edit("捨てる", Keys.Escape)
+            Assert.Equal("古い", slot())
+            ' 上限（1行の文字数×行数）を超えると知らせて切り詰める
+            Dim limit As Integer = Val(Diagram_config(0).M90_yobi11) * Val(Diagram_config(0).M90_yobi12)
+            edit(New String("長"c, limit + 3), Keys.Enter)
+            Assert.Contains(closer.Texts, Function(m) m.Contains("'" & limit & "'を超えました"))
+            Assert.Equal(New String("長"c, limit), slot())
+            edit("", Keys.Enter)
+            Assert.Equal("", slot())
+            Assert.False(label.Visible)
+            c.Pf_Close.PerformClick()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Transparency_ChangesOnlyByTheUser_AndAClosedColourDialogChangesNothing()
+        Dim jpg As String = FloorScreensTests.Setup()
+        Using New DialogCloser(DialogResult.Cancel)
+            Dim p As New DevArrangeFloorPlot("", "", jpg, "")
+            p.Show()
+            Dim saved As Func(Of String) = Function()
+                                               Choose(p.ContextMenuStrip2, "設定マスタ登録")
+                                               Return Sql("SELECT yobi36 || '|' || yobi37 FROM M90_Config WHERE configname = 'Diagram'")
+                                           End Function
+            Dim shipped As String = Sql("SELECT yobi36 || '|' || yobi37 FROM M90_Config WHERE configname = 'Diagram'")
+            p.Cmb_MATRIX33.SelectedIndex = 3
+            Choose(p.ContextMenuStrip2, "図面色設定")
+            Assert.Equal(shipped, saved())
+            Raise(p.Cmb_MATRIX33, "OnMouseClick", New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+            p.Cmb_MATRIX33.SelectedIndex = 4
+            Assert.Equal(shipped.Split("|"c)(0) & "|0.4", saved())
+            p.Pf_Close.PerformClick()
+        End Using
+    End Sub
+
 End Class
