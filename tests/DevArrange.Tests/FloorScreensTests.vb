@@ -35,7 +35,7 @@ Public Class FloorScreensTests
         GetType(ToolStrip).GetMethod("OnItemClicked", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(menu, {New ToolStripItemClickedEventArgs(item)})
     End Sub
 
-    Private Shared Function Icons(floor As Control) As PictureBox()
+    Friend Shared Function Icons(floor As Control) As PictureBox()
         Return floor.Controls.OfType(Of PictureBox).Where(Function(p) p.Tag IsNot Nothing AndAlso p.Tag.ToString.StartsWith("A000000")).ToArray
     End Function
 
