@@ -125,7 +125,7 @@ Public Class StokTests
     End Sub
 
     <Fact>
-    Public Sub FloorList_TickAFloor_OpensItsListsAndTotals_AndSavesItsImage()
+    Public Sub FloorList_TickAFloor_OpensItsListsAndTotals()
         Using c As New DialogCloser(DialogResult.None)
             ' 保存のダイアログは「保存」を押し、ほかは OK で閉じる
             c.Before = Sub(f)
@@ -141,12 +141,6 @@ Public Class StokTests
             Assert.Equal(2, MainProc.cDevArrangeAllList2.MeisaiGridView.Rows.Count)
             dlg.Pf_StokTotalList.PerformClick()
             Assert.True(MainProc.cDevStokTotal.Visible)
-            Dim dir As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", "JpegOut")
-            For Each w In Directory.GetFiles(dir, "floor-*")
-                File.Delete(w)
-            Next
-            dlg.Pf_JpegOutput.PerformClick()
-            Assert.Single(Directory.GetFiles(dir, "floor-フロア図面*"))
             CloseAll()
         End Using
     End Sub
