@@ -50,16 +50,20 @@ Public Class MaintenanceTests
         wCtrl.GetType().GetMethod(wMethod, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {wArgs.GetType()}, Nothing).Invoke(wCtrl, {wArgs})
     End Sub
 
-    ' セルに入力して行を離れる（Mono の DataGridView は行を移っても RowValidating を起こさないので、離れるときと同じく起こす）
+    ' セルに入力して行を離れる（Mono の DataGridView は編集しても行を変更済みにせず、行を離れても RowValidating を起こさないので、.NET と同じく印を付けて起こす）
     Private Shared Sub EditCell(wGrid As DataGridView, wCol As Integer, wRow As Integer, wText As String, wNextRow As Integer)
         wGrid.CurrentCell = wGrid(wCol, wRow)
-        wGrid.CurrentCell.Value = wText
-        wGrid.NotifyCurrentCellDirty(True)
+        wGrid.BeginEdit(True)
+        wGrid.EditingControl.Text = wText
+        wGrid.EndEdit()
+        Dim wDirty = GetType(DataGridView).GetField("isCurrentCellDirty", BindingFlags.NonPublic Or BindingFlags.Instance)
+        wDirty.SetValue(wGrid, True)
         Raise(wGrid, "OnRowValidating", New DataGridViewCellCancelEventArgs(wCol, wRow))
+        wDirty.SetValue(wGrid, False)
         wGrid.CurrentCell = wGrid(wCol, wNextRow)
     End Sub
 
-    <Fact(Skip:="Mono's DataGridView: the edited row is not dirty when RowValidating is raised; to finish")>
+    <Fact>
     Public Sub ConfigInput_SavesTheRowLeft_AndTheMaintenanceFormReloadsTheNames()
         Setup()
         Using New DialogCloser(DialogResult.OK)
@@ -103,7 +107,7 @@ Public Class MaintenanceTests
         CloseAll()
     End Sub
 
-    <Fact(Skip:="Mono's DataGridView: the edited row is not dirty when RowValidating is raised; to finish")>
+    <Fact>
     Public Sub DetailListInput_EditsClearsSortsAndPreviewsTheColumns()
         Setup()
         Exec("UPDATE M90_Config SET yobi4 = '項目名称' WHERE configname = 'DetailListInput' AND number = 2")
