@@ -227,41 +227,39 @@ Public Class MaintenanceTests
         MainProc.cDevArrange.Diagram_Dsp("0101", "総務課", "")
     End Sub
 
-    ' ダイアログが開いたら wAct で操作する（メッセージは閉じる）
-    Private Shared Sub OnDialog(wOpen As Action, wAct As Action(Of Form))
+    ' ダイアログ T が開いたら wAct で操作し、メッセージには OK で答える（Mono のタイマーは Tick の中で再び起きないので、操作は Tick を抜けてから行う）
+    Private Shared Sub OnDialog(Of T As Form)(wOpen As Action, wAct As Action(Of T))
         Using closer As New DialogCloser(DialogResult.None)
             closer.Before = Sub(f)
-                                Using New DialogCloser(DialogResult.OK)
-                                    wAct(f)
-                                End Using
+                                If TypeOf f Is T Then f.BeginInvoke(wAct, f) Else f.DialogResult = DialogResult.OK
                             End Sub
             wOpen()
         End Using
     End Sub
 
-    <Fact(Skip:="hangs under Mono (nested modal dialogs); to finish")>
+    <Fact>
     Public Sub RoomDialog_RenamesTheRoom_RenamesAndDeletesTheDepartment()
         Setup()
         ShowDepartment()
         Dim wDev As DevArrangeExec.DevArrange = MainProc.cDevArrange
         Dim wRoom As Control = wDev.Controls.Find("Label_Room1", True)(0)
         Raise(wRoom, "OnMouseDown", New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0))
-        OnDialog(Sub() Raise(wDev.ContextMenuStrip2, "OnItemClicked", New ToolStripItemClickedEventArgs(wDev.ルーム保守ToolStripMenuItem)),
+        OnDialog(Of RoomDialog)(Sub() Raise(wDev.ContextMenuStrip2, "OnItemClicked", New ToolStripItemClickedEventArgs(wDev.ルーム保守ToolStripMenuItem)),
                  Sub(f)
-                     Dim wGrid As DataGridView = CType(f, RoomDialog).DataGridView1
-                     wGrid(1, 1).Value = "応接室"
-                     CType(f, RoomDialog).BtnOK.PerformClick()
+                     f.DataGridView1(1, 1).Value = "応接室"
+                     f.BtnOK.PerformClick()
                  End Sub)
         Assert.Equal("R01応接室", wRoom.Text)
         Assert.Equal("応接室", Value("SELECT RoomName FROM M02_Room WHERE RoomCode = 'R01'"))
-        Dim wDepart = Sub(wAct As Action(Of RoomDialog)) OnDialog(Sub() Raise(wDev.ContextMenuStrip3, "OnItemClicked", New ToolStripItemClickedEventArgs(wDev.部署保守)), Sub(f) wAct(CType(f, RoomDialog)))
+        Dim wDepart = Sub(wAct As Action(Of RoomDialog)) OnDialog(Of RoomDialog)(Sub() Raise(wDev.ContextMenuStrip3, "OnItemClicked", New ToolStripItemClickedEventArgs(wDev.部署保守)), wAct)
         wDepart(Sub(f)
                     f.DataGridView1(1, 1).Value = "総務部"
                     f.BtnOK.PerformClick()
                 End Sub)
         Assert.Equal("総務部", Value("SELECT DepartName FROM M10_Depart WHERE DepartCode = '0101'"))
-        ' 部署を削除すると、そのルームと端末も消える
-        wDepart(Sub(f) f.BtnDelete.PerformClick())
+        ' 部署を削除すると、そのルームと端末も消える（部署メニューのあと表示はタブの部署 0100 に戻るので開き直す。削除ボタンはデザイナーで隠されているので Click を起こす）
+        wDev.Diagram_Dsp("0101", "総務部", "")
+        wDepart(Sub(f) Raise(f.BtnDelete, "OnClick", EventArgs.Empty))
         Assert.Equal({"0", "0", "0"}, {"M10_Depart", "M02_Room", "M01_DevArrange"}.Select(Function(t) Value("SELECT COUNT(*) FROM " & t & " WHERE DepartCode = '0101' AND delflg = '0'")))
         CloseAll()
     End Sub
@@ -284,9 +282,9 @@ Public Class MaintenanceTests
             wEmpty.Close()
         End Using
         Dim wDev As DevArrangeExec.DevArrange = MainProc.cDevArrange
-        OnDialog(Sub() wDev.Pf_DiagramSplit.PerformClick(),
+        OnDialog(Of FrmImgDialog)(Sub() wDev.Pf_DiagramSplit.PerformClick(),
                  Sub(f)
-                     Dim wGrid As DataGridView = CType(f, FrmImgDialog).DataGridView1
+                     Dim wGrid As DataGridView = f.DataGridView1
                      Dim wRow As Integer = wGrid.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells(0).Value) = "cut.jpg").Index
                      wGrid.CurrentCell = wGrid(0, wRow)
                      Raise(wGrid, "OnCellDoubleClick", New DataGridViewCellEventArgs(0, wRow))
