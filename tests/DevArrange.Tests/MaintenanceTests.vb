@@ -264,7 +264,7 @@ Public Class MaintenanceTests
         CloseAll()
     End Sub
 
-    <Fact(Skip:="ObjectDisposedException in DevArrange.Pf_DiagramSplit_Click after the dialog closes under Mono; to finish")>
+    <Fact(Skip:="Mono: the dialog names a file by what follows the last '\' of its Windows path (here ""Jpeg/cut.jpg""), so the chosen path misses the file; to finish")>
     Public Sub FrmImgDialog_ReturnsTheChosenImage_ToThePlanCutOut()
         Setup()
         ShowDepartment()
