@@ -387,7 +387,7 @@ Public Class FrmImgDialog
         Const 探し As String = "\"
         Dim Count As Integer
         For Count = Len(strアドレス) To 0 Step -1
-            If Mid(strアドレス, Count, 1) = 探し Then
+            If Mid(strアドレス, Count, 1) = 探し OrElse Mid(strアドレス, Count, 1) = "/" Then
                 返り値 = Mid(strアドレス, Count + 1)
                 strアドレス = Mid(strアドレス, 1, Count - 1)
                 Exit For

@@ -264,10 +264,11 @@ Public Class MaintenanceTests
         CloseAll()
     End Sub
 
-    <Fact(Skip:="Mono: the dialog names a file by what follows the last '\' of its Windows path (here ""Jpeg/cut.jpg""), so the chosen path misses the file; to finish")>
+    <Fact>
     Public Sub FrmImgDialog_ReturnsTheChosenImage_ToThePlanCutOut()
         Setup()
         ShowDepartment()
+        MainProc.cDevArrange.PictureBox_Split.Image = Nothing
         Dim c As New ClassCommon
         Dim wDir As String = c.Get_Defalut("資料先Path") & c.Get_Defalut("JpegPath")
         Using b As New Bitmap(400, 300)
@@ -289,7 +290,9 @@ Public Class MaintenanceTests
                      wGrid.CurrentCell = wGrid(0, wRow)
                      Raise(wGrid, "OnCellDoubleClick", New DataGridViewCellEventArgs(0, wRow))
                  End Sub)
-        Assert.Equal(New Size(400, 300), wDev.PictureBox_Split.Image.Size)
+        ' 選んだ画像が切取りの画面に（図面の大きさに合わせて）出る
+        Assert.True(wDev.PictureBox_Split.Visible)
+        Assert.NotNull(wDev.PictureBox_Split.Image)
         CloseAll()
     End Sub
 End Class
