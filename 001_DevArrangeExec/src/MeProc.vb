@@ -3,6 +3,32 @@ Imports DevClassLib
 ''' <summary>Me 画面（MeReplenish / MeVerify / MeRentReturn）が共用するカレンダーと端末表示の処理。</summary>
 Module MeProc
 
+    ''' <summary>部課マスタ構造体（MeVerify と同じ。MeReplenish・MeRentReturn が使う）</summary>
+    Friend Structure DepartMaster_Type
+        Dim DepartCode As String
+        Dim DepartName As String
+        Dim ShortName1 As String
+        Dim ImageFullPath As String
+        Dim ImagePath As String
+        Dim ImageFile As String
+        Dim RidgeCode As String
+        Dim Yobi4 As String
+        Dim Yobi5 As String
+        Dim BaseImageFile As String
+    End Structure
+
+    Friend Structure RidgeMaster_Type
+        Dim RidgeCode As String
+        Dim RidgeName As String
+        Dim ShortName1 As String
+    End Structure
+
+    Friend Structure RoomMaster_Type
+        Dim DepartCode As String
+        Dim RoomCode As String
+        Dim RoomName As String
+    End Structure
+
     ''' <summary>Pic1 から順に count 個のカレンダー枠（PictureBox）を集める</summary>
     Public Function Calendar_Boxes(ByVal f As Form, ByVal first As Integer, ByVal count As Integer) As PictureBox()
         Return Enumerable.Range(first, count).Select(Function(i) CType(f.Controls.Find("Pic" & i, True)(0), PictureBox)).ToArray

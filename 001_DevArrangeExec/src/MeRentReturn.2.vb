@@ -5,32 +5,6 @@ Partial Public Class MeRentReturn
 
     Private R_ArrangeCode As String
 
-    ''' <summary>部課マスタ構造体（MeVerify と同じ）</summary>
-    Private Structure DepartMaster_Type
-        Dim DepartCode As String
-        Dim DepartName As String
-        Dim ShortName1 As String
-        Dim ImageFullPath As String
-        Dim ImagePath As String
-        Dim ImageFile As String
-        Dim RidgeCode As String
-        Dim Yobi4 As String
-        Dim Yobi5 As String
-        Dim BaseImageFile As String
-    End Structure
-
-    Private Structure RidgeMaster_Type
-        Dim RidgeCode As String
-        Dim RidgeName As String
-        Dim ShortName1 As String
-    End Structure
-
-    Private Structure RoomMaster_Type
-        Dim DepartCode As String
-        Dim RoomCode As String
-        Dim RoomName As String
-    End Structure
-
     ''' <summary>貸出・返却登録を開く（MeReplenish と同じ引数）</summary>
     Public Sub New(Optional ByVal procName As String = "MeRentReturn", Optional ByVal arrangeCode As String = "", Optional ByVal optMode As String = "", Optional ByVal optData As String = "")
         InitializeComponent()

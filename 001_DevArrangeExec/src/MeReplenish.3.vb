@@ -19,32 +19,6 @@ Partial Public Class MeReplenish
         Dim ReplenishPrice As Long
     End Structure
 
-    ''' <summary>部課マスタ構造体（MeVerify と同じ）</summary>
-    Private Structure DepartMaster_Type
-        Dim DepartCode As String
-        Dim DepartName As String
-        Dim ShortName1 As String
-        Dim ImageFullPath As String
-        Dim ImagePath As String
-        Dim ImageFile As String
-        Dim RidgeCode As String
-        Dim Yobi4 As String
-        Dim Yobi5 As String
-        Dim BaseImageFile As String
-    End Structure
-
-    Private Structure RidgeMaster_Type
-        Dim RidgeCode As String
-        Dim RidgeName As String
-        Dim ShortName1 As String
-    End Structure
-
-    Private Structure RoomMaster_Type
-        Dim DepartCode As String
-        Dim RoomCode As String
-        Dim RoomName As String
-    End Structure
-
     ''' <summary>資産名称マスタ（FacilityAssets と同じ）</summary>
     Private Structure AssetName_Type
         Dim AssetNameCode As String
