@@ -77,6 +77,7 @@ Public Class ConfigInput
         Set_Name = ParaName
     End Sub
     Private Sub Me_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        MonoGrid.Join(MeisaiGridView)
         Dim cClsCom As New DevClassLib.ClassCommon
         Dim cClsDev As New DevClassLib.ClassDepart
         '

@@ -68,6 +68,7 @@ Public Class DetailListInput
     ''' The form stays hidden until the grid is built.
     ''' </summary>
     Private Sub Me_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        MonoGrid.Join(MeisaiGridView)
         Cursor.Current = Cursors.WaitCursor                                         ' 砂時計（処理中）
 
         Me.Visible = False

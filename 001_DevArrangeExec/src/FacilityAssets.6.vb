@@ -14,6 +14,8 @@ Partial Public Class FacilityAssets
     ''' 端末種別ごとのタブに端末の一覧（明細、列は設定 FacilityAssetsName）を、下に種別ごとの台数（集計、設定 FacilityAssetsTotal）を出す
     ''' </summary>
     Private Sub Me_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        MonoGrid.Join(MeisaiGridView)
+        MonoGrid.Join(TotalGridView)
         Cursor.Current = Cursors.WaitCursor
         FLoad_sw = "On"
         PLoad_sw = "Off"

@@ -49,6 +49,7 @@ Public Class RoomDialog
 
     End Sub
     Private Sub RoomDialog_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        MonoGrid.Join(DataGridView1)
         Dim cCom As New DevClassLib.ClassCommon
         '-----Ｆｒｍ初期処理
 

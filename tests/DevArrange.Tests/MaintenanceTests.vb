@@ -50,17 +50,13 @@ Public Class MaintenanceTests
         wCtrl.GetType().GetMethod(wMethod, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {wArgs.GetType()}, Nothing).Invoke(wCtrl, {wArgs})
     End Sub
 
-    ' セルに入力して行を離れる（Mono の DataGridView は編集しても行を変更済みにせず、行を離れても RowValidating を起こさないので、.NET と同じく印を付けて起こす）
+    ' セルに入力して別の行へ移る（行の検証は移り終えてから起きる）
     Private Shared Sub EditCell(wGrid As DataGridView, wCol As Integer, wRow As Integer, wText As String, wNextRow As Integer)
         wGrid.CurrentCell = wGrid(wCol, wRow)
         wGrid.BeginEdit(True)
         wGrid.EditingControl.Text = wText
-        wGrid.EndEdit()
-        Dim wDirty = GetType(DataGridView).GetField("isCurrentCellDirty", BindingFlags.NonPublic Or BindingFlags.Instance)
-        wDirty.SetValue(wGrid, True)
-        Raise(wGrid, "OnRowValidating", New DataGridViewCellCancelEventArgs(wCol, wRow))
-        wDirty.SetValue(wGrid, False)
         wGrid.CurrentCell = wGrid(wCol, wNextRow)
+        Application.DoEvents()
     End Sub
 
     <Fact>
@@ -119,6 +115,14 @@ Public Class MaintenanceTests
             ' 名称を変えて行を離れると保存
             EditCell(wGrid, 1, 0, "端末コード", 1)
             Assert.Equal("端末コード", wYobi("yobi1", 1))
+            ' 名称を空にして行を離れると、保存せずに元の行へ戻る
+            Dim wName2 As String = wYobi("yobi1", 2)
+            EditCell(wGrid, 1, 1, "", 2)
+            Assert.Equal({"名称を入力してください。"}, closer.Texts)
+            Assert.Equal(1, wGrid.CurrentCell.RowIndex)
+            Assert.Equal(wName2, wYobi("yobi1", 2))
+            EditCell(wGrid, 1, 1, wName2, 2)
+            closer.Texts.Clear()
             ' Delete：幅は既定の 100 に戻り、名称は空にできない
             wGrid.ClearSelection()
             wGrid(2, 1).Selected = True

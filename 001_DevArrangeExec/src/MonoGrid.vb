@@ -1,0 +1,86 @@
+Imports System.ComponentModel
+Imports System.Reflection
+
+''' <summary>
+''' Mono 6.8 の DataGridView は、セルを編集しても行を変更済み（IsCurrentCellDirty / IsCurrentRowDirty）にせず、
+''' 行を離れても、グリッドからフォーカスが離れても RowValidating を起こさない。
+''' .NET と同じく、入力で変更済みの印を付け、その行を離れた時に RowValidating を起こす
+''' （Cancel なら元の行へ戻す）。また Mono は行の InheritedRowStyle にグリッドのフォントと文字色を継がず、
+''' 行番号を描く RowPostPaint が Nothing のフォントで例外になりプログラムが終わるので、行を描く間だけ補う。
+''' .NET ではグリッド自身がするので何もしない。
+''' </summary>
+Friend Class MonoGrid
+
+    Private Shared ReadOnly DirtyField As FieldInfo = GetType(DataGridView).GetField("isCurrentCellDirty", BindingFlags.NonPublic Or BindingFlags.Instance)
+    Private Shared ReadOnly RowValidatingMethod As MethodInfo = GetType(DataGridView).GetMethod("OnRowValidating", BindingFlags.NonPublic Or BindingFlags.Instance)
+
+    Private WithEvents Grid As DataGridView
+    Private LeftCell As Point                   '最後に離れたセル（列, 行）
+    Private FilledStyle As DataGridViewCellStyle '描く間だけフォントと文字色を補った行のスタイル
+
+    ''' <summary>Mono で動いている時だけ、グリッドに行の検証をつなぐ</summary>
+    Friend Shared Sub Join(ByVal dgv As DataGridView)
+        If Type.GetType("Mono.Runtime") IsNot Nothing AndAlso DirtyField IsNot Nothing Then
+            Dim wJoin As New MonoGrid
+            wJoin.Grid = dgv
+        End If
+    End Sub
+
+    Private Sub Grid_EditingControlShowing(sender As Object, e As DataGridViewEditingControlShowingEventArgs) Handles Grid.EditingControlShowing
+        RemoveHandler e.Control.TextChanged, AddressOf Edit_TextChanged
+        AddHandler e.Control.TextChanged, AddressOf Edit_TextChanged
+    End Sub
+
+    '入力された時に変更済みにする
+    Private Sub Edit_TextChanged(sender As Object, e As EventArgs)
+        If Grid.EditingControl Is sender Then DirtyField.SetValue(Grid, True)
+    End Sub
+
+    Private Sub Grid_RowLeave(sender As Object, e As DataGridViewCellEventArgs) Handles Grid.RowLeave
+        LeftCell = New Point(e.ColumnIndex, e.RowIndex)
+    End Sub
+
+    '変更済みの行から別の行へ移った時、移り終えてから離れた行を検証する
+    Private Sub Grid_RowEnter(sender As Object, e As DataGridViewCellEventArgs) Handles Grid.RowEnter
+        If e.RowIndex <> LeftCell.Y AndAlso Grid.IsCurrentRowDirty Then
+            Dim wLeft As Point = LeftCell
+            Grid.BeginInvoke(New Action(Sub() RowValidate(wLeft, True)))
+        End If
+    End Sub
+
+    'フォーカスがグリッドから離れる時は、今の行を検証する
+    Private Sub Grid_Validating(sender As Object, e As CancelEventArgs) Handles Grid.Validating
+        If Grid.IsCurrentCellInEditMode Then Grid.EndEdit()
+        If Grid.IsCurrentRowDirty AndAlso Grid.CurrentCell IsNot Nothing Then
+            e.Cancel = Not RowValidate(New Point(Grid.CurrentCell.ColumnIndex, Grid.CurrentCell.RowIndex), False)
+        End If
+    End Sub
+
+    Private Sub Grid_RowPrePaint(sender As Object, e As DataGridViewRowPrePaintEventArgs) Handles Grid.RowPrePaint
+        If e.InheritedRowStyle.Font Is Nothing Then
+            e.InheritedRowStyle.Font = Grid.Font
+            e.InheritedRowStyle.ForeColor = Grid.DefaultCellStyle.ForeColor
+            FilledStyle = e.InheritedRowStyle
+        End If
+    End Sub
+
+    '画面の RowPostPaint の後で、補ったフォントと文字色を外す
+    Private Sub Grid_RowPostPaint(sender As Object, e As DataGridViewRowPostPaintEventArgs) Handles Grid.RowPostPaint
+        If e.InheritedRowStyle Is FilledStyle Then
+            FilledStyle.Font = Nothing
+            FilledStyle.ForeColor = Color.Empty
+            FilledStyle = Nothing
+        End If
+    End Sub
+
+    Private Function RowValidate(ByVal wCell As Point, ByVal wMoveBack As Boolean) As Boolean
+        If wCell.Y < 0 OrElse wCell.Y >= Grid.RowCount Then Return True
+        Dim e As New DataGridViewCellCancelEventArgs(wCell.X, wCell.Y)
+        RowValidatingMethod.Invoke(Grid, New Object() {e})
+        DirtyField.SetValue(Grid, False)
+        If e.Cancel AndAlso wMoveBack Then Grid.CurrentCell = Grid(wCell.X, wCell.Y)
+        DirtyField.SetValue(Grid, e.Cancel)
+        Return Not e.Cancel
+    End Function
+
+End Class
