@@ -141,6 +141,13 @@ Public Class StokTests
             Assert.Equal(2, MainProc.cDevArrangeAllList2.MeisaiGridView.Rows.Count)
             dlg.Pf_StokTotalList.PerformClick()
             Assert.True(MainProc.cDevStokTotal.Visible)
+            ' 画像出力：Mono の保存ダイアログは画像のあるフォルダで縮小画像を作る間に「保存」を押すと止まるので、出力先を空にしておく
+            Dim dir As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", "JpegOut")
+            For Each w In Directory.GetFiles(dir)
+                File.Delete(w)
+            Next
+            dlg.Pf_JpegOutput.PerformClick()
+            Assert.Single(Directory.GetFiles(dir, "floor-フロア図面*"))
             CloseAll()
         End Using
     End Sub
