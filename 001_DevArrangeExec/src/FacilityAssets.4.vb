@@ -97,7 +97,7 @@ Partial Public Class FacilityAssets
 
         End If
         ' The row count is trimmed to the filled rows at the end.
-        PrintGridView.RowCount = UBound(DeviceIcon(R_Devicechange).MainDeviceIcon)
+        PrintGridView.RowCount = UBound(DeviceIcon(R_Devicechange).MainDeviceIcon) + 1
 
         Dim cnt As Integer
         cnt = 0

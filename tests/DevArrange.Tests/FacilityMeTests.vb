@@ -60,6 +60,10 @@ Public Class FacilityMeTests
             cMenu.Pf_FacilityAssets.PerformClick()
             Dim fa As FacilityAssets = cFacilityAsset
             Assert.Equal({"部署", "AS2"}, {fa.MeisaiGridView.Columns(0).HeaderText, fa.MeisaiGridView(3, 1).Value.ToString})
+            ' 印刷：選べる端末種別の一覧（種別がすべて埋まっていても全部出る）
+            fa.Pf_Meisai.PerformClick()
+            Assert.Equal({"パソコン"}, fa.PrintGridView.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells(1).Value.ToString).ToArray)
+            fa.Pf_PanelClose.PerformClick()
             fa.Check_Syukei.Checked = True
             Assert.False(fa.Panel_Meisai.Visible)
             Assert.True(fa.Panel_Total.Visible)
