@@ -72,6 +72,13 @@ Public Class MaintenanceTests
             Assert.Equal("部署コード", Value("SELECT yobi1 FROM M90_Config WHERE configname = 'DevStokTotal' AND number = 1"))
             Assert.Equal("U01", Value("SELECT updateid FROM M90_Config WHERE configname = 'DevStokTotal' AND number = 1"))
             Assert.Equal("On", wMnt.Update_sw)
+            ' 入力したままボタンへ移っても、その行を保存する
+            wGrid.CurrentCell = wGrid(4, 2)
+            wGrid.BeginEdit(True)
+            wGrid.EditingControl.Text = "端末コード"
+            MainProc.cConfigInput.Pf_ReDisp.Focus()
+            Application.DoEvents()
+            Assert.Equal("端末コード", Value("SELECT yobi1 FROM M90_Config WHERE configname = 'DevStokTotal' AND number = 2"))
             ' 設定名を変えると、保守画面に戻ったとき設定名の一覧を読み直す
             EditCell(wGrid, 0, 3, "DevStokTotal2", 1)
             Raise(wMnt, "OnActivated", EventArgs.Empty)
