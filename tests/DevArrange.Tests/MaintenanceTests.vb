@@ -254,12 +254,22 @@ Public Class MaintenanceTests
         ShowDepartment()
         Dim wDev As DevArrangeExec.DevArrange = MainProc.cDevArrange
         Dim wRoom As Control = wDev.Controls.Find("Label_Room1", True)(0)
+        Dim wStayed As Integer = -1
         Raise(wRoom, "OnMouseDown", New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0))
         OnDialog(Of RoomDialog)(Sub() Raise(wDev.ContextMenuStrip2, "OnItemClicked", New ToolStripItemClickedEventArgs(wDev.ルーム保守ToolStripMenuItem)),
                  Sub(f)
-                     f.DataGridView1(1, 1).Value = "応接室"
+                     ' 50 文字を超える名前を入れたセルは離れられない。直した名前は OK へ移るときに確定する
+                     Dim wGrid As DataGridView = f.DataGridView1
+                     wGrid.CurrentCell = wGrid(1, 1)
+                     wGrid.BeginEdit(True)
+                     wGrid.EditingControl.Text = New String("あ"c, 51)
+                     wGrid.CurrentCell = wGrid(1, 0)
+                     wStayed = wGrid.CurrentCell.RowIndex
+                     wGrid.EditingControl.Text = "応接室"
+                     f.BtnOK.Focus()
                      f.BtnOK.PerformClick()
                  End Sub)
+        Assert.Equal(1, wStayed)
         Assert.Equal("R01応接室", wRoom.Text)
         Assert.Equal("応接室", Value("SELECT RoomName FROM M02_Room WHERE RoomCode = 'R01'"))
         Dim wDepart = Sub(wAct As Action(Of RoomDialog)) OnDialog(Of RoomDialog)(Sub() Raise(wDev.ContextMenuStrip3, "OnItemClicked", New ToolStripItemClickedEventArgs(wDev.部署保守)), wAct)
