@@ -92,10 +92,10 @@ Partial Public Class DevStokFloorPreview
 
             Dim sb As StringBuilder = New System.Text.StringBuilder
             Call sb.Append(s_File)
-            ' The name pattern is <s_File>\■<R_RidgeCode>_<first "."-field of
+            ' The name pattern is <s_File><separator>■<R_RidgeCode>_<first "."-field of
             ' R_SplitName>_<yyyyMMddHHmmss>Map.jpg. The timestamp is to the second, so two saves
             ' in the same second give the same name.
-            Call sb.Append("\■" + Me.R_RidgeCode + "_")
+            Call sb.Append(System.IO.Path.DirectorySeparatorChar & "■" + Me.R_RidgeCode + "_")
             Call sb.Append(GetTargetSplitData(0, R_SplitName, ".") + "_")
             Call sb.Append(Now.ToString("yyyyMMddHHmmss"))
             Call sb.Append("Map.jpg")

@@ -233,6 +233,22 @@ Public Class StokTests
     End Sub
 
     <Fact>
+    Public Sub ImageOutput_TheRightClickMenuSavesTheVisiblePartAndTheWholeFloor()
+        Using New DialogCloser(DialogResult.OK)
+            Dim stok As DevStokFloorPreview = OpenFloor()
+            Dim dir As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", "JpegOut")
+            For Each w In Directory.GetFiles(dir)
+                File.Delete(w)
+            Next
+            Raise(stok.PictureBox_Split, "OnMouseClick", Mouse(MouseButtons.Right))
+            Assert.True(stok.ContextMenuStrip4.Visible)
+            Raise(stok.ContextMenuStrip4, "OnItemClicked", New ToolStripItemClickedEventArgs(stok.ContextMenuStrip4.Items(0)))
+            Assert.Equal(2, Directory.GetFiles(dir).Length)
+            CloseAll()
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Comments_TheCategoryButtonsPickTheComment_AndMinusClosesThePanel()
         Using New DialogCloser(DialogResult.OK)
             Dim stok As DevStokFloorPreview = OpenFloor()
