@@ -77,9 +77,9 @@ Friend Class MonoGrid
         If wCell.Y < 0 OrElse wCell.Y >= Grid.RowCount Then Return True
         Dim e As New DataGridViewCellCancelEventArgs(wCell.X, wCell.Y)
         RowValidatingMethod.Invoke(Grid, New Object() {e})
-        DirtyField.SetValue(Grid, False)
+        DirtyField.SetValue(Grid, False)                'いったん外す（元の行へ戻る時の RowEnter で検証し直さない）
         If e.Cancel AndAlso wMoveBack Then Grid.CurrentCell = Grid(wCell.X, wCell.Y)
-        DirtyField.SetValue(Grid, e.Cancel)
+        DirtyField.SetValue(Grid, e.Cancel)             '取り消された行は変更済みのまま
         Return Not e.Cancel
     End Function
 
