@@ -175,7 +175,7 @@ Partial Public Class DevStokFloorPreview
         End If
         If ix > Icon_Count Then Icon_Count = ix
         Dim pic As PictureBox = PictureBox_DevArrange(ix)
-        Floor_IconPicture(pic, iconTag, GetPicImage(GetTargetSplitData(18, iconTag).Trim))
+        Icon_Picture(pic, iconTag)
         pic.Location = New Point(CInt((iconLeft - leftAdj) * R_SplitRatio), CInt((iconTop - topAdj) * R_SplitRatio))
         pic.IsAccessible = True
         PictureBox_Split.Controls.Add(pic)
@@ -185,6 +185,28 @@ Partial Public Class DevStokFloorPreview
         Disp_Label_DevCode(ix, departCode, pic.Top, pic.Left, deviceCode, GetTargetSplitData(0, iconInfo).Trim, 0, "SelectOff")
         ' 棚卸済み（yobi5）のアイコンは強調
         If GetTargetSplitData(5, iconInfo).Trim <> "" Then Icon_Highlight("Load", ix, DevArrangeFloor_config(0).M90_yobi1.Trim, Val(DevArrangeFloor_config(0).M90_yobi2))
+    End Sub
+
+    ''' <summary>
+    ''' アイコンを描き、Tag にアイコン情報を置く。種別の画像が無ければ（18番目が空か読めない）描いたアイコンを
+    ''' 一時フォルダに画像で置き、Tag の18番目をそのファイルにする（移動の後 Icon_MoveSet がそれを読み直す）
+    ''' </summary>
+    Private Sub Icon_Picture(ByVal pic As PictureBox, ByVal iconTag As String)
+        Dim wImage As Image = GetPicImage(GetTargetSplitData(18, iconTag).Trim)
+        Floor_IconPicture(pic, iconTag, wImage)
+        If wImage IsNot Nothing Then Return
+        Dim w As List(Of String) = iconTag.Split("|"c).ToList
+        Do While w.Count < 19 : w.Add("") : Loop
+        w(18) = IO.Path.Combine(IO.Path.GetTempPath(), "DevStokIcon_" & BitConverter.ToString(System.Security.Cryptography.MD5.Create().ComputeHash(
+                                System.Text.Encoding.UTF8.GetBytes(Mid(iconTag, 9)))).Replace("-", "") & ".png")
+        If Not IO.File.Exists(w(18)) Then
+            Using bmp As New Bitmap(pic.Width, pic.Height), g As Graphics = Graphics.FromImage(bmp)
+                g.Clear(pic.BackColor)
+                g.DrawImage(pic.Image, 0, 0)
+                bmp.Save(w(18), Imaging.ImageFormat.Png)
+            End Using
+        End If
+        pic.Tag = String.Join("|", w)
     End Sub
 
     ''' <summary>アイコン情報（M01 other）を R_～ に分解する</summary>
@@ -211,7 +233,7 @@ Partial Public Class DevStokFloorPreview
         Try
             If iconTag <> "" Then
                 Dim wLoc As Point = pic.Location
-                Floor_IconPicture(pic, iconTag, GetPicImage(GetTargetSplitData(18, iconTag).Trim))
+                Icon_Picture(pic, iconTag)
                 pic.Location = wLoc
             End If
             Dim wPicture As String = GetTargetSplitData(18, pic.Tag.ToString).Trim

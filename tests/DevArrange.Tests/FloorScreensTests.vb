@@ -55,9 +55,10 @@ Public Class FloorScreensTests
                 Assert.Equal(2, Icons(split).Length)
                 Assert.Contains(split.Controls.OfType(Of Label), Function(l) l.Text.Contains("総務課") AndAlso l.Visible)
             Next
-            ' 棚卸済み（yobi5）の端末だけ赤、丸は指した端末の中心
-            Assert.Equal(Color.Red, Icons(stok.PictureBox_Split).Single(Function(p) p.Tag.ToString.StartsWith("A0000001")).BackColor)
-            Assert.Equal(Color.White, Icons(stok.PictureBox_Split).Single(Function(p) p.Tag.ToString.StartsWith("A0000002")).BackColor)
+            ' 棚卸済み（yobi5）の端末だけ赤い枠（画像の無い種別も描いたアイコンの画像になる）、丸は指した端末の中心
+            Dim corner As Func(Of String, Integer) = Function(code) CType(Icons(stok.PictureBox_Split).Single(Function(p) p.Tag.ToString.StartsWith(code)).Image, Bitmap).GetPixel(0, 0).ToArgb
+            Assert.Equal(Color.Red.ToArgb, corner("A0000001"))
+            Assert.NotEqual(Color.Red.ToArgb, corner("A0000002"))
             Dim target As PictureBox = Icons(circle.PictureBox_Split).Single(Function(p) p.Tag.ToString.StartsWith("A0000002"))
             Assert.True(circle.PicCircle.Visible)
             Assert.Equal(target.Left + target.Width \ 2, circle.PicCircle.Left + circle.PicCircle.Width \ 2)
