@@ -115,6 +115,9 @@ Partial Public Class DevStokFloorPreview
         Cmb_DispScaling.Items.AddRange({"50%", "100%", "150%", "200%"})
         R_M90_yobi33 = Val(Diagram_config(0).M90_yobi33)
         R_M90_yobi42 = Val(Diagram_config(0).M90_yobi42)
+        ' アイコンコメントの文字数（DevArrange と同じく 行の文字数×行数、無ければ 50）
+        R_iconCommenMoji = Val(Diagram_config(0).M90_yobi11) * Val(Diagram_config(0).M90_yobi12)
+        If R_iconCommenMoji = 0 Then R_iconCommenMoji = 50
 
         ' 図面と連棟（連棟は図面の部署から）
         GetDepartMaster()
