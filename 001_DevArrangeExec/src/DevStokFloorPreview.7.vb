@@ -636,6 +636,10 @@ Partial Public Class DevStokFloorPreview
             MainProc.cDevStokNameTreeView.Close()
             MainProc.cDevStokNameTreeView.Dispose()
         End If
+        If MainProc.cShapeSelector IsNot Nothing Then
+            MainProc.cShapeSelector.Close()
+            MainProc.cShapeSelector.Dispose()
+        End If
 
         Me.Close()
         Me.Dispose()
