@@ -39,6 +39,9 @@ Public Class DevArrangeAllList2
             ' 設定が無いときの列：部署・端末CD・端末名称・資産番号・棚卸
             wListCols = {"DepartCode|部署", "DeviceCode|端末CD", "DeviceName|端末名称", "Assetno|資産番号", "yobi5|棚卸"}.Select(
                 Function(s) New ClassConfig.TYPE_Config With {.M90_value = Split(s, "|")(0), .M90_yobi1 = Split(s, "|")(1), .M90_yobi2 = "120"}).ToArray
+        ElseIf (R_Proc = "Stok" OrElse R_Proc = "Block") AndAlso Not wListCols.Any(Function(c) Trim(c.M90_value).ToLower = "yobi5") Then
+            ' 棚卸の一覧には設定の列に棚卸の印（yobi5）を加える
+            wListCols = wListCols.Concat({New ClassConfig.TYPE_Config With {.M90_value = "yobi5", .M90_yobi1 = "棚卸", .M90_yobi2 = "60"}}).ToArray
         End If
         For Each wCol In wListCols
             MeisaiGridView.Columns(MeisaiGridView.Columns.Add(wCol.M90_value, wCol.M90_yobi1)).Width = If(Val(wCol.M90_yobi2) > 0, CInt(Val(wCol.M90_yobi2)), 100)
