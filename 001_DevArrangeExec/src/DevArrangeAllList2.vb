@@ -2,7 +2,8 @@ Imports DevClassLib
 
 ''' <summary>
 ''' 端末一覧。ParaProc "Stok" は全フロアの棚卸詳細表、"Ridge" は連棟 ParaKey の部署の端末。
-''' 列は設定マスタ DevArrangeName（値＝項目名、yobi1＝見出し、yobi2＝幅）。
+''' 列は設定マスタ DevArrangeName（値＝項目名、yobi1＝見出し、yobi2＝幅）。棚卸の一覧（"Stok"、DevStokList）は
+''' 棚卸の印（yobi5）の列も持ち、Excel出力で棚卸詳細表を書く。
 ''' GetDevArrange_Cnt / Get_DevArrange でフィルター画面に一覧の端末を渡し、Set_DevArrange で絞った結果を表示する。
 ''' </summary>
 Public Class DevArrangeAllList2
@@ -16,6 +17,7 @@ Public Class DevArrangeAllList2
     Friend WithEvents MeisaiGridView As New DataGridView With {.Dock = DockStyle.Fill, .ReadOnly = True, .AllowUserToAddRows = False,
         .RowHeadersVisible = False, .SelectionMode = DataGridViewSelectionMode.FullRowSelect}
     Friend WithEvents Pf_Close As New Button With {.Text = "×", .Width = 40}
+    Friend WithEvents Pf_Excel As New Button With {.Text = "Excel出力", .Width = 80}
     Friend LblCount As New Label With {.AutoSize = True, .Padding = New Padding(0, 8, 0, 0)}
 
     Public Sub New(ByVal ParaDispType As Integer, ByVal ParaProc As String, ByVal ParaKey As String)
@@ -23,7 +25,8 @@ Public Class DevArrangeAllList2
         R_Proc = ParaProc
         R_Key = ParaKey
         Dim Panel_button As New FlowLayoutPanel With {.Dock = DockStyle.Top, .Height = 34}
-        Panel_button.Controls.AddRange({Pf_Close, LblCount})
+        Panel_button.Controls.AddRange({Pf_Close, Pf_Excel, LblCount})
+        Pf_Excel.Visible = (R_Proc = "Stok" OrElse R_Proc = "Block")   '棚卸の一覧（全フロア・棚卸表）だけ
         Controls.AddRange({MeisaiGridView, Panel_button})
         Text = If(R_Proc = "Stok", "棚卸詳細表（全フロア）", "端末一覧")
         Size = New Size(900, 600)
@@ -112,6 +115,12 @@ Public Class DevArrangeAllList2
             MeisaiGridView.Rows(r).Tag = i
         Next
         LblCount.Text = MeisaiGridView.Rows.Count & " 件"
+    End Sub
+
+    ''' <summary>棚卸の一覧を Excel に出す：全フロアは棚卸詳細表（全フロア）、棚卸表はそのフロアの棚卸詳細表</summary>
+    Private Sub Pf_Excel_Click(sender As Object, e As EventArgs) Handles Pf_Excel.Click
+        Call (New ClassExcel).Excel_Print(If(R_Proc = "Stok", "StokAllMeisai", "StokMeisai"), "XslPath", MeisaiGridView.Font.Name, CInt(MeisaiGridView.Font.Size),
+                                          R_Key, R_Key, MeisaiGridView, 2)
     End Sub
 
     Private Sub Pf_Close_Click(sender As Object, e As EventArgs) Handles Pf_Close.Click
