@@ -334,8 +334,8 @@ Public Class DevStokTotal
                     End If
                 Else
                     ' Each shown type k takes four columns from DepCol_Pos + 2 + k * 4: count,
-                    ' asset, stock and a narrowest-width separator. With Col 7, type 0 uses 9 to 12 and
-                    ' type 1 uses 13 to 16. CellPainting's fixed indices 5, 9 and 10 and its Mod 4
+                    ' asset, stock and a narrowest-width separator. With Col 4, type 0 uses 6 to 9 and
+                    ' type 1 uses 10 to 13. CellPainting's fixed indices 5, 9 and 10 and its Mod 4
                     ' tests assume this start.
                     For k As Integer = 0 To wDeviceType_Cnt
                         Dim p As Integer = DepCol_Pos(iCol) + 2 + k * 4
