@@ -7,6 +7,7 @@ Imports System.Reflection
 ''' .NET と同じく、入力で変更済みの印を付け、その行を離れた時に RowValidating を起こす
 ''' （Cancel なら元の行へ戻す）。また Mono は行の InheritedRowStyle にグリッドのフォントと文字色を継がず、
 ''' 行番号を描く RowPostPaint が Nothing のフォントで例外になりプログラムが終わるので、行を描く間だけ補う。
+''' セルの文字は、行の高さが日本語の行送りに足りなくても描く。
 ''' .NET ではグリッド自身がするので何もしない。
 ''' </summary>
 Friend Class MonoGrid
@@ -62,6 +63,20 @@ Friend Class MonoGrid
             e.InheritedRowStyle.ForeColor = Grid.DefaultCellStyle.ForeColor
             FilledStyle = e.InheritedRowStyle
         End If
+    End Sub
+
+    'Mono はセルの文字を TextBoxControl（LineLimit）で描き、行の高さが日本語の行送りに足りないと何も描かない。
+    '文字だけはその指定を外して描く（.NET と同じく、揃えはセルの継いだスタイルに従う）
+    Private Sub Grid_CellPainting(sender As Object, e As DataGridViewCellPaintingEventArgs) Handles Grid.CellPainting
+        If e.Handled OrElse e.RowIndex < 0 OrElse e.ColumnIndex < 0 OrElse e.FormattedValue Is Nothing Then Return
+        If Not TypeOf Grid(e.ColumnIndex, e.RowIndex) Is DataGridViewTextBoxCell OrElse Grid(e.ColumnIndex, e.RowIndex).IsInEditMode Then Return
+        e.Paint(e.ClipBounds, e.PaintParts And Not DataGridViewPaintParts.ContentForeground)
+        Dim wFlags As TextFormatFlags = TextFormatFlags.EndEllipsis Or TextFormatFlags.VerticalCenter Or TextFormatFlags.NoPrefix
+        If (e.CellStyle.Alignment And (DataGridViewContentAlignment.TopCenter Or DataGridViewContentAlignment.MiddleCenter Or DataGridViewContentAlignment.BottomCenter)) <> 0 Then wFlags = wFlags Or TextFormatFlags.HorizontalCenter
+        If (e.CellStyle.Alignment And (DataGridViewContentAlignment.TopRight Or DataGridViewContentAlignment.MiddleRight Or DataGridViewContentAlignment.BottomRight)) <> 0 Then wFlags = wFlags Or TextFormatFlags.Right
+        TextRenderer.DrawText(e.Graphics, e.FormattedValue.ToString, e.CellStyle.Font, New Rectangle(e.CellBounds.X, e.CellBounds.Y, e.CellBounds.Width - 2, e.CellBounds.Height - 2),
+                              If((e.State And DataGridViewElementStates.Selected) <> 0, e.CellStyle.SelectionForeColor, e.CellStyle.ForeColor), wFlags)
+        e.Handled = True
     End Sub
 
     '画面の RowPostPaint の後で、補ったフォントと文字色を外す
