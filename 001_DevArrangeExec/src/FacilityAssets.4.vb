@@ -168,7 +168,7 @@ Partial Public Class FacilityAssets
 
     End Sub
 
-    Private Sub PrintGridView_CellMouseClick(sender As Object, e As DataGridViewCellMouseEventArgs)
+    Private Sub PrintGridView_CellMouseClick(sender As Object, e As DataGridViewCellMouseEventArgs) Handles PrintGridView.CellMouseClick
         ' A click on any cell of a data row toggles that row's checkbox in column 0.
         If e.RowIndex >= 0 And e.ColumnIndex >= 0 Then
             If PrintGridView.CurrentRow.Cells(0).Value Then
@@ -179,7 +179,7 @@ Partial Public Class FacilityAssets
         End If
     End Sub
 
-    Private Sub PrintGridView_RowPostPaint(sender As Object, e As DataGridViewRowPostPaintEventArgs)
+    Private Sub PrintGridView_RowPostPaint(sender As Object, e As DataGridViewRowPostPaintEventArgs) Handles PrintGridView.RowPostPaint
 
 
         Dim textFormat As TextFormatFlags
@@ -197,7 +197,7 @@ Partial Public Class FacilityAssets
     ''' <summary>
     ''' Any text other than the four switch names leaves R_Devicechange empty.
     ''' </summary>
-    Private Sub Cmb_PrintDeviceChange_SelectedIndexChanged(sender As Object, e As EventArgs)
+    Private Sub Cmb_PrintDeviceChange_SelectedIndexChanged(sender As Object, e As EventArgs) Handles Cmb_PrintDeviceChange.SelectedIndexChanged
         Select Case Cmb_PrintDeviceChange.Text
             Case "ｱｲｺﾝ切替1"
                 R_Devicechange = "1"

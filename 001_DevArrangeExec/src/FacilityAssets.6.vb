@@ -16,6 +16,7 @@ Partial Public Class FacilityAssets
     Private Sub Me_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         MonoGrid.Join(MeisaiGridView)
         MonoGrid.Join(TotalGridView)
+        MonoGrid.Join(PrintGridView)
         Cursor.Current = Cursors.WaitCursor
         FLoad_sw = "On"
         PLoad_sw = "Off"
