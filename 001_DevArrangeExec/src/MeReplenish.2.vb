@@ -314,9 +314,9 @@ Partial Public Class MeReplenish
             GridMain.RowCount = MeGridData_Cnt
             For Index As Integer = 0 To MeGridData_Cnt - 1
                 With MeGridData(Index)
-                    ' The value is split on "|" into asset code, count and price. For example,
-                    ' "A01|3|500" gives code A01, count 3 and price 500. A missing or blank count
-                    ' becomes 1.
+                    ' The value is split on "|" into asset code, count, price and the date of the
+                    ' last replenishment. For example, "A01|3|500|2026/12/01" gives code A01, count 3,
+                    ' price 500 and last date 2026/12/01. A missing or blank count becomes 1.
                     w_Dev = cls.DataGridView_DataGet(.FieldName, TargetDeviceInfo).Split("|"c)
                     .AssetNameCode = w_Dev(0).Trim
                     If w_Dev.Length >= 2 AndAlso w_Dev(1).Trim <> "" Then
@@ -337,7 +337,7 @@ Partial Public Class MeReplenish
                     ' The unit price comes from the asset master, and Val turns a non-numeric
                     ' answer into 0.
                     .UnitPrice = CLng(Val(GetAssetName(.AssetNameCode, "UnitPrice"))) '資産ﾏｽﾀ
-                    .LastDate = Nothing
+                    .LastDate = If(w_Dev.Length >= 4 AndAlso IsDate(w_Dev(3)), CDate(w_Dev(3)), Nothing)
 
                     '列１に行数
                     GridMain(Col_Number, Index).Value = 1 + Index

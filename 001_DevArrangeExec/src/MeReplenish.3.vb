@@ -3,7 +3,7 @@ Imports DevClassLib
 Partial Public Class MeReplenish
     Inherits System.Windows.Forms.Form
 
-    ''' <summary>補充物品の1行（台帳項目 FieldName の値は "資産名称コード|補充数|単価"）</summary>
+    ''' <summary>補充物品の1行（台帳項目 FieldName の値は "資産名称コード|補充数|単価|補充日付|時刻|時刻|コメント"）</summary>
     Private Structure MeGridData_Type
         Dim ColNumber As Integer
         Dim Category As String
@@ -71,12 +71,12 @@ Partial Public Class MeReplenish
         Return False
     End Function
 
-    ''' <summary>補充した物品の数を端末の台帳項目（"資産名称コード|補充数|単価"）に保存する</summary>
+    ''' <summary>補充した物品の数を端末の台帳項目（"資産名称コード|補充数|単価|補充日付|時刻|時刻|コメント"）に保存する</summary>
     Private Sub Pf_Save()
         If TxtDevice.Tag Is Nothing OrElse TxtDevice.Tag.ToString = "" Then Return
         For i As Integer = 0 To MeGridData_Cnt - 1
             With MeGridData(i)
-                If .Check = 1 Then Update_Device(TxtDevice.Tag.ToString, .FieldName, .AssetNameCode & "|" & .Quantity & "|" & .ReplenishPrice)
+                If .Check = 1 Then Update_Device(TxtDevice.Tag.ToString, .FieldName, Join({.AssetNameCode, CStr(.Quantity), CStr(.ReplenishPrice), InputDate1.ToString("yyyy/MM/dd"), TxtTime1.Text.Trim, TxtTime2.Text.Trim, TxtComment.Text}, "|"))
             End With
         Next
         Call Form_Backup()
@@ -195,6 +195,7 @@ Partial Public Class MeReplenish
             .AssetNameCode = CStr(e.ClickedItem.Tag)
             .AssetName = e.ClickedItem.Text
             .UnitPrice = CLng(Val(GetAssetName(.AssetNameCode, "UnitPrice")))
+            .ReplenishPrice = .UnitPrice
             .Price = .UnitPrice * .Quantity
             GridMain(Col_Name, CInt(GridMenu.Tag)).Value = .AssetName
         End With
