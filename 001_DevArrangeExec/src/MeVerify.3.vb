@@ -16,6 +16,10 @@ Partial Public Class MeVerify
         Dim wWidth As Integer = Me.Width, wHeight As Integer = Me.Height
         Dim cCom As New ClassCommon
         cCom.All_load(Me, TextBox1)
+        If Me.Top = -1 And Me.Left = -1 Then
+            Me.Top = cMenu.Top + cMenu.Height - 40
+            Me.Left = 2
+        End If
         Me.Width = wWidth
         Me.Height = wHeight
         Me.Text = "点検登録"
