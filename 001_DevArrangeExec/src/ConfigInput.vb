@@ -227,6 +227,9 @@ Public Class ConfigInput
         '
         'データグリッドに利用者数の行追加
         MeisaiGridView.RowCount = 999
+        ' Mono makes (0,0) current when rows are added, and CellEnter starts editing it while it is
+        ' still empty; the edit is closed before the cells are filled, or it would later commit "".
+        MeisaiGridView.CurrentCell = Nothing
         MeisaiGridView.Columns(MeisaiGrid_Col).Visible = False
         MeisaiGridView.Columns(MeisaiGrid_Col).ReadOnly = True
         '
