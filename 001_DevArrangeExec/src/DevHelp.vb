@@ -267,7 +267,9 @@ Public Class DevHelp
         Dim wkcName As New DevClassLib.ClassName
 
         DataGridView1.Visible = False                       'Gridを非表示状態で初期設定
-        ' Rows are filled by index, so a category can show at most 100 entries.
+        ' Rows are filled by index, so a category can show at most 100 entries. The rows of the
+        ' category shown before are cleared first.
+        DataGridView1.Rows.Clear()
         DataGridView1.RowCount = 100                        '行数をセット
         DataGridView1.ReadOnly = True
         ' Starting at 1 means an empty result still leaves two rows, so the CurrentCell line below
