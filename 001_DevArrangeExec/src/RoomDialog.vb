@@ -259,6 +259,10 @@ Public Class RoomDialog
         ' 100 rows are created first, so every configured Row_Pos must be between 1 and 100. The
         ' grid is trimmed to the used rows further down.
         DataGridView1.RowCount = 100
+        ' Mono makes (0,0) current when the rows are added, and CellEnter starts editing it while
+        ' it is still empty and not yet read-only; the edit is closed before the cells are filled,
+        ' or its empty editor covers the first title.
+        DataGridView1.CurrentCell = Nothing
 
         '---行編集、全クリア
         For j = 0 To DataGridView1.RowCount - 1 Step 1

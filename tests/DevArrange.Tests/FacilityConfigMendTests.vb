@@ -170,6 +170,32 @@ Public Class FacilityConfigMendTests
     End Sub
 
     <Fact>
+    Public Sub RoomDialog_ShowsItsFirstTitle_NotAnEmptyEditor()
+        Seed()
+        Dim wTitle As String = Nothing, wEditing As Boolean = True
+        StartTests.RunMain(Sub()
+                               Using New DialogCloser(DialogResult.OK)
+                                   cMenu.Pf_DevArrange.PerformClick()
+                               End Using
+                               cDevArrange.Diagram_Dsp("D001", "総務課", "")
+                               Raise(cDevArrange.Controls.Find("Label_Room1", True)(0), "OnMouseDown", New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0))
+                               Using closer As New DialogCloser(DialogResult.None)
+                                   closer.Before = Sub(f)
+                                                       If TypeOf f Is RoomDialog Then
+                                                           Dim g As DataGridView = CType(f, RoomDialog).DataGridView1
+                                                           wEditing = g(0, 0).IsInEditMode
+                                                           wTitle = CStr(g(0, 0).EditedFormattedValue)
+                                                       End If
+                                                       f.DialogResult = DialogResult.Cancel
+                                                   End Sub
+                                   Raise(cDevArrange.ContextMenuStrip2, "OnItemClicked", New ToolStripItemClickedEventArgs(cDevArrange.ルーム保守ToolStripMenuItem))
+                               End Using
+                           End Sub)
+        Assert.False(wEditing)
+        Assert.Equal("ルームコード", wTitle)
+    End Sub
+
+    <Fact>
     Public Sub DevHelp_ACategoryWithNoEntriesShowsNoneOfAnother()
         Seed()
         StartTests.RunMain(Sub()
