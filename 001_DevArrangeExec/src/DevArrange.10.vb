@@ -378,6 +378,7 @@ Partial Public Class DevArrange
                             End If
                         End With
                     Next
+                    Dev_Pos = -1 : DevCopy_Pos = -1     'アイコンはクリックされるまで選ばない
                     RDevice_Cnt = ClassDevArrange.GetDevice_Cnt
                     ' The array holds indices 0 to RDevice_Cnt inclusive, one per returned row.
                     ReDim RDevice(RDevice_Cnt)

@@ -353,6 +353,8 @@ Partial Public Class DevArrange
         Pf_Close.BringToFront()
         Pf_Close.Top = 2
         Pf_Close.Left = Me.Width - Pf_Close.Width - System.Windows.Forms.SystemInformation.HorizontalScrollBarThumbWidth - 30
+        Panel_DispScaling.Visible = True        '倍率は切出し画面で使う
+        Panel_DispScaling.BringToFront()
 
 
         Try
@@ -579,6 +581,7 @@ Partial Public Class DevArrange
         Panel_button.Visible = True
 
         Call Me_Form_scale("Undo", "")
+        Call Base_DepertSquare()
         Cmb_Dep.Text = Set_DepartName
         Label3.Visible = False
         Label4.Visible = False
@@ -683,10 +686,10 @@ Partial Public Class DevArrange
         R_MyImage = New Bitmap(Me.Width, Me.Height)
         'ImageオブジェクトのGraphicsオブジェクトを作成すよ
         Dim g As Graphics = Graphics.FromImage(R_MyImage)
-        'フォームを描画させるのよ（User32 の PrintWindow の代わりに Control.DrawToBitmap）
+        'フォームを描画させるのよ（User32 の PrintWindow の代わりに MonoCapture.DrawToBitmap）
         ' The bitmap has the form's outer size. ByRef hands the new bitmap to the caller, who must
         ' dispose it.
-        Me.DrawToBitmap(CType(R_MyImage, Bitmap), New Rectangle(0, 0, Me.Width, Me.Height))
+        MonoCapture.DrawToBitmap(Me, CType(R_MyImage, Bitmap), New Rectangle(0, 0, Me.Width, Me.Height))
         'Graphicsオブジェクトを破棄する
         g.Dispose()
 

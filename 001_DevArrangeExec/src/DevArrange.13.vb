@@ -40,6 +40,7 @@ Partial Public Class DevArrange
     Private Sub Dep_GridView_CellMouseClick(sender As Object, e As DataGridViewCellMouseEventArgs) Handles Dep_GridView.CellMouseClick
         If e.Button <> MouseButtons.Right OrElse e.RowIndex < 0 Then Exit Sub
         R_Row = e.RowIndex
+        Cmb_Dep.SelectedIndex = e.RowIndex     '一覧と Cmb_Dep は同じ順：右クリックした行の部署を開き、メニューはその部署に働く
         ContextMenuStrip3.Show(Cursor.Position)
     End Sub
 
@@ -418,8 +419,9 @@ Partial Public Class DevArrange
     End Sub
 
     ''' <summary>選んでいるアイコンの端末の貸出・返却</summary>
-    Private Sub Pf_Lending_Click(sender As Object, e As EventArgs) Handles Pf_Lending.Click
-        Dim w_Arrange As String = If(Dev_Pos >= 0 AndAlso PictureBox_DevArrange(Dev_Pos) IsNot Nothing, Mid(PictureBox_DevArrange(Dev_Pos).Tag, 1, 8).Trim, "")
+    Private Sub Pf_Lending_Click(sender As Object, e As EventArgs) Handles Pf_Lending.Click, Pf_Repayment.Click
+        ' 左クリックの MouseUp は Dev_Pos を戻すので、最後にクリックしたアイコン（DevCopy_Pos）
+        Dim w_Arrange As String = If(DevCopy_Pos >= 0 AndAlso PictureBox_DevArrange(DevCopy_Pos) IsNot Nothing, Mid(PictureBox_DevArrange(DevCopy_Pos).Tag, 1, 8).Trim, "")
         Call (New MeRentReturn("MeRentReturn", w_Arrange)).Show()
     End Sub
 #End Region

@@ -396,8 +396,7 @@ Add_Exit:
         End Select
         cDepart = New ClassDepart
         i = TabControl.SelectedIndex
-        ' The department code blinked in the combo is the selected tab's Tag plus "00".
-        Set_DepartCode = CStr(TabControl.TabPages(i).Tag & "00")     '点滅する部署コード
+        ' The department on screen (Set_DepartCode) is selected again in the reloaded combo.
         cDepart.Cmb_DepartSet(Cmb_Dep, Dep_GridView, R_DepartCode, Set_DepartCode, "")
 LabelEnd:
         cConfig = Nothing

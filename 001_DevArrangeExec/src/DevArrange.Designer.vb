@@ -132,6 +132,7 @@ Partial Class DevArrange
                                           ToolStripMenuItem24, ToolStripMenuItem21})
         NotifyIcon1.ContextMenuStrip = ContextMenuStrip7
         NotifyIcon1.Text = "端末配置"
+        NotifyIcon1.Icon = SystemIcons.Application : NotifyIcon1.Visible = True
 
         ' 上段のボタン、2段目の部署選択・表示切替
         Dim Place = Sub(c As Control, t As String, x As Integer, y As Integer, w As Integer, h As Integer)

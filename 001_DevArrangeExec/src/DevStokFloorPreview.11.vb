@@ -315,7 +315,7 @@ Partial Public Class DevStokFloorPreview
     ''' <summary>コントロールの姿を MyImage に取る（出力・印刷用）</summary>
     Public Sub SaveControlImage(ByVal c As Control)
         MyImage = New Bitmap(c.Width, c.Height)
-        c.DrawToBitmap(MyImage, New Rectangle(0, 0, c.Width, c.Height))
+        MonoCapture.DrawToBitmap(c, MyImage, New Rectangle(0, 0, c.Width, c.Height))
     End Sub
 
     ''' <summary>表示直後の処理（描画を済ませる）。出力・印刷の前に呼ばれる</summary>

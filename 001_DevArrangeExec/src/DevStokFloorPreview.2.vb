@@ -109,7 +109,7 @@ Partial Public Class DevStokFloorPreview
             Dim bmp2 As Bitmap = New Bitmap(F_Left2, F_Top2)
             ' DrawToBitmap paints the control together with its child controls, so the border
             ' strips added above and any remark label still visible here end up in the JPEG.
-            Me.PictureBox_Split.DrawToBitmap(bmp2, New Rectangle(0, 0, F_Left2, F_Top2))
+            MonoCapture.DrawToBitmap(Me.PictureBox_Split, bmp2, New Rectangle(0, 0, F_Left2, F_Top2))
             bmp2.Save(fileName, System.Drawing.Imaging.ImageFormat.Jpeg)
             bmp2.Dispose()
             For ss_Ctrl As Integer = 0 To 3

@@ -106,7 +106,7 @@ Module FloorProc
         Try
             IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(IO.Path.GetFullPath(fileName)))
             Using bmp As New Bitmap(target.Width, target.Height)
-                target.DrawToBitmap(bmp, New Rectangle(0, 0, target.Width, target.Height))
+                MonoCapture.DrawToBitmap(target, bmp, New Rectangle(0, 0, target.Width, target.Height))
                 bmp.Save(fileName, Imaging.ImageFormat.Jpeg)
             End Using
         Catch ex As Exception
