@@ -378,7 +378,6 @@ Partial Public Class DevArrange
                             End If
                         End With
                     Next
-                    Dev_Pos = -1 : DevCopy_Pos = -1     'アイコンはクリックされるまで選ばない
                     RDevice_Cnt = ClassDevArrange.GetDevice_Cnt
                     ' The array holds indices 0 to RDevice_Cnt inclusive, one per returned row.
                     ReDim RDevice(RDevice_Cnt)
@@ -387,6 +386,7 @@ Partial Public Class DevArrange
                     Next
 
                 End If
+                Dev_Pos = -1 : DevCopy_Pos = -1     'アイコンはクリックされるまで選ばない
 
                 ' The role is checked before the lock. A read-only role exits here, so the lock
                 ' settings below never run for it.
