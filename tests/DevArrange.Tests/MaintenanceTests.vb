@@ -278,7 +278,7 @@ Public Class MaintenanceTests
                     f.BtnOK.PerformClick()
                 End Sub)
         Assert.Equal("総務部", Value("SELECT DepartName FROM M10_Depart WHERE DepartCode = '0101'"))
-        ' 部署を削除すると、そのルームと端末も消える（部署メニューのあと表示はタブの部署 0100 に戻るので開き直す。削除ボタンはデザイナーで隠されているので Click を起こす）
+        ' 部署を削除すると、そのルームと端末も消える（部署を開き直し、削除ボタンはデザイナーで隠されているので Click を起こす）
         wDev.Diagram_Dsp("0101", "総務部", "")
         wDepart(Sub(f) Raise(f.BtnDelete, "OnClick", EventArgs.Empty))
         Assert.Equal({"0", "0", "0"}, {"M10_Depart", "M02_Room", "M01_DevArrange"}.Select(Function(t) Value("SELECT COUNT(*) FROM " & t & " WHERE DepartCode = '0101' AND delflg = '0'")))
