@@ -386,6 +386,7 @@ Partial Public Class DevArrange
                     Next
 
                 End If
+                Dev_Pos = -1 : DevCopy_Pos = -1     'アイコンはクリックされるまで選ばない
 
                 ' The role is checked before the lock. A read-only role exits here, so the lock
                 ' settings below never run for it.
