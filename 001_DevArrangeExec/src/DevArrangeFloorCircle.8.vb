@@ -101,6 +101,8 @@ Partial Public Class DevArrangeFloorCircle
         Panel_Base2.Visible = True
         PictureBox_Split.Location = New Point(2, 2)
         Disp_DiagramSplit(strRetPath)
+        ' 図面が無い（「図面が選択されていません。」のあと）：部署枠は描かず、画面を閉じる
+        If PictureBox_Split.Image Is Nothing Then BeginInvoke(New MethodInvoker(Sub() Pf_Close_Click(Pf_Close, EventArgs.Empty))) : Exit Sub
         Depart_Square()
         Disp_Room()
         Disp_DiagramIcon()

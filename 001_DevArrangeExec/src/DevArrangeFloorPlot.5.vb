@@ -219,11 +219,19 @@ Partial Public Class DevArrangeFloorPlot
         Floor_UseIconInfo(Me, iconInfo)
     End Sub
 
-    ''' <summary>端末が既に updateList（項目名と値の組）のとおりになっているか</summary>
+    ''' <summary>
+    ''' 端末が既に updateList（項目名と値の組）のとおりになっているか。置く前の資産番号・設置場所（yobi[DevArrangeFloor yobi3]）・
+    ''' 名称・部署を PlotInfo に取る（上書きの確認と設置場所の初期値）
+    ''' </summary>
     Private Function IsAlreadyUpdate(ByVal arrangeCode As String, ByVal updateList() As String) As Boolean
         Dim cDev As New ClassDevArrange
         cDev.KeyD_DevArrange.M01_ArrangeCode = arrangeCode
-        If updateList Is Nothing OrElse updateList.Length < 2 OrElse cDev.DeviceSelect(13, cDev.KeyD_DevArrange, "") <> "OK" Then Return False
+        If cDev.DeviceSelect(13, cDev.KeyD_DevArrange, "") <> "OK" Then Return False
+        PlotInfo.OldAssetNo = cDev.Back_DevArrange(0).M01_Assetno.Trim
+        PlotInfo.OldLocationName = cDev.DataGridView_DataGet("yobi" & DevArrangeFloor_config(0).M90_yobi3, cDev.Back_DevArrange(0)).Trim
+        PlotInfo.DeviceName = cDev.Back_DevArrange(0).M01_DeviceName.Trim
+        PlotInfo.DepartCode = cDev.Back_DevArrange(0).M01_DepartCode.Trim
+        If updateList Is Nothing OrElse updateList.Length < 2 Then Return False
         For i As Integer = 0 To updateList.Length \ 2 - 1
             If cDev.DataGridView_DataGet(updateList(i * 2), cDev.Back_DevArrange(0)).Trim <> updateList(i * 2 + 1).Trim Then Return False
         Next

@@ -330,6 +330,8 @@ Partial Public Class DevArrangeFloorPreview
     ''' <summary>MyImage を A3 横の1ページに収まる大きさ（p_Width, p_Height）にして印刷する（DevStokFloorPreview と同じ）</summary>
     Public Sub Image_PrintSize(ByVal c As Control)
         Using pd As New Printing.PrintDocument()
+            ' プリンタが無いと用紙サイズの読み出しが例外になる：端末配置の印刷と同じくメッセージを出して続ける
+            Try
             pd.DefaultPageSettings.Margins = New Printing.Margins(100, 0, 100, 0)
             pd.DefaultPageSettings.Landscape = True
             For Each pkSize As Printing.PaperSize In pd.PrinterSettings.PaperSizes
@@ -348,6 +350,9 @@ Partial Public Class DevArrangeFloorPreview
                     pd.Print()
                 End If
             End Using
+            Catch ex As Exception
+                MessageBox.Show(ex.Message, "印刷", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End Try
         End Using
     End Sub
 

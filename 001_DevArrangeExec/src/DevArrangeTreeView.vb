@@ -23,7 +23,8 @@ Public Class DevArrangeTreeView
         Controls.AddRange({DevTreeView, TxtAssetNo, New Label With {.Text = "資産番号", .Dock = DockStyle.Top}, Panel_button})
         Text = "アイコン絞込"
         StartPosition = FormStartPosition.Manual
-        Bounds = New Rectangle(ParaLeft, ParaTop, 240, ParaHeight)
+        ' 開いた画面が画面の幅いっぱいなら、その右は画面の外：画面の右端の内側に出す
+        Bounds = New Rectangle(Math.Min(ParaLeft, Screen.PrimaryScreen.WorkingArea.Right - 240), ParaTop, 240, ParaHeight)
     End Sub
 
     ''' <summary>端末種別の一覧（アイコン切替が同じもの）。最初は全部選んである</summary>

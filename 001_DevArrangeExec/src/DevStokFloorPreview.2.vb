@@ -324,6 +324,8 @@ Partial Public Class DevStokFloorPreview
     Public Sub Image_PrintSize(ByVal c As Control)
 
         Using pd = New Printing.PrintDocument()
+            ' プリンタが無いと用紙サイズの読み出しが例外になる：端末配置の印刷と同じくメッセージを出して続ける
+            Try
 
             ' 標準余白サイズの設定
             pd.DefaultPageSettings.Margins = New Printing.Margins(100, 0, 100, 0)
@@ -407,6 +409,9 @@ Partial Public Class DevStokFloorPreview
                 ' chosen in the dialog does not change the printed size.
                 pd.Print()
             End If
+            Catch ex As Exception
+                MessageBox.Show(ex.Message, "印刷", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End Try
         End Using
     End Sub
     '　PrintDocumentひとつの中にあるPrintPageイベントで印字処理するそれぞれを書く

@@ -653,10 +653,9 @@ Public Class DiagramDialogPreview
 
             DiagramEx = "NG"
             For j As Integer = 0 To jpgFilesDetail.Length - 1
-                ' The match compares whole trimmed paths. The first field of M10_DiagramAddress
-                ' must be written the same way as the paths GetFiles returns for the DiagramPath
-                ' folder.
-                If Trim(wDiagram(i)) = Trim(jpgFilesDetail(j)) Then
+                ' The match compares whole trimmed paths. The first field of M10_DiagramAddress is
+                ' stored with "\" and read with the system's separator, as GetFiles returns paths.
+                If Trim(wDiagram(i)).Replace("\"c, IO.Path.DirectorySeparatorChar) = Trim(jpgFilesDetail(j)) Then
                     DiagramEx = "OK"
                     Exit For
                 End If
