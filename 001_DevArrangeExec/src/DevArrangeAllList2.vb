@@ -17,12 +17,12 @@ Public Class DevArrangeAllList2
         .RowHeadersVisible = False, .SelectionMode = DataGridViewSelectionMode.FullRowSelect}
     Friend WithEvents Pf_Close As New Button With {.Text = "×", .Width = 40}
     Friend LblCount As New Label With {.AutoSize = True, .Padding = New Padding(0, 8, 0, 0)}
+    Protected Panel_button As New FlowLayoutPanel With {.Dock = DockStyle.Top, .Height = 34}
 
     Public Sub New(ByVal ParaDispType As Integer, ByVal ParaProc As String, ByVal ParaKey As String)
         R_DispType = ParaDispType
         R_Proc = ParaProc
         R_Key = ParaKey
-        Dim Panel_button As New FlowLayoutPanel With {.Dock = DockStyle.Top, .Height = 34}
         Panel_button.Controls.AddRange({Pf_Close, LblCount})
         Controls.AddRange({MeisaiGridView, Panel_button})
         Text = If(R_Proc = "Stok", "棚卸詳細表（全フロア）", "端末一覧")

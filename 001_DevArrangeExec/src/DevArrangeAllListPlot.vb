@@ -9,10 +9,33 @@ Public Class DevArrangeAllListPlot
     Inherits DevArrangeAllList2
 
     Protected R_PlotType As Integer = 0             'PlotInfo.AllListPlotType
+    Friend WithEvents Pf_Filter As New Button With {.Text = "フィルター", .Width = 80}
 
     Public Sub New(Optional ByVal ParaRidgeCode As String = "")
         MyBase.New(0, If(ParaRidgeCode = "", "", "Ridge"), ParaRidgeCode)
         Text = "端末一覧（情報設定）"
+        Panel_button.Controls.Add(Pf_Filter)
+    End Sub
+
+    ''' <summary>
+    ''' フィルター条件入力（DevArrangeFilter）を開く。フィルターは cDevArrangeAllList2 の端末から条件の値を作り、
+    ''' 結果を DispType 0 なら取込（cDevArrangeAllListPlot2）、ほかは一覧（cDevArrangeAllListPlot）に返す
+    ''' </summary>
+    Private Sub Pf_Filter_Click(sender As Object, e As EventArgs) Handles Pf_Filter.Click
+        ' × は隠すだけ：この一覧のものなら選んだ条件のまま出し直す
+        If cDevArrangeFilter Is Nothing OrElse cDevArrangeFilter.IsDisposed OrElse cDevArrangeAllList2 IsNot Me Then
+            If cDevArrangeFilter IsNot Nothing AndAlso Not cDevArrangeFilter.IsDisposed Then cDevArrangeFilter.Close()
+            cDevArrangeAllList2 = Me
+            cDevArrangeFilter = New DevArrangeFilter(1 - R_PlotType, "", "", "")
+        End If
+        cDevArrangeFilter.Show()
+    End Sub
+
+    ''' <summary>閉じるとき、この一覧のフィルターも閉じる</summary>
+    Private Sub Me_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
+        If cDevArrangeAllList2 IsNot Me Then Exit Sub
+        cDevArrangeAllList2 = Nothing
+        If cDevArrangeFilter IsNot Nothing AndAlso Not cDevArrangeFilter.IsDisposed Then cDevArrangeFilter.Close()
     End Sub
 
     Private Sub MeisaiGridView_CellMouseDown(sender As Object, e As DataGridViewCellMouseEventArgs) Handles MeisaiGridView.CellMouseDown

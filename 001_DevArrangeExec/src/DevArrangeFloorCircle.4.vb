@@ -320,7 +320,7 @@ Partial Public Class DevArrangeFloorCircle
 
 #Region "サブモード共通メニュー処理"
 
-    Private Sub BtnSubModeOk_Click(sender As Object, e As EventArgs)
+    Private Sub BtnSubModeOk_Click(sender As Object, e As EventArgs) Handles BtnSubModeOk.Click
 
         Select Case R_Proc
             Case "RelocationList"

@@ -125,6 +125,7 @@ Partial Public Class DevArrangeFloorCircle
                           ByVal leftAdj As Integer, ByVal topAdj As Integer, ByVal departCode As String, ByVal deviceCode As String, ByVal iconInfo As String)
         If PictureBox_DevArrange(ix) Is Nothing Then
             PictureBox_DevArrange(ix) = New PictureBox With {.Name = "PictureBox_DevArrange" & ix}
+            Floor_IconMenu(PictureBox_DevArrange(ix), ContextMenuStrip3)
             Label_DevCode(ix) = New Label With {.Name = "Label_DevCode" & ix}
         End If
         If ix > Icon_Count Then Icon_Count = ix

@@ -200,6 +200,7 @@ Partial Public Class DevArrangeFloorPlot
                           ByVal leftAdj As Integer, ByVal topAdj As Integer, ByVal departCode As String, ByVal deviceCode As String, ByVal iconInfo As String)
         If PictureBox_DevArrange(ix) Is Nothing Then
             PictureBox_DevArrange(ix) = New PictureBox With {.Name = "PictureBox_DevArrange" & ix}
+            Floor_IconMenu(PictureBox_DevArrange(ix), ContextMenuStrip3)
             Label_DevCode(ix) = New Label With {.Name = "Label_DevCode" & ix}
         End If
         If ix > Icon_Count Then Icon_Count = ix
@@ -318,6 +319,11 @@ Partial Public Class DevArrangeFloorPlot
 
     Private Sub PrintDocument1_PrintPage(ByVal sender As Object, ByVal e As Printing.PrintPageEventArgs) Handles PrintDocument1.PrintPage
         e.Graphics.DrawImage(MyImage, New Rectangle(60, 40, p_Width, p_Height))
+    End Sub
+
+    ''' <summary>出力：右クリックの「表示イメージ出力」と同じ（DevArrangeFloorPreview と同じ）</summary>
+    Private Sub Pf_JpegOutput_Click(sender As Object, e As EventArgs) Handles Pf_JpegOutput.Click
+        ContextMenuStrip4_ItemClicked(ContextMenuStrip4, New ToolStripItemClickedEventArgs(画像を保存ToolStripMenuItem))
     End Sub
 
     ''' <summary>選んだファイルに図面全体をJPEGで保存する</summary>

@@ -159,7 +159,6 @@ Partial Class DevArrangeFloorPlot
         Me.TextBox1.Font = New System.Drawing.Font("メイリオ", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
         Me.TextBox1.ImeMode = System.Windows.Forms.ImeMode.Off
         Me.TextBox1.Location = New System.Drawing.Point(393, 394)
-        Me.TextBox1.MaxLength = 50
         Me.TextBox1.Name = "TextBox1"
         Me.TextBox1.Size = New System.Drawing.Size(150, 25)
         Me.TextBox1.TabIndex = 796

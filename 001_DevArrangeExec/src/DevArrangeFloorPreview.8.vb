@@ -118,6 +118,7 @@ Partial Public Class DevArrangeFloorPreview
                           ByVal leftAdj As Integer, ByVal topAdj As Integer, ByVal departCode As String, ByVal deviceCode As String, ByVal iconInfo As String)
         If PictureBox_DevArrange(ix) Is Nothing Then
             PictureBox_DevArrange(ix) = New PictureBox With {.Name = "PictureBox_DevArrange" & ix}
+            Floor_IconMenu(PictureBox_DevArrange(ix), ContextMenuStrip3)
             Label_DevCode(ix) = New Label With {.Name = "Label_DevCode" & ix}
         End If
         If ix > Icon_Count Then Icon_Count = ix
@@ -409,6 +410,41 @@ Partial Public Class DevArrangeFloorPreview
         For Each c As Control In Label_Depart.Cast(Of Control).Concat(PicBox_DepartSquare)
             c.Visible = False
         Next
+    End Sub
+
+    ''' <summary>出力：右クリックの「表示イメージ出力」と同じ（見えている範囲と図面全体をJPEGに）</summary>
+    Private Sub Pf_JpegOutput_Click(sender As Object, e As EventArgs) Handles Pf_JpegOutput.Click
+        ContextMenuStrip4_ItemClicked(ContextMenuStrip4, New ToolStripItemClickedEventArgs(画像を保存ToolStripMenuItem))
+    End Sub
+
+    ''' <summary>印刷：図面全体を取り込んで印刷する（DevStokFloorPreview の Pf_Print_Click と同じ）</summary>
+    Private Sub Pf_Print_Click(sender As Object, e As EventArgs) Handles Pf_Print.Click
+        SaveControlImage(PictureBox_Split)
+        Image_PrintSize(PictureBox_Split)
+    End Sub
+
+    ''' <summary>表示倍率：図面をその倍率で描き直し、部署枠・ルーム・アイコン・コメントを置き直す（DevStokFloorPreview と同じ）</summary>
+    Private Sub Cmb_DispScaling_SelectedIndexChanged(sender As Object, e As EventArgs) Handles Cmb_DispScaling.SelectedIndexChanged
+        If FLoad_sw = "On" OrElse IsInputWaiting("", True) Then Exit Sub
+        R_SplitRatio = Val(Cmb_DispScaling.Text) / 100
+        PictureBox_Split.Size = New Size(CInt(R_SplitWidth * R_SplitRatio), CInt(R_SplitHeight * R_SplitRatio))
+        Disp_DiagramSplit(strRetPath)
+        Depart_Square()
+        Disp_Room("Redisp")
+        Disp_DiagramIcon("Off")
+        Disp_Remarks()
+        PictureBox_Split_Trim()
+    End Sub
+
+    ''' <summary>アイコン切替：選んだ切替のアイコンとコメントで描き直す（DevArrangeFloorCircle と同じ）</summary>
+    Private Sub Cmb_DeviceChange_SelectedIndexChanged(sender As Object, e As EventArgs) Handles Cmb_DeviceChange.SelectedIndexChanged
+        If FLoad_sw = "On" OrElse IsInputWaiting("", True) Then Exit Sub
+        R_DeviceChange = Mid(Cmb_DeviceChange.Text, 7, 1)
+        For i As Integer = 0 To Icon_Count
+            PictureBox_DevArrange(i)?.Hide()
+        Next
+        Disp_DiagramIcon("Off")
+        Disp_Remarks()
     End Sub
 
     ''' <summary>選んだファイルに図面全体をJPEGで保存する</summary>

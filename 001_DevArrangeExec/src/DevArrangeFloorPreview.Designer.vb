@@ -177,7 +177,6 @@ Partial Class DevArrangeFloorPreview
         Me.TextBox1.Font = New System.Drawing.Font("メイリオ", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
         Me.TextBox1.ImeMode = System.Windows.Forms.ImeMode.Off
         Me.TextBox1.Location = New System.Drawing.Point(393, 394)
-        Me.TextBox1.MaxLength = 50
         Me.TextBox1.Name = "TextBox1"
         Me.TextBox1.Size = New System.Drawing.Size(150, 25)
         Me.TextBox1.TabIndex = 796
@@ -616,7 +615,6 @@ Partial Class DevArrangeFloorPreview
         '
         Me.TextBox5.Font = New System.Drawing.Font("Meiryo UI", 11.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
         Me.TextBox5.Location = New System.Drawing.Point(1008, 184)
-        Me.TextBox5.MaxLength = 50
         Me.TextBox5.Name = "TextBox5"
         Me.TextBox5.Size = New System.Drawing.Size(56, 27)
         Me.TextBox5.TabIndex = 1070

@@ -58,4 +58,13 @@ Module FloorJobs
         Floor_ConfigLoad()
     End Sub
 
+    ''' <summary>アイコンの右クリックでアイコンのメニュー（詳細入力・微調整）を出す。メニューの Tag はそのアイコンの情報（DevStokFloorPreview と同じ）</summary>
+    Public Sub Floor_IconMenu(ByVal pic As PictureBox, ByVal menu As ContextMenuStrip)
+        AddHandler pic.MouseUp, Sub(sender As Object, e As MouseEventArgs)
+                                    If e.Button <> MouseButtons.Right Then Return
+                                    menu.Tag = pic.Tag
+                                    menu.Show(Cursor.Position)
+                                End Sub
+    End Sub
+
 End Module
