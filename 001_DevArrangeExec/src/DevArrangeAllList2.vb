@@ -16,6 +16,7 @@ Public Class DevArrangeAllList2
     Friend WithEvents MeisaiGridView As New DataGridView With {.Dock = DockStyle.Fill, .ReadOnly = True, .AllowUserToAddRows = False,
         .RowHeadersVisible = False, .SelectionMode = DataGridViewSelectionMode.FullRowSelect}
     Friend WithEvents Pf_Close As New Button With {.Text = "×", .Width = 40}
+    Friend WithEvents Pf_Relocation As New Button With {.Text = "移設図面", .Width = 80}
     Friend LblCount As New Label With {.AutoSize = True, .Padding = New Padding(0, 8, 0, 0)}
     Protected Panel_button As New FlowLayoutPanel With {.Dock = DockStyle.Top, .Height = 34}
 
@@ -24,6 +25,7 @@ Public Class DevArrangeAllList2
         R_Proc = ParaProc
         R_Key = ParaKey
         Panel_button.Controls.AddRange({Pf_Close, LblCount})
+        If R_Proc = "Ridge" Then Panel_button.Controls.Add(Pf_Relocation)
         Controls.AddRange({MeisaiGridView, Panel_button})
         Text = If(R_Proc = "Stok", "棚卸詳細表（全フロア）", "端末一覧")
         Size = New Size(900, 600)
@@ -109,6 +111,24 @@ Public Class DevArrangeAllList2
             MeisaiGridView.Rows(r).Tag = i
         Next
         LblCount.Text = MeisaiGridView.Rows.Count & " 件"
+    End Sub
+
+    ''' <summary>
+    ''' 移設図面：選んだ行の端末（最初の行の部署のもの）を出力対象一覧（XslOut\移設\Relocation_Tmp\Target部署.Txt、
+    ''' 見出し "#|FileHeader|FloorImage|図面"）に書き、その図面を移設図面の処理（DevArrangeFloorCircle "RelocationList"）で開く
+    ''' </summary>
+    Private Sub Pf_Relocation_Click(sender As Object, e As EventArgs) Handles Pf_Relocation.Click
+        Dim wRows As List(Of ClassDevArrange.Type_DevArrange) = MeisaiGridView.SelectedRows.Cast(Of DataGridViewRow).OrderBy(Function(r) r.Index).Select(Function(r) wList(CInt(r.Tag))).ToList
+        If wRows.Count = 0 Then Return
+        Dim wDepart As String = wRows(0).M01_DepartCode.Trim
+        Dim cCom As New ClassCommon
+        Dim wDir As String = IO.Path.Combine(cCom.Get_Defalut("資料先Path") & cCom.Get_Defalut("XslOutPath"), "移設", "Relocation_Tmp")
+        IO.Directory.CreateDirectory(wDir)
+        IO.File.WriteAllLines(IO.Path.Combine(wDir, "Target" & wDepart & ".Txt"), {"#|FileHeader|FloorImage|" & wRows(0).M01_yobi(3).Trim}.Concat(
+                              wRows.Where(Function(r) r.M01_DepartCode.Trim = wDepart).Select(Function(r) r.M01_ArrangeCode.Trim)))
+        If cDevArrangeFloorCircle IsNot Nothing AndAlso Not cDevArrangeFloorCircle.IsDisposed Then cDevArrangeFloorCircle.Close()
+        cDevArrangeFloorCircle = New DevArrangeFloorCircle(wRows(0).M01_ArrangeCode, wRows(0).M01_DeviceChange, "", "RelocationList", wDepart)
+        cDevArrangeFloorCircle.Show()
     End Sub
 
     Private Sub Pf_Close_Click(sender As Object, e As EventArgs) Handles Pf_Close.Click

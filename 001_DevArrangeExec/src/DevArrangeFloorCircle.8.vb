@@ -108,6 +108,14 @@ Partial Public Class DevArrangeFloorCircle
         Disp_DiagramIcon()
         FLoad_sw = "Off"
         Cmb_RemarksDisp_SelectedIndexChanged(Nothing, Nothing)
+        ' 移設図面（RelocationList）：部署 ParaDispOption の出力対象一覧を出力・印刷するパネル（ダブルクリックで出力／印刷を切り替える）
+        If R_Proc = "RelocationList" Then
+            R_ProcSub = R_ParaDispOption
+            BtnSubModeOk.Text = "出力"
+            LblSubModeMsg.Text = "移設図面（" & R_ProcSub & "）"
+            PnlSubModeMenu.Show()
+            PnlSubModeMenu.BringToFront()
+        End If
         Cursor.Current = Cursors.Default
     End Sub
 

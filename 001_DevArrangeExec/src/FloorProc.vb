@@ -6,7 +6,7 @@ Imports DevClassLib
 ''' </summary>
 Module FloorProc
 
-    ''' <summary>図面の設定（Diagram、DevArrangeFloor、DevIcon）を共用の配列に読み込む</summary>
+    ''' <summary>図面の設定（Diagram、DevArrangeFloor、DevIcon、移設図面 RelocationList）を共用の配列に読み込む</summary>
     Public Sub Floor_ConfigLoad()
         Dim cConf As New ClassConfig
         ReDim Diagram_config(0)
@@ -34,12 +34,25 @@ Module FloorProc
         End If
         Icon_config = wMain.ToArray
         Icon_config2 = wSub.ToArray
+        ReDim RelocationList_config(0)
+        cConf.KeyD_Config.M90_configname = "RelocationList"
+        cConf.ConfigSelect(15, cConf.KeyD_Config, "")
+        RelocationList_config(0) = cConf.Get_Back_Config(0)
     End Sub
 
     ''' <summary>"|" などで区切った文字列の targetIndex 番目（無ければ ""）</summary>
     Public Function GetTargetSplitData(ByVal targetIndex As Integer, ByVal srcString As String, Optional ByVal delimiter As String = "|") As String
         Dim w() As String = Split(If(srcString, ""), delimiter)
         If targetIndex >= 0 AndAlso targetIndex < w.Length Then Return w(targetIndex)
+        Return ""
+    End Function
+
+    ''' <summary>"キー|値|キー|値…" の targetKey（大文字小文字を問わない）の値（無ければ ""。DevArrangeFloorPlot と同じ）</summary>
+    Public Function GetTargetSplitData(ByVal targetKey As String, ByVal srcString As String, Optional ByVal delimiter As String = "|") As String
+        Dim w() As String = Split(If(srcString, ""), delimiter)
+        For i As Integer = 0 To w.Length \ 2 - 1
+            If String.Equals(w(i * 2), targetKey, StringComparison.OrdinalIgnoreCase) Then Return w(i * 2 + 1)
+        Next
         Return ""
     End Function
 

@@ -55,6 +55,27 @@ Public Class FloorMendTests
     End Sub
 
     <Fact>
+    Public Sub RidgeList_RelocationDrawings_WriteTheTargetList_AndTheFloorsOutputButtonAsksWhereToSave()
+        FloorScreensTests.Setup()
+        Using closer As New DialogCloser(DialogResult.Cancel)
+            Dim list As New DevArrangeAllList2(0, "Ridge", "01")
+            list.Show()
+            list.MeisaiGridView.Rows(0).Selected = True
+            list.MeisaiGridView.Rows(1).Selected = True
+            list.Pf_Relocation.PerformClick()
+            Dim target As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", "XslOut", "移設", "Relocation_Tmp", "TargetD001.Txt")
+            Assert.Equal({"#|FileHeader|FloorImage|floor.jpg", "A0000001", "A0000002"}, File.ReadAllLines(target))
+            Dim c As DevArrangeFloorCircle = cDevArrangeFloorCircle
+            Assert.True(c.PnlSubModeMenu.Visible)
+            ' 出力：対象一覧を読んで保存先を聞く（やめれば何も作らない）
+            c.BtnSubModeOk.PerformClick()
+            Assert.Equal({"移設図面の保存ファイル名を指定"}, closer.Texts)
+            c.Close()
+            list.Close()
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Plot_DroppingARowOnAnIconWithAnAssetNumber_AsksBeforeOverwriting()
         Dim jpg As String = FloorScreensTests.Setup()
         Sql("UPDATE M01_DevArrange SET yobi9 = '2F西' WHERE ArrangeCode = 'A0000002'")
