@@ -18,15 +18,17 @@ Public Class DevArrangeAllList2
         .RowHeadersVisible = False, .SelectionMode = DataGridViewSelectionMode.FullRowSelect}
     Friend WithEvents Pf_Close As New Button With {.Text = "×", .Width = 40}
     Friend WithEvents Pf_Excel As New Button With {.Text = "Excel出力", .Width = 80}
+    Friend WithEvents Pf_Relocation As New Button With {.Text = "移設図面", .Width = 80}
     Friend LblCount As New Label With {.AutoSize = True, .Padding = New Padding(0, 8, 0, 0)}
+    Protected Panel_button As New FlowLayoutPanel With {.Dock = DockStyle.Top, .Height = 34}
 
     Public Sub New(ByVal ParaDispType As Integer, ByVal ParaProc As String, ByVal ParaKey As String)
         R_DispType = ParaDispType
         R_Proc = ParaProc
         R_Key = ParaKey
-        Dim Panel_button As New FlowLayoutPanel With {.Dock = DockStyle.Top, .Height = 34}
         Panel_button.Controls.AddRange({Pf_Close, Pf_Excel, LblCount})
         Pf_Excel.Visible = (R_Proc = "Stok" OrElse R_Proc = "Block")   '棚卸の一覧（全フロア・棚卸表）だけ
+        If R_Proc = "Ridge" Then Panel_button.Controls.Add(Pf_Relocation)
         Controls.AddRange({MeisaiGridView, Panel_button})
         Text = If(R_Proc = "Stok", "棚卸詳細表（全フロア）", "端末一覧")
         Size = New Size(900, 600)
@@ -121,6 +123,24 @@ Public Class DevArrangeAllList2
     Private Sub Pf_Excel_Click(sender As Object, e As EventArgs) Handles Pf_Excel.Click
         Call (New ClassExcel).Excel_Print(If(R_Proc = "Stok", "StokAllMeisai", "StokMeisai"), "XslPath", MeisaiGridView.Font.Name, CInt(MeisaiGridView.Font.Size),
                                           R_Key, R_Key, MeisaiGridView, 2)
+    End Sub
+
+    ''' <summary>
+    ''' 移設図面：選んだ行の端末（最初の行の部署のもの）を出力対象一覧（XslOut\移設\Relocation_Tmp\Target部署.Txt、
+    ''' 見出し "#|FileHeader|FloorImage|図面"）に書き、その図面を移設図面の処理（DevArrangeFloorCircle "RelocationList"）で開く
+    ''' </summary>
+    Private Sub Pf_Relocation_Click(sender As Object, e As EventArgs) Handles Pf_Relocation.Click
+        Dim wRows As List(Of ClassDevArrange.Type_DevArrange) = MeisaiGridView.SelectedRows.Cast(Of DataGridViewRow).OrderBy(Function(r) r.Index).Select(Function(r) wList(CInt(r.Tag))).ToList
+        If wRows.Count = 0 Then Return
+        Dim wDepart As String = wRows(0).M01_DepartCode.Trim
+        Dim cCom As New ClassCommon
+        Dim wDir As String = IO.Path.Combine(cCom.Get_Defalut("資料先Path") & cCom.Get_Defalut("XslOutPath"), "移設", "Relocation_Tmp")
+        IO.Directory.CreateDirectory(wDir)
+        IO.File.WriteAllLines(IO.Path.Combine(wDir, "Target" & wDepart & ".Txt"), {"#|FileHeader|FloorImage|" & wRows(0).M01_yobi(3).Trim}.Concat(
+                              wRows.Where(Function(r) r.M01_DepartCode.Trim = wDepart).Select(Function(r) r.M01_ArrangeCode.Trim)))
+        If cDevArrangeFloorCircle IsNot Nothing AndAlso Not cDevArrangeFloorCircle.IsDisposed Then cDevArrangeFloorCircle.Close()
+        cDevArrangeFloorCircle = New DevArrangeFloorCircle(wRows(0).M01_ArrangeCode, wRows(0).M01_DeviceChange, "", "RelocationList", wDepart)
+        cDevArrangeFloorCircle.Show()
     End Sub
 
     Private Sub Pf_Close_Click(sender As Object, e As EventArgs) Handles Pf_Close.Click

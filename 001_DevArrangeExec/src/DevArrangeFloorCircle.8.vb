@@ -101,11 +101,21 @@ Partial Public Class DevArrangeFloorCircle
         Panel_Base2.Visible = True
         PictureBox_Split.Location = New Point(2, 2)
         Disp_DiagramSplit(strRetPath)
+        ' 図面が無い（「図面が選択されていません。」のあと）：部署枠は描かず、画面を閉じる
+        If PictureBox_Split.Image Is Nothing Then BeginInvoke(New MethodInvoker(Sub() Pf_Close_Click(Pf_Close, EventArgs.Empty))) : Exit Sub
         Depart_Square()
         Disp_Room()
         Disp_DiagramIcon()
         FLoad_sw = "Off"
         Cmb_RemarksDisp_SelectedIndexChanged(Nothing, Nothing)
+        ' 移設図面（RelocationList）：部署 ParaDispOption の出力対象一覧を出力・印刷するパネル（ダブルクリックで出力／印刷を切り替える）
+        If R_Proc = "RelocationList" Then
+            R_ProcSub = R_ParaDispOption
+            BtnSubModeOk.Text = "出力"
+            LblSubModeMsg.Text = "移設図面（" & R_ProcSub & "）"
+            PnlSubModeMenu.Show()
+            PnlSubModeMenu.BringToFront()
+        End If
         Cursor.Current = Cursors.Default
     End Sub
 
@@ -123,6 +133,7 @@ Partial Public Class DevArrangeFloorCircle
                           ByVal leftAdj As Integer, ByVal topAdj As Integer, ByVal departCode As String, ByVal deviceCode As String, ByVal iconInfo As String)
         If PictureBox_DevArrange(ix) Is Nothing Then
             PictureBox_DevArrange(ix) = New PictureBox With {.Name = "PictureBox_DevArrange" & ix}
+            Floor_IconMenu(PictureBox_DevArrange(ix), ContextMenuStrip3)
             Label_DevCode(ix) = New Label With {.Name = "Label_DevCode" & ix}
         End If
         If ix > Icon_Count Then Icon_Count = ix

@@ -200,6 +200,7 @@ Partial Public Class DevArrangeFloorPlot
                           ByVal leftAdj As Integer, ByVal topAdj As Integer, ByVal departCode As String, ByVal deviceCode As String, ByVal iconInfo As String)
         If PictureBox_DevArrange(ix) Is Nothing Then
             PictureBox_DevArrange(ix) = New PictureBox With {.Name = "PictureBox_DevArrange" & ix}
+            Floor_IconMenu(PictureBox_DevArrange(ix), ContextMenuStrip3)
             Label_DevCode(ix) = New Label With {.Name = "Label_DevCode" & ix}
         End If
         If ix > Icon_Count Then Icon_Count = ix
@@ -219,11 +220,19 @@ Partial Public Class DevArrangeFloorPlot
         Floor_UseIconInfo(Me, iconInfo)
     End Sub
 
-    ''' <summary>端末が既に updateList（項目名と値の組）のとおりになっているか</summary>
+    ''' <summary>
+    ''' 端末が既に updateList（項目名と値の組）のとおりになっているか。置く前の資産番号・設置場所（yobi[DevArrangeFloor yobi3]）・
+    ''' 名称・部署を PlotInfo に取る（上書きの確認と設置場所の初期値）
+    ''' </summary>
     Private Function IsAlreadyUpdate(ByVal arrangeCode As String, ByVal updateList() As String) As Boolean
         Dim cDev As New ClassDevArrange
         cDev.KeyD_DevArrange.M01_ArrangeCode = arrangeCode
-        If updateList Is Nothing OrElse updateList.Length < 2 OrElse cDev.DeviceSelect(13, cDev.KeyD_DevArrange, "") <> "OK" Then Return False
+        If cDev.DeviceSelect(13, cDev.KeyD_DevArrange, "") <> "OK" Then Return False
+        PlotInfo.OldAssetNo = cDev.Back_DevArrange(0).M01_Assetno.Trim
+        PlotInfo.OldLocationName = cDev.DataGridView_DataGet("yobi" & DevArrangeFloor_config(0).M90_yobi3, cDev.Back_DevArrange(0)).Trim
+        PlotInfo.DeviceName = cDev.Back_DevArrange(0).M01_DeviceName.Trim
+        PlotInfo.DepartCode = cDev.Back_DevArrange(0).M01_DepartCode.Trim
+        If updateList Is Nothing OrElse updateList.Length < 2 Then Return False
         For i As Integer = 0 To updateList.Length \ 2 - 1
             If cDev.DataGridView_DataGet(updateList(i * 2), cDev.Back_DevArrange(0)).Trim <> updateList(i * 2 + 1).Trim Then Return False
         Next
@@ -310,6 +319,11 @@ Partial Public Class DevArrangeFloorPlot
 
     Private Sub PrintDocument1_PrintPage(ByVal sender As Object, ByVal e As Printing.PrintPageEventArgs) Handles PrintDocument1.PrintPage
         e.Graphics.DrawImage(MyImage, New Rectangle(60, 40, p_Width, p_Height))
+    End Sub
+
+    ''' <summary>出力：右クリックの「表示イメージ出力」と同じ（DevArrangeFloorPreview と同じ）</summary>
+    Private Sub Pf_JpegOutput_Click(sender As Object, e As EventArgs) Handles Pf_JpegOutput.Click
+        ContextMenuStrip4_ItemClicked(ContextMenuStrip4, New ToolStripItemClickedEventArgs(画像を保存ToolStripMenuItem))
     End Sub
 
     ''' <summary>選んだファイルに図面全体をJPEGで保存する</summary>
