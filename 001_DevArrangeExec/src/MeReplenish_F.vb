@@ -61,6 +61,10 @@ Partial Public Class MeReplenish
         Dim cCom As New DevClassLib.ClassCommon
 
         cCom.All_load(Me, TextBox1, "", W_ENDTIME, "", "", 0, 0, 0, 0, 0, 0, W_ERRNO)
+        If Me.Top = -1 And Me.Left = -1 Then
+            Me.Top = cMenu.Top + cMenu.Height - 40
+            Me.Left = 2
+        End If
 
         'Width、Heightの退避と復元
         Me.Width = wWidth

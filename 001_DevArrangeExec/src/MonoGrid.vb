@@ -18,6 +18,8 @@ Friend Class MonoGrid
     Private WithEvents Grid As DataGridView
     Private LeftCell As Point                   '最後に離れたセル（列, 行）
     Private FilledStyle As DataGridViewCellStyle '描く間だけフォントと文字色を補った行のスタイル
+    Private FilledFont As Font                  '補う前のフォントと文字色（行にフォントだけ指定があれば文字色だけ補う）
+    Private FilledColor As Color
 
     ''' <summary>Mono で動いている時だけ、グリッドに行の検証をつなぐ</summary>
     Friend Shared Sub Join(ByVal dgv As DataGridView)
@@ -58,10 +60,12 @@ Friend Class MonoGrid
     End Sub
 
     Private Sub Grid_RowPrePaint(sender As Object, e As DataGridViewRowPrePaintEventArgs) Handles Grid.RowPrePaint
-        If e.InheritedRowStyle.Font Is Nothing Then
-            e.InheritedRowStyle.Font = Grid.Font
-            e.InheritedRowStyle.ForeColor = Grid.DefaultCellStyle.ForeColor
+        If e.InheritedRowStyle.Font Is Nothing OrElse e.InheritedRowStyle.ForeColor.IsEmpty Then
             FilledStyle = e.InheritedRowStyle
+            FilledFont = FilledStyle.Font
+            FilledColor = FilledStyle.ForeColor
+            If FilledFont Is Nothing Then FilledStyle.Font = Grid.Font
+            If FilledColor.IsEmpty Then FilledStyle.ForeColor = Grid.DefaultCellStyle.ForeColor
         End If
     End Sub
 
@@ -79,11 +83,11 @@ Friend Class MonoGrid
         e.Handled = True
     End Sub
 
-    '画面の RowPostPaint の後で、補ったフォントと文字色を外す
+    '画面の RowPostPaint の後で、補ったフォントと文字色を元に戻す
     Private Sub Grid_RowPostPaint(sender As Object, e As DataGridViewRowPostPaintEventArgs) Handles Grid.RowPostPaint
         If e.InheritedRowStyle Is FilledStyle Then
-            FilledStyle.Font = Nothing
-            FilledStyle.ForeColor = Color.Empty
+            FilledStyle.Font = FilledFont
+            FilledStyle.ForeColor = FilledColor
             FilledStyle = Nothing
         End If
     End Sub

@@ -50,7 +50,7 @@ Public Class FacilityConfigMendTests
     End Function
 
     <Fact>
-    Public Sub FacilityAssets_ListDrawsTheJapaneseNamesItsCellsHold()
+    Public Sub FacilityAssets_ListDrawsTheJapaneseNamesItsCellsHold_AndTheRowNumbers()
         Seed()
         StartTests.RunMain(Sub()
                                Using New DialogCloser(DialogResult.OK)
@@ -59,7 +59,8 @@ Public Class FacilityConfigMendTests
                                Dim g As DataGridView = cFacilityAsset.MeisaiGridView
                                Assert.Equal("受付端末", g(2, 0).Value)
                                Dim wCell As Rectangle = g.GetCellDisplayRectangle(2, 0, False)
-                               Dim wDark As Integer = 0
+                               Dim wHeader As Rectangle = g.GetCellDisplayRectangle(-1, 0, False)
+                               Dim wDark As Integer = 0, wNumber As Integer = 0
                                Using wBmp As New Bitmap(g.Width, g.Height)
                                    g.DrawToBitmap(wBmp, New Rectangle(0, 0, g.Width, g.Height))
                                    For x As Integer = wCell.Left + 2 To wCell.Right - 3
@@ -67,8 +68,15 @@ Public Class FacilityConfigMendTests
                                            If wBmp.GetPixel(x, y).GetBrightness < 0.5 Then wDark += 1
                                        Next
                                    Next
+                                   ' 行番号（行ヘッダーの右寄せの 1）
+                                   For x As Integer = wHeader.Left + wHeader.Width \ 2 To wHeader.Right - 5
+                                       For y As Integer = wHeader.Top + 2 To wHeader.Bottom - 3
+                                           If wBmp.GetPixel(x, y).GetBrightness < 0.5 Then wNumber += 1
+                                       Next
+                                   Next
                                End Using
                                Assert.True(wDark > 20, "端末名称のセルに文字が描かれていない")
+                               Assert.True(wNumber > 3, "行番号が描かれていない")
                            End Sub)
     End Sub
 
@@ -139,11 +147,14 @@ Public Class FacilityConfigMendTests
     End Sub
 
     <Fact>
-    Public Sub MeVerify_OpensBelowTheMenu()
+    Public Sub MeVerify_AndMeReplenish_OpenBelowTheMenu()
         Seed()
         StartTests.RunMain(Sub()
                                cMenu.Pf_MeVerify.PerformClick()
                                Assert.Equal(cMenu.Top + cMenu.Height - 40, cMenu.cMeVerify.Top)
+                               Using New DialogCloser(DialogResult.OK)
+                                   Assert.Equal(cMenu.Top + cMenu.Height - 40, OpenReplenish().Top)
+                               End Using
                            End Sub)
     End Sub
 
