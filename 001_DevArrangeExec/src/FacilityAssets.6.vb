@@ -93,6 +93,8 @@ Partial Public Class FacilityAssets
         Dim cDev As New ClassDevArrange
         If w_syori = "On" Then
             If TabControl.SelectedIndex >= 0 Then ConfigInSet()
+            ' 端末種別（DevIcon）が無ければ列の設定も無い：明細は空のまま
+            If MeisaiCol_Use Is Nothing Then Return
             MeisaiGridView.Columns.Clear()
             MeisaiGridView.ColumnCount = MeisaiGrid_Col + 1
             MeisaiGridView.Columns(MeisaiGrid_Col).Visible = False

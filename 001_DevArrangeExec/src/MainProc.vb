@@ -91,7 +91,7 @@ Module MainProc
     End Enum
 
     ''' <summary>
-    ''' 起動：実行しているアカウントを利用者（コード：名前）にしてメニューを開く。
+    ''' 起動：実行しているアカウントを利用者（コード：名前）にして端末配置を読み込み、メニューを開く。
     ''' 日付は日本の書式（yyyy/MM/dd）の文字列として比べ・切り出すので、カルチャは ja-JP にする。
     ''' </summary>
     Public Sub Main()
@@ -100,6 +100,9 @@ Module MainProc
         AppExecMode = Command()
         cDevArrange = New DevArrange(Environment.UserName & "：" & Environment.UserName, "DevArrange")
         cMenu = New Menu
+        ' 端末配置を読み込んで隠す：その Load が試用版の使用期限を調べる（メニューより先）
+        cDevArrange.Show()
+        cDevArrange.Hide()
         Application.Run(cMenu)
     End Sub
 

@@ -33,6 +33,10 @@ Partial Public Class MeVerify
             AddHandler wPic.Click, AddressOf Pic_Click
         Next
         TxtTime.Text = "" : TxtNextDate.Text = "" : TxtComment.Text = ""
+        ' 点検区分の一覧（名称マスタ K09）
+        Dim cName As New ClassName
+        cName.KeyD_Name.M09_namedivision = "K09"
+        If cName.NameSelect(12) = "OK" Then CmbVerifyDiv.Items.AddRange(cName.Back_Name.Select(Function(n) CObj(Trim(n.M09_namename))).ToArray)
         TxtDevice.Text = R_ArrangeCode
         Call Disp_DeviceInfo(R_ArrangeCode)
         Me_Loaded = True

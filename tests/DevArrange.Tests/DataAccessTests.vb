@@ -3,9 +3,18 @@ Imports DevClassLib
 ''' <summary>The data access the screens rest on: the ADODB replacement, ClassDB and ClassCommon.</summary>
 Public Class DataAccessTests
 
-    ''' <summary>ClassDB を新しい空のデータベースファイルに向ける（初回接続で Data\schema から作られる）。</summary>
+    ''' <summary>
+    ''' ClassDB を新しいデータベースファイルに向ける。Data\schema から作るが、試用版の見本の行（M99_TrialData.sql）は
+    ''' 入れない：テストは自分の行を入れる。
+    ''' </summary>
     Public Shared Function FreshDb() As String
         ClassDB.DBFile = Path.Combine(Path.GetTempPath(), "devarrange_" & Guid.NewGuid().ToString("N") & ".db")
+        Dim cnn As New ADODB.Connection
+        cnn.Open("Data Source=" & ClassDB.DBFile)
+        For Each wSql As String In Directory.GetFiles(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", "schema"), "*.sql").Where(Function(f) Path.GetFileName(f) <> "M99_TrialData.sql").OrderBy(Function(f) f, StringComparer.Ordinal)
+            cnn.Execute(File.ReadAllText(wSql))
+        Next
+        cnn.Close()
         Return ClassDB.DBFile
     End Function
 
@@ -13,7 +22,7 @@ Public Class DataAccessTests
     Public Sub DB_Connect_MakesTheShippedSchemaOnAFreshMachine()
         Dim keep As String = ClassDB.DBFile
         Try
-            Assert.False(File.Exists(FreshDb()))
+            Assert.False(File.Exists(TrialDataTests.TrialDb()))
             Dim cnn As ADODB.Connection = Nothing
             Dim db As New ClassDB
             db.DB_Connect(cnn, Nothing, Nothing)

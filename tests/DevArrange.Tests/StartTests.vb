@@ -12,8 +12,12 @@ Public Class StartTests
         Dim wTimer As New Timer With {.Interval = 100}
         Dim wErrors As New List(Of String)
         Dim wOnError As Threading.ThreadExceptionEventHandler = Sub(o, e) wErrors.Add(e.Exception.ToString())
+        ' 起動時（メニューが出る前）の試用版のメッセージには OK で答える
+        Dim wStart As New DialogCloser(DialogResult.OK)
         AddHandler wTimer.Tick, Sub()
+                                    If cMenu Is Nothing OrElse Not cMenu.Visible Then Return
                                     wTimer.Stop()
+                                    wStart.Dispose()
                                     Try
                                         wCheck()
                                     Catch ex As Exception

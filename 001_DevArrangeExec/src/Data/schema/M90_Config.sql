@@ -38,12 +38,12 @@ INSERT INTO M90_Config (configname, number, value, devicechange, yobi5, yobi6) V
 INSERT INTO M90_Config (configname, number, value, devicechange, yobi1, yobi2, yobi3, yobi6, yobi7) VALUES
   ('DevStokTotal', 1, '', '', '部署CD', '60', '1', '1', '16'), ('DevStokTotal', 2, '', '', '部署名', '150', '1', '2', '16'),
   ('DevStokTotal', 3, '', '', '合計', '50', '1', '3', '64'), ('DevStokTotal', 4, '', '', '*', '50', '1', '7', '64');
--- ルーム名変更・部署名変更（RoomDialog）: 項目 3 コード, 4 名前（入力可）
+-- ルーム名変更・部署名変更（RoomDialog）: 項目 3 コード, 4 名前（入力可）, 部署の 5 略称（入力可。棚卸集計表の部署の行に出る名前）
 INSERT INTO M90_Config (configname, number, value, devicechange, yobi1, yobi2, yobi3, yobi4, yobi6) VALUES
   ('RoomMaintenance', 0, '', '', '', '', '', '', ''), ('RoomMaintenance', 3, '', '', 'ルームコード', '100', '1', '0', '1'),
   ('RoomMaintenance', 4, '', '', 'ルーム名', '200', '1', '1', '2'),
   ('departMaintenance', 0, '', '', '', '', '', '', ''), ('departMaintenance', 3, '', '', '部署コード', '100', '1', '0', '1'),
-  ('departMaintenance', 4, '', '', '部署名', '200', '1', '1', '2');
+  ('departMaintenance', 4, '', '', '部署名', '200', '1', '1', '2'), ('departMaintenance', 5, '', '', '略称', '100', '1', '1', '3');
 -- 詳細一覧項目登録: 行0 yobi2 行の高さ, yobi3/4 フォント, yobi5/6 フォームの高さ/幅。
 -- 列: yobi1 列番号（4 以上は value の一覧だけ、yobi1 = "4" の value が一覧名）, yobi2 幅, yobi3 表示, yobi4 見出し,
 -- yobi6 入力, yobi9 配置(16/32/64), yobi10 区分("3" 数値), yobi11 入力方式, yobi12 DevArrangeName の項目
