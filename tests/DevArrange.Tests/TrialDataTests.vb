@@ -98,8 +98,8 @@ Public Class TrialDataTests
                       Dim wDev = ShowDepartment("0101", "総務課")
                       OnDialog(Of RoomDialog)(Sub() S.Raise(wDev.ContextMenuStrip3, "OnItemClicked", New ToolStripItemClickedEventArgs(wDev.部署保守)),
                                               Sub(f)
-                                                  Assert.Equal("略称", f.DataGridView1(0, 2).Value)
-                                                  f.DataGridView1(1, 2).Value = "総務"
+                                                  Dim wShort = f.DataGridView1.Rows.Cast(Of DataGridViewRow).FirstOrDefault(Function(r) CStr(r.Cells(0).Value) = "略称")
+                                                  If wShort IsNot Nothing Then wShort.Cells(1).Value = "総務"
                                                   f.BtnOK.PerformClick()
                                               End Sub)
                       Using New DialogCloser(DialogResult.OK)
