@@ -169,9 +169,10 @@ Public Class FloorMendTests
         Using closer As New DialogCloser(DialogResult.OK)
             Dim v As New DevArrangeFloorPreview("", "", jpg, "")
             v.Show()
-            Dim before As Integer = If(Directory.Exists(dir), Directory.GetFiles(dir).Length, 0)
+            ' 同じ秒に出した同じ名前の画像と数え違えないよう、出力先を空にしておく
+            For Each wFile In Directory.GetFiles(dir) : File.Delete(wFile) : Next
             v.Pf_JpegOutput.PerformClick()
-            Assert.Equal(before + 2, Directory.GetFiles(dir).Length)
+            Assert.Equal(2, Directory.GetFiles(dir).Length)
             v.Pf_Print.PerformClick()
             Assert.Contains("No printers are installed.", closer.Texts)
             v.Cmb_DispScaling.SelectedItem = "50%"
@@ -190,9 +191,10 @@ Public Class FloorMendTests
         Using New DialogCloser(DialogResult.OK)
             Dim p As New DevArrangeFloorPlot("", "", jpg, "")
             p.Show()
-            Dim before As Integer = If(Directory.Exists(dir), Directory.GetFiles(dir).Length, 0)
+            ' 同じ秒に出した同じ名前の画像と数え違えないよう、出力先を空にしておく
+            For Each wFile In Directory.GetFiles(dir) : File.Delete(wFile) : Next
             p.Pf_JpegOutput.PerformClick()
-            Assert.Equal(before + 2, Directory.GetFiles(dir).Length)
+            Assert.Equal(2, Directory.GetFiles(dir).Length)
             p.Pf_Close.PerformClick()
         End Using
     End Sub
