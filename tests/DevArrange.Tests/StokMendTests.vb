@@ -5,57 +5,9 @@ Imports DevClassLib
 
 ''' <summary>
 ''' 棚卸管理・棚卸集計表の直した所（issue 20）：メニューから開き、利用者と同じイベントを上げてデータベースと画面を見る。
-''' 図面・端末は FloorScreensTests.Setup（部署 D001、端末 A0000001 資産 AS1 棚卸済、A0000002 資産 AS2、種別 PC は画像なし）。
+''' StokTests の手順（OpenFloor など）を使う。図面・端末は FloorScreensTests.Setup（部署 D001、端末 A0000001 資産 AS1 棚卸済、A0000002 資産 AS2、種別 PC は画像なし）。
 ''' </summary>
-Public Class StokMendTests
-
-    Private Shared Sub Raise(c As Object, name As String, e As EventArgs)
-        c.GetType().GetMethod(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public, Nothing, {e.GetType()}, Nothing).Invoke(c, {e})
-    End Sub
-
-    Private Shared Function Mouse(Optional b As MouseButtons = MouseButtons.Left) As MouseEventArgs
-        Return New MouseEventArgs(b, 1, 5, 5, 0)
-    End Function
-
-    Private Shared Function Icon(f As DevStokFloorPreview, code As String) As PictureBox
-        Return f.PictureBox_Split.Controls.OfType(Of PictureBox).Single(Function(p) p.Tag IsNot Nothing AndAlso p.Tag.ToString.StartsWith(code))
-    End Function
-
-    Private Shared Function Query(sql As String) As String
-        Dim cnn As ADODB.Connection = Nothing
-        Dim db As New ClassDB
-        db.DB_Connect(cnn, "", "")
-        Dim rs As ADODB.Recordset = cnn.Execute(sql)
-        Dim w As New List(Of String)
-        Do Until rs.EOF
-            w.Add(MainProc.Type_Null(rs.Fields(0).Value).Trim)
-            rs.MoveNext()
-        Loop
-        db.DB_Disconnect(cnn)
-        Return String.Join(";", w)
-    End Function
-
-    ' メニュー → 棚卸管理 → フロアの絵をダブルクリック
-    Private Shared Function OpenFloor(Optional sql As String = Nothing) As DevStokFloorPreview
-        FloorScreensTests.Setup()
-        If sql IsNot Nothing Then Query(sql)
-        For Each w In Directory.GetFiles(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", "Config"), "*-DevStokFloorPreview*.INI")
-            File.Delete(w)
-        Next
-        MainProc.cMenu.Show()
-        MainProc.cMenu.Pf_DevStokDialogPreview.PerformClick()
-        Dim lbl As Label = MainProc.cDevStokDialogPreview.flpDialogList.Controls.Cast(Of Control).SelectMany(Function(p) p.Controls.OfType(Of Label)).Single(Function(l) l.Text = "floor.jpg")
-        Raise(lbl, "OnDoubleClick", Mouse())
-        Return MainProc.cDevStokFloorPreview
-    End Function
-
-    Private Shared Sub CloseAll()
-        For Each f In Application.OpenForms.Cast(Of Form).Reverse().ToList()
-            If f IsNot MainProc.cMenu AndAlso f IsNot MainProc.cDevArrange Then f.Close()
-        Next
-        MainProc.cMenu.Hide()
-        MainProc.cDevStokFloorPreview = Nothing
-    End Sub
+Partial Public Class StokTests
 
     <Fact>
     Public Sub IconMove_ATypeWithoutAPicture_IsDraggedAndSaved()
