@@ -5,48 +5,10 @@ Imports DevClassLib
 Imports S = DevArrange.Tests.StartTests
 
 ''' <summary>
-''' 端末配置（DevArrange）の直した不具合（issue 16）。メニューの[端末配置]で開き、部署 0101 総務課（緑の図面・ルーム R01・
-''' 端末 0003 と 0004）と 0102 経理課を置いた画面をコントロールから操作する。
+''' 端末配置（DevArrange）の直した不具合（issue 16）。DevArrangeTests の RunScreen で開いた画面（部署 0101 総務課、緑の図面・
+''' ルーム R01・端末 0003 と 0004、0102 経理課）をコントロールから操作する。
 ''' </summary>
-Public Class DevArrangeMendTests
-
-    Private Shared Sub RunScreen(wCheck As Action(Of DevArrangeExec.DevArrange))
-        DataAccessTests.FreshDb()
-        Dim wPlan As String = Path.Combine(Path.GetTempPath(), "plan_" & Guid.NewGuid().ToString("N") & ".png")
-        Using wBmp As New Bitmap(800, 600), g As Graphics = Graphics.FromImage(wBmp)
-            g.Clear(Color.Green)
-            wBmp.Save(wPlan)
-        End Using
-        S.Exec("INSERT INTO M10_Depart (delflg, DepartCode, DepartName, yobi1, DiagramAddress, yobi4, yobi5) VALUES ('0', '0101', '総務課', '01', '" & wPlan & "', '10|10|700|500', '0|0|800|600|floor.jpg')")
-        S.Exec("INSERT INTO M10_Depart (delflg, DepartCode, DepartName, yobi1) VALUES ('0', '0102', '経理課', '01')")
-        S.Exec("INSERT INTO M90_Config (configname, number, value, remarks, devicechange, yobi1, yobi2, yobi3, yobi4, yobi7, yobi8, yobi12, yobi13) VALUES ('DevIcon', 1, '00', 'パソコン', '1', '1', '20', 'PC', 'PC', '32', '40', 'LightBlue', 'Black')")
-        S.Exec("INSERT INTO M02_Room (delflg, DepartCode, RoomCode, RoomName, RoomLeft, RoomLeftWid, RoomWidth, RoomTop, RoomTopHig, RoomHeigth) VALUES ('0', '0101', 'R01', '会議室', 56, 356, 300, 126, 326, 200)")
-        For i As Integer = 3 To 4
-            S.Exec("INSERT INTO M01_DevArrange (ArrangeCode, DepartCode, RoomCode, DeviceChange, DeviceCode, DeviceType, DeviceName, IconTop, IconTopHig, IconLeft, IconLeftWid, other, delflg, serialno) " &
-                   "VALUES ('0000000" & i & "', '0101', 'R01', '1', '000" & i & "', 'PC', 'パソコン', 200, 232, " & (i * 100) & ", " & (i * 100 + 40) & ", '0000000" & i & "|LightBlue|Black|12|||PC||110|820|32|PC|パソコン|40|0001|0020||||', '0', 0)")
-        Next
-        S.RunMain(Sub()
-                      Using closer As New DialogCloser(DialogResult.OK)
-                          cMenu.Pf_DevArrange.PerformClick()
-                          cDevArrange.Cmb_Dep.SelectedIndex = 0
-                      End Using
-                      wCheck(cDevArrange)
-                  End Sub)
-    End Sub
-
-    Private Shared Function Icon(d As Form, wCode As Integer) As Control
-        Return d.Controls.Find("PictureBox" & wCode, False)(0)
-    End Function
-
-    Private Shared Function Scalar(wSql As String) As String
-        Dim cnn As ADODB.Connection = Nothing
-        Dim db As New ClassDB
-        db.DB_Connect(cnn, "", "")
-        Dim rs As ADODB.Recordset = cnn.Execute(wSql)
-        Scalar = If(rs.EOF, "", CStr(rs.Fields(0).Value))
-        rs.Close()
-        db.DB_Disconnect(cnn)
-    End Function
+Partial Public Class DevArrangeTests
 
     ' アイコンを左クリックする（押して、動かさずに離す）
     Private Shared Sub LeftClick(wIcon As Control)
