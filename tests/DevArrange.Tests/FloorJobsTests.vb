@@ -90,11 +90,11 @@ Public Class FloorJobsTests
             Assert.Equal(Color.LightGray, grid.Rows(0).DefaultCellStyle.BackColor)
             ' 右クリックのメニュー：表示イメージ出力は見えている範囲と図面全体を画像出力先に保存する
             Dim dir As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", "JpegOut")
-            Dim before As Integer = If(Directory.Exists(dir), Directory.GetFiles(dir).Length, 0)
+            For Each wFile In Directory.GetFiles(dir) : File.Delete(wFile) : Next
             Raise(p.PictureBox_Split, "OnMouseClick", New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0))
             Assert.True(p.ContextMenuStrip4.Visible)
             Choose(p.ContextMenuStrip4, "表示イメージ出力")
-            Assert.Equal(before + 2, Directory.GetFiles(dir).Length)
+            Assert.Equal(2, Directory.GetFiles(dir).Length)
             cDevArrangeAllListPlot.Close()
             p.Pf_Close.PerformClick()
         End Using

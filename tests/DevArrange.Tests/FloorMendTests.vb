@@ -6,23 +6,9 @@ Imports DevClassLib
 ''' <summary>
 ''' フロア図面の画面（DiagramDialogPreview・FloorPreview・FloorPlot・FloorCircle・棚卸）の直した不具合：
 ''' フィルター、上書きの確認、プリンタの無い印刷、部署図面、図面の無い部署、つないだボタン、アイコンのメニュー、
-''' コメントの文字数、小窓の位置。データは FloorScreensTests.Setup のもの。
+''' コメントの文字数、小窓の位置。FloorJobsTests の手順を使い、データは FloorScreensTests.Setup のもの。
 ''' </summary>
-Public Class FloorMendTests
-
-    Private Shared Sub Raise(c As Object, wMethod As String, args As EventArgs)
-        StartTests.Raise(c, wMethod, args)
-    End Sub
-
-    Private Shared Function Sql(wSql As String) As String
-        Dim cnn As ADODB.Connection = Nothing
-        Dim db As New ClassDB
-        db.DB_Connect(cnn, "", "")
-        Dim rs As ADODB.Recordset = cnn.Execute(wSql)
-        Dim w As String = If(wSql.StartsWith("SELECT") AndAlso Not rs.EOF, CStr(rs.Fields(0).Value), "")
-        db.DB_Disconnect(cnn)
-        Return w
-    End Function
+Partial Public Class FloorJobsTests
 
     Private Shared Function AllControls(c As Control) As IEnumerable(Of Control)
         Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(AllControls(x)))
