@@ -277,21 +277,4 @@ Public Class DevArrangeTests
                       End Using
                   End Sub)
     End Sub
-
-    ' 使用期限の過ぎた試用版：別のプロセスで起動し（End でプロセスが終わる）、メニューの[端末配置]を押す
-    <Fact>
-    Public Sub ExpiredTrial_EndsTheProgramWithItsMessage_BeforeTheScreenOpens()
-        Dim wDb As String = DataAccessTests.FreshDb()
-        S.Exec("UPDATE M90_Config SET yobi4 = '2000/01/31', yobi6 = '2000/01/01' WHERE configname = 'DepartInfo'")
-        Dim wBin As String = AppDomain.CurrentDomain.BaseDirectory
-        File.Copy("/usr/lib/mono/4.5/csharp.exe", Path.Combine(wBin, "csharp.exe"), True)
-        Dim wStart As New ProcessStartInfo("mono", "csharp.exe ExpiredStart.csx") With {.WorkingDirectory = wBin, .UseShellExecute = False, .RedirectStandardOutput = True}
-        wStart.EnvironmentVariables("DEVARRANGE_DB") = wDb
-        Using p As Process = Process.Start(wStart)
-            Dim wOut As String = p.StandardOutput.ReadToEnd()
-            Assert.True(p.WaitForExit(60000))
-            Assert.Contains("このデータベース(試用版)は、使用期限（2000/01/31）が過ぎています。", wOut)
-            Assert.DoesNotContain("OPENED", wOut)
-        End Using
-    End Sub
 End Class

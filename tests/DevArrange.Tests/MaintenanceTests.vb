@@ -239,7 +239,7 @@ Public Class MaintenanceTests
     End Sub
 
     ' ダイアログ T が開いたら wAct で操作し、メッセージには OK で答える（Mono のタイマーは Tick の中で再び起きないので、操作は Tick を抜けてから行う）
-    Private Shared Sub OnDialog(Of T As Form)(wOpen As Action, wAct As Action(Of T))
+    Friend Shared Sub OnDialog(Of T As Form)(wOpen As Action, wAct As Action(Of T))
         Using closer As New DialogCloser(DialogResult.None)
             closer.Before = Sub(f)
                                 If TypeOf f Is T Then f.BeginInvoke(wAct, f) Else f.DialogResult = DialogResult.OK

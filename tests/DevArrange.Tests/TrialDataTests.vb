@@ -15,16 +15,6 @@ Public Class TrialDataTests
         Return ClassDB.DBFile
     End Function
 
-    ' ダイアログ T が開いたら wAct で操作し、メッセージには OK で答える
-    Private Shared Sub OnDialog(Of T As Form)(wOpen As Action, wAct As Action(Of T))
-        Using closer As New DialogCloser(DialogResult.None)
-            closer.Before = Sub(f)
-                                If TypeOf f Is T Then f.BeginInvoke(wAct, f) Else f.DialogResult = DialogResult.OK
-                            End Sub
-            wOpen()
-        End Using
-    End Sub
-
     ' 端末配置を開いて部署を出す
     Private Shared Function ShowDepartment(wCode As String, wName As String) As DevArrangeExec.DevArrange
         Using New DialogCloser(DialogResult.OK)
@@ -96,7 +86,7 @@ Public Class TrialDataTests
         Next
         S.RunMain(Sub()
                       Dim wDev = ShowDepartment("0101", "総務課")
-                      OnDialog(Of RoomDialog)(Sub() S.Raise(wDev.ContextMenuStrip3, "OnItemClicked", New ToolStripItemClickedEventArgs(wDev.部署保守)),
+                      MaintenanceTests.OnDialog(Of RoomDialog)(Sub() S.Raise(wDev.ContextMenuStrip3, "OnItemClicked", New ToolStripItemClickedEventArgs(wDev.部署保守)),
                                               Sub(f)
                                                   Dim wShort = f.DataGridView1.Rows.Cast(Of DataGridViewRow).FirstOrDefault(Function(r) CStr(r.Cells(0).Value) = "略称")
                                                   If wShort IsNot Nothing Then wShort.Cells(1).Value = "総務"
