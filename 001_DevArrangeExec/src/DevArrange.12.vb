@@ -299,8 +299,8 @@ Partial Public Class DevArrange
 #Region "アイコン"
     ''' <summary>
     ''' 設定マスタ DevIcon（number 1～）の端末種類ごとに、端末コード 種類×100～+99 のアイコンと付属部品を作る。
-    ''' アイコンの Tag（アイコン情報）は "|" 区切り19項目：0 配置コード 1 背景色 2 文字色 3 文字サイズ 4 サブタイプ
-    ''' 5 サブタイプ名 6 文字1 7 文字2 8 上 9 左 10 高さ 11 種別 12 種別名 13 幅 14 開始コード 15 終了コード 17 写真 18 写真パス
+    ''' アイコンの Tag（アイコン情報、M01 other）は "|" 区切り19項目：0 配置コード 1 背景色 2 文字色 4 サブタイプ
+    ''' 5 サブタイプ名 6 文字1 7 文字2 8 文字サイズ 9 高さ 10 幅 11 種別 12 種別名 17 写真 18 写真パス（フロア図面の画面と同じ並び）
     ''' </summary>
     Private Sub iconControls_Set()
         Dim cConfig As New ClassConfig
@@ -341,9 +341,8 @@ Partial Public Class DevArrange
     ''' <summary>端末種類 t の置く前のアイコン情報（一覧での位置）</summary>
     Private Function Icon_BaseTag(ByVal t As Integer) As String
         With Icon_config(t)
-            Dim w_Tag() As String = {Space(8), .M90_yobi12, .M90_yobi13, .M90_yobi6, "", "", .M90_yobi4, .M90_yobi5,
-                                     CStr(Panel_Count.Top + 4 + (t \ 3) * 70), CStr(Panel_Count.Left + 4 + (t Mod 3) * 88), .M90_yobi7,
-                                     .M90_yobi3, .M90_remarks, .M90_yobi8, Format(t * 100, "0000"), Format(t * 100 + 99, "0000"), "", .M90_yobi19, .M90_yobi20}
+            Dim w_Tag() As String = {Space(8), .M90_yobi12, .M90_yobi13, "", "", "", .M90_yobi4, .M90_yobi5, .M90_yobi6, .M90_yobi7, .M90_yobi8,
+                                     .M90_yobi3, .M90_remarks, "", "", "", "", .M90_yobi19, .M90_yobi20}
             Return String.Join("|", w_Tag) & "|"
         End With
     End Function
@@ -352,10 +351,13 @@ Partial Public Class DevArrange
     Private Sub Use_IconInfo(ByVal w_IconInfo As String)
         Dim w() As String = (w_IconInfo & "").Split("|"c)
         ReDim Preserve w(Split_Su)
-        R_ArrangeCode = Trim(w(0)) : R_IconBackColor = w(1) : R_IconForeColor = w(2) : R_MojiFont = Val(w(3))
+        R_ArrangeCode = Trim(w(0)) : R_IconBackColor = w(1) : R_IconForeColor = w(2) : R_MojiFont = Val(w(8))
         R_DeviceSubType = w(4) : R_DeviceSubTypeName = w(5) : R_DMoji = w(6) : R_DMoji2 = w(7)
-        R_IconTop = Val(w(8)) : R_IconLeft = Val(w(9)) : R_IconHigth = Val(w(10)) : R_DeviceType = w(11) : R_DeviceTypeName = w(12)
-        R_IconWidth = Val(w(13)) : R_IconStartCode = w(14) : R_IconEndCode = w(15) : R_PictureFlg = w(17) : R_PicturePath = w(18)
+        R_IconHigth = Val(w(9)) : R_IconWidth = Val(w(10)) : R_DeviceType = w(11) : R_DeviceTypeName = w(12) : R_PictureFlg = w(17) : R_PicturePath = w(18)
+        ' 一覧での位置と端末コードの範囲は、種別（11）の DevIcon での並び t から（iconControls_Set と同じ）
+        Dim t As Integer = Math.Max(0, Array.FindIndex(If(Icon_config, {}), Function(c) Trim(c.M90_yobi3) = Trim(w(11))))
+        R_IconTop = Panel_Count.Top + 4 + (t \ 3) * 70 : R_IconLeft = Panel_Count.Left + 4 + (t Mod 3) * 88
+        R_IconStartCode = Format(t * 100, "0000") : R_IconEndCode = Format(t * 100 + 99, "0000")
     End Sub
 
     ''' <summary>配置番号を表示し、アイコンを一覧に戻す（数は数えない）</summary>

@@ -23,7 +23,7 @@ Public Class DevArrangeMendTests
         S.Exec("INSERT INTO M02_Room (delflg, DepartCode, RoomCode, RoomName, RoomLeft, RoomLeftWid, RoomWidth, RoomTop, RoomTopHig, RoomHeigth) VALUES ('0', '0101', 'R01', '会議室', 56, 356, 300, 126, 326, 200)")
         For i As Integer = 3 To 4
             S.Exec("INSERT INTO M01_DevArrange (ArrangeCode, DepartCode, RoomCode, DeviceChange, DeviceCode, DeviceType, DeviceName, IconTop, IconTopHig, IconLeft, IconLeftWid, other, delflg, serialno) " &
-                   "VALUES ('0000000" & i & "', '0101', 'R01', '1', '000" & i & "', 'PC', 'パソコン', 200, 232, " & (i * 100) & ", " & (i * 100 + 40) & ", '0000000" & i & "|LightBlue|Black|12|||PC||110|820|32|PC|パソコン|40|0001|0020||||', '0', 0)")
+                   "VALUES ('0000000" & i & "', '0101', 'R01', '1', '000" & i & "', 'PC', 'パソコン', 200, 232, " & (i * 100) & ", " & (i * 100 + 40) & ", '0000000" & i & "|LightBlue|Black||||PC||12|32|40|PC|パソコン|||||||', '0', 0)")
         Next
         S.RunMain(Sub()
                       Using closer As New DialogCloser(DialogResult.OK)

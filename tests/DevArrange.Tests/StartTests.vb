@@ -90,7 +90,7 @@ Public Class StartTests
         Exec("INSERT INTO M90_Config (configname, number, value, remarks, devicechange, yobi1, yobi2, yobi3, yobi4, yobi7, yobi8, yobi12, yobi13) VALUES ('DevIcon', 1, '00', 'パソコン', '1', '1', '20', 'PC', 'PC', '32', '40', 'LightBlue', 'Black')")
         Exec("INSERT INTO M02_Room (delflg, DepartCode, RoomCode, RoomName, RoomLeft, RoomLeftWid, RoomWidth, RoomTop, RoomTopHig, RoomHeigth) VALUES ('0', '0101', 'R01', '会議室', 56, 356, 300, 126, 326, 200)")
         Exec("INSERT INTO M01_DevArrange (ArrangeCode, DepartCode, RoomCode, DeviceChange, DeviceCode, DeviceType, DeviceName, IconTop, IconTopHig, IconLeft, IconLeftWid, other, delflg, serialno) " &
-             "VALUES ('00000001', '0101', 'R01', '1', '0003', 'PC', 'パソコン', 200, 232, 300, 340, '00000001|LightBlue|Black|12|||PC||110|820|32|PC|パソコン|40|0000|0099||||', '0', 0)")
+             "VALUES ('00000001', '0101', 'R01', '1', '0003', 'PC', 'パソコン', 200, 232, 300, 340, '00000001|LightBlue|Black||||PC||12|32|40|PC|パソコン|||||||', '0', 0)")
         RunMain(Sub()
                     Using closer As New DialogCloser(DialogResult.OK)
                         cMenu.Pf_DevArrange.PerformClick()

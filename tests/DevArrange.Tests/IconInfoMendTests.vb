@@ -1,0 +1,70 @@
+Imports System.Drawing
+Imports System.Reflection
+Imports DevArrangeExec
+Imports DevClassLib
+Imports S = DevArrange.Tests.StartTests
+
+''' <summary>
+''' 端末配置（DevArrange）の直した不具合：アイコン情報（M01 other）の並び、RFID の番号のドロップ（Mono）、部署を替えたときの小ラベル。
+''' メニューの[端末配置]で開き、フロア floor.jpg の部署 0101 総務課（端末 00000003、種別 PC は 40x32）と 0102 経理課を置いた画面を操作する。
+''' </summary>
+Public Class IconInfoMendTests
+
+    Private Shared Sub RunScreen(wCheck As Action(Of DevArrangeExec.DevArrange))
+        DataAccessTests.FreshDb()
+        Dim wPlan As String = Path.Combine(Path.GetTempPath(), "plan_" & Guid.NewGuid().ToString("N") & ".png")
+        Using wBmp As New Bitmap(800, 600)
+            wBmp.Save(wPlan)
+            wBmp.Save(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", "Jpeg", "floor.jpg"), Imaging.ImageFormat.Jpeg)
+        End Using
+        S.Exec("INSERT INTO M10_Depart (delflg, DepartCode, DepartName, yobi1, DiagramAddress, yobi4, yobi5) VALUES ('0', '0101', '総務課', '01', '" & wPlan & "', '10|10|700|500', '0|0|800|600|floor.jpg'), " &
+               "('0', '0102', '経理課', '01', '" & wPlan & "', '10|10|700|500', '0|0|800|600|floor.jpg')")
+        S.Exec("INSERT INTO M90_Config (configname, number, value, remarks, devicechange, yobi1, yobi2, yobi3, yobi4, yobi6, yobi7, yobi8, yobi12, yobi13) VALUES ('DevIcon', 1, '00', 'パソコン', '1', '1', '20', 'PC', 'PC', '12', '32', '40', 'LightBlue', 'Black')")
+        S.Exec("INSERT INTO M01_DevArrange (ArrangeCode, DepartCode, RoomCode, DeviceChange, DeviceCode, DeviceType, DeviceName, IconTop, IconTopHig, IconLeft, IconLeftWid, SplitIconTop, SplitIconLeft, other, delflg, serialno, yobi3) " &
+               "VALUES ('00000003', '0101', 'R99', '1', '0003', 'PC', 'パソコン', 200, 232, 300, 340, 190, 290, '00000003|LightBlue|Black||||PC||12|32|40|PC|パソコン|||||||', '0', 0, 'floor.jpg')")
+        S.RunMain(Sub()
+                      Using closer As New DialogCloser(DialogResult.OK)
+                          cMenu.Pf_DevArrange.PerformClick()
+                          cDevArrange.Cmb_Dep.SelectedIndex = 0
+                      End Using
+                      wCheck(cDevArrange)
+                  End Sub)
+    End Sub
+
+    Private Shared Function Icon(d As Form, wCode As Integer) As Control
+        Return d.Controls.Find("PictureBox" & wCode, False)(0)
+    End Function
+
+    Private Shared Function Scalar(wSql As String) As String
+        Dim cnn As ADODB.Connection = Nothing
+        Dim db As New ClassDB
+        db.DB_Connect(cnn, "", "")
+        Dim rs As ADODB.Recordset = cnn.Execute(wSql)
+        Scalar = If(rs.EOF, "", CStr(rs.Fields(0).Value))
+        rs.Close()
+        db.DB_Disconnect(cnn)
+    End Function
+
+    ' 端末配置で一覧の PC を図面へ置くと、棚卸管理のフロアにも種別の大きさ（40x32）で出る
+    <Fact>
+    Public Sub AnIconPlacedInDevArrange_ShowsAtItsTypesSizeOnTheInventoryFloor()
+        RunScreen(Sub(d)
+                      Dim wList As Control = Icon(d, 99)
+                      Cursor.Position = wList.PointToScreen(New Point(5, 5))
+                      S.Raise(wList, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+                      Cursor.Position = d.PointToScreen(New Point(200, 150))
+                      S.Raise(wList, "OnMouseMove", New MouseEventArgs(MouseButtons.Left, 0, 5, 5, 0))
+                      S.Raise(wList, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+                      Dim wCode As String = Scalar("SELECT arrangecode FROM M01_DevArrange WHERE arrangecode <> '00000003' AND delflg = '0'")
+                      Assert.NotEqual("", wCode)
+                      Using closer As New DialogCloser(DialogResult.OK)
+                          cMenu.Pf_DevStokDialogPreview.PerformClick()
+                          Dim wFloor As Label = cDevStokDialogPreview.flpDialogList.Controls.Cast(Of Control).SelectMany(Function(p) p.Controls.OfType(Of Label)).Single(Function(l) l.Text = "floor.jpg")
+                          S.Raise(wFloor, "OnDoubleClick", New MouseEventArgs(MouseButtons.Left, 2, 5, 5, 0))
+                      End Using
+                      Dim wIcon As PictureBox = cDevStokFloorPreview.PictureBox_Split.Controls.OfType(Of PictureBox).Single(Function(p) p.Tag IsNot Nothing AndAlso p.Tag.ToString.StartsWith(wCode))
+                      Assert.Equal(New Size(40, 32), wIcon.Size)
+                  End Sub)
+    End Sub
+
+End Class
