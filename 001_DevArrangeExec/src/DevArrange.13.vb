@@ -397,6 +397,8 @@ Partial Public Class DevArrange
         Lbl_RFIDNumber.Location = Me.PointToClient(Lbl_RFIDNumber.PointToScreen(Point.Empty))
         Me.Controls.Add(Lbl_RFIDNumber)
         Lbl_RFIDNumber.BringToFront()
+        ' Mono では移したラベルがマウスを離す（Capture は True のまま）ので、つかみ直す
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then Lbl_RFIDNumber.Capture = False : Lbl_RFIDNumber.Capture = True
     End Sub
 
     Private Sub Lbl_RFIDNumber_MouseMove(sender As Object, e As MouseEventArgs) Handles Lbl_RFIDNumber.MouseMove

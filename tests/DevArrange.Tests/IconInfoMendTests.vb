@@ -67,4 +67,46 @@ Public Class IconInfoMendTests
                   End Sub)
     End Sub
 
+    <Runtime.InteropServices.DllImport("libX11.so.6")>
+    Private Shared Function XOpenDisplay(ByVal name As IntPtr) As IntPtr
+    End Function
+    <Runtime.InteropServices.DllImport("libX11.so.6")>
+    Private Shared Function XGrabPointer(ByVal d As IntPtr, ByVal w As IntPtr, ByVal owner As Boolean, ByVal mask As UInteger, ByVal pMode As Integer, ByVal kMode As Integer, ByVal confine As IntPtr, ByVal cursor As IntPtr, ByVal time As IntPtr) As Integer
+    End Function
+    <Runtime.InteropServices.DllImport("libX11.so.6")>
+    Private Shared Function XDefaultRootWindow(ByVal d As IntPtr) As IntPtr
+    End Function
+    <Runtime.InteropServices.DllImport("libX11.so.6")>
+    Private Shared Function XUngrabPointer(ByVal d As IntPtr, ByVal time As IntPtr) As Integer
+    End Function
+    <Runtime.InteropServices.DllImport("libX11.so.6")>
+    Private Shared Function XCloseDisplay(ByVal d As IntPtr) As Integer
+    End Function
+
+    ' 画面のマウスを誰かがつかんでいるか（X サーバーに別の接続からつかみに行き、AlreadyGrabbed なら True）
+    Private Shared Function MouseHeld() As Boolean
+        Dim wDisplay As IntPtr = XOpenDisplay(IntPtr.Zero)
+        Dim wResult As Integer = XGrabPointer(wDisplay, XDefaultRootWindow(wDisplay), False, 0, 1, 1, IntPtr.Zero, IntPtr.Zero, IntPtr.Zero)
+        XUngrabPointer(wDisplay, IntPtr.Zero)
+        XCloseDisplay(wDisplay)
+        Return wResult = 1
+    End Function
+
+    ' RFID の番号を押す（Mono がラベルに送る WM_LBUTTONDOWN）と、番号を図面へ移してもラベルがマウスをつかんだまま。アイコンの上で離すと資産番号になる
+    <Fact>
+    Public Sub RfidNumber_HoldsTheMouseWhenPressed_AndItsDropOnAnIconSetsTheAssetNo()
+        RunScreen(Sub(d)
+                      Dim wNumber As Label = CType(GetType(DevArrangeExec.DevArrange).GetProperty("Lbl_RFIDNumber", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(d), Label)
+                      wNumber.Text = "E2801160600002"
+                      Dim wProc As MethodInfo = GetType(Control).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance)
+                      wProc.Invoke(wNumber, {Message.Create(wNumber.Handle, &H201, New IntPtr(1), New IntPtr(2 * 65536 + 2))})
+                      wNumber.PointToScreen(Point.Empty)      'ここまでの Mono の要求を X サーバーへ送り切る（返事を待つ問い合わせ）
+                      Dim wHeld As Boolean = MouseHeld()
+                      wNumber.Location = Icon(d, 3).Location + New Size(3, 3)
+                      wProc.Invoke(wNumber, {Message.Create(wNumber.Handle, &H202, IntPtr.Zero, New IntPtr(2 * 65536 + 2))})
+                      Assert.True(wHeld, "the number lost the mouse")
+                      Assert.Equal("E2801160600002", Scalar("SELECT assetno FROM M01_DevArrange WHERE arrangecode = '00000003'"))
+                  End Sub)
+    End Sub
+
 End Class
