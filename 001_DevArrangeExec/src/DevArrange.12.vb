@@ -27,6 +27,7 @@ Partial Public Class DevArrange
         End If
         Call Pf_RemarksSearch_Close()
         Call IconInit("On")
+        Call DispNot_DepartSquareSmallLabel()     '前の部署の小ラベルを消す（Disp_DiagramRoomIcon は "Cmb_Dep" では消さない）
         Call Disp_DiagramRoomIcon("On", "Cmb_Dep")
         Call Disp_Remarks_Init("On")
         Me.Activate()

@@ -109,4 +109,16 @@ Public Class IconInfoMendTests
                   End Sub)
     End Sub
 
+    ' 小ラベル（自部署）のある部署から、端末の無い部署へ替えると、前の部署の小ラベルは消える
+    <Fact>
+    Public Sub ChoosingAnotherDepartment_HidesTheSmallLabelsOfTheOneBefore()
+        RunScreen(Sub(d)
+                      Dim wOwn As Func(Of Label()) = Function() d.Controls.OfType(Of Label).Where(Function(l) l.Visible AndAlso System.Text.RegularExpressions.Regex.IsMatch(l.Name, "^Label_Small_DevArrange\d+$")).ToArray
+                      Assert.Equal({"PC"}, wOwn().Select(Function(l) l.Text))
+                      d.Cmb_Dep.SelectedIndex = 1
+                      Assert.Equal("経理課", d.Cmb_Dep.Text)
+                      Assert.Empty(wOwn())
+                  End Sub)
+    End Sub
+
 End Class
