@@ -13,6 +13,7 @@ Partial Public Class DevArrange
         Set_DepartName = Cmb_Dep.Text
         Call Pf_RemarksSearch_Close()
         Call IconInit("On")
+        Call DispNot_DepartSquareSmallLabel()     '前の部署の小ラベルを消す（Disp_DiagramRoomIcon は "Cmb_Dep" では消さない）
         Call Disp_DiagramRoomIcon("On", "Cmb_Dep")
         Call Disp_Remarks_Init("On")
     End Sub
@@ -397,6 +398,8 @@ Partial Public Class DevArrange
         Lbl_RFIDNumber.Location = Me.PointToClient(Lbl_RFIDNumber.PointToScreen(Point.Empty))
         Me.Controls.Add(Lbl_RFIDNumber)
         Lbl_RFIDNumber.BringToFront()
+        ' Mono では移したラベルがマウスを離す（Capture は True のまま）ので、つかみ直す
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then Lbl_RFIDNumber.Capture = False : Lbl_RFIDNumber.Capture = True
     End Sub
 
     Private Sub Lbl_RFIDNumber_MouseMove(sender As Object, e As MouseEventArgs) Handles Lbl_RFIDNumber.MouseMove
