@@ -37,7 +37,7 @@ VALUES ('ColorDialog', 0, '', '', 'Transparent', 'Black|White|Red|Blue|Green|Yel
 INSERT INTO M90_Config (configname, number, value, devicechange, yobi5, yobi6) VALUES ('DevStokTotal', 0, '', '', '480', '900');
 INSERT INTO M90_Config (configname, number, value, devicechange, yobi1, yobi2, yobi3, yobi6, yobi7) VALUES
   ('DevStokTotal', 1, '', '', '部署CD', '60', '1', '1', '16'), ('DevStokTotal', 2, '', '', '部署名', '150', '1', '2', '16'),
-  ('DevStokTotal', 3, '', '', '合計', '50', '1', '3', '64'), ('DevStokTotal', 4, '', '', '*', '50', '1', '4', '64');
+  ('DevStokTotal', 3, '', '', '合計', '80', '1', '3', '64'), ('DevStokTotal', 4, '', '', '*', '80', '1', '4', '64');
 -- ルーム名変更・部署名変更（RoomDialog）: 項目 3 コード, 4 名前（入力可）, 部署の 5 略称（入力可。棚卸集計表の部署の行に出る名前）
 INSERT INTO M90_Config (configname, number, value, devicechange, yobi1, yobi2, yobi3, yobi4, yobi6) VALUES
   ('RoomMaintenance', 0, '', '', '', '', '', '', ''), ('RoomMaintenance', 3, '', '', 'ルームコード', '100', '1', '0', '1'),
