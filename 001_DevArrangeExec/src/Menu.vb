@@ -71,6 +71,7 @@ Public Class Menu
     End Sub
 
     Private Sub Pf_End_Click(sender As Object, e As EventArgs) Handles Pf_End.Click
+        cDevArrange.NotifyIcon1.Visible = False     'タスクトレイの「終了」と同じく、アイコンを消してから終わる
         Close()
     End Sub
 
