@@ -28,7 +28,8 @@ Public Class Menu
         Text = "メニュー"
         StartPosition = FormStartPosition.Manual
         Location = New Point(0, 0)
-        ClientSize = New Size(10 * 106 + 6, 50)
+        ' 各画面は Height - 40 に開くので、ボタンの下に 40 を空けておく（画面がボタンを隠さない）
+        ClientSize = New Size(10 * 106 + 6, 50 + 40)
         FormBorderStyle = FormBorderStyle.FixedSingle
         MaximizeBox = False
     End Sub
@@ -36,6 +37,7 @@ Public Class Menu
     Private Sub Pf_DevArrange_Click(sender As Object, e As EventArgs) Handles Pf_DevArrange.Click
         cDevArrange.Show()
         cDevArrange.Activate()
+        cDevArrange.BringToFront()      '起動時に読み込んで隠した画面は、出し直してもメニューの下にいる（Mono）
     End Sub
 
     Private Sub Pf_MeVerify_Click(sender As Object, e As EventArgs) Handles Pf_MeVerify.Click
