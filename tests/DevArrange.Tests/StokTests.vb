@@ -181,7 +181,8 @@ Public Class StokTests
             MainProc.cShapeSelector.Close()
             Dim shape As PictureBox = stok.PictureBox_Split.Controls.OfType(Of PictureBox).Single(Function(p) p.Name.StartsWith("PicShape"))
             Dim size As Func(Of String) = Function() Query("SELECT roomleft || '|' || roomtop || '|' || roomwidth || '|' || roomheigth FROM M02_Room WHERE departcode = 'floor.jpg'")
-            Assert.Equal("576|406|100|100", size())
+            ' 新しい図形は画面に見えている図面の中ほどに置かれる（メニューの下に開いた画面の位置による）
+            Assert.Equal("576|386|100|100", size())
             Raise(shape, "OnMouseDown", Mouse())
             Raise(shape, "OnMouseUp", Mouse())
             Assert.True(stok.ShapeHandleD.Visible)
@@ -189,14 +190,14 @@ Public Class StokTests
             Raise(stok.ShapeHandleD, "OnMouseMove", Mouse(y:=42))
             Raise(stok.ShapeHandleD, "OnMouseUp", Mouse(y:=42))
             ' 縦横比は固定：幅も同じだけ伸び、左右の中心（626）は動かない
-            Assert.Equal("556|406|140|140", size())
+            Assert.Equal("556|386|140|140", size())
             Raise(shape, "OnMouseDown", Mouse())
             Raise(shape, "OnMouseUp", Mouse())
             Raise(stok.ShapeHandleR, "OnMouseDown", Mouse(x:=2))
             Raise(stok.ShapeHandleR, "OnMouseMove", Mouse(x:=-18))
             Raise(stok.ShapeHandleR, "OnMouseUp", Mouse(x:=-18))
-            Assert.Equal("556|416|120|120", size())
-            Assert.Equal(New Rectangle(556, 416, 120, 120), shape.Bounds)
+            Assert.Equal("556|396|120|120", size())
+            Assert.Equal(New Rectangle(556, 396, 120, 120), shape.Bounds)
             CloseAll()
         End Using
     End Sub
