@@ -117,27 +117,6 @@ Partial Public Class DevArrangeTests
                   End Sub)
     End Sub
 
-    ' 切出し画面（倍率が働く所）で、倍率のコンボが見えていて、切出しの図面より手前にある
-    <Fact>
-    Public Sub SplitView_ShowsTheScaleComboOnTop()
-        Dim wFloor As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", "Jpeg", "floor.jpg")
-        Using b As New Bitmap(800, 600)
-            b.Save(wFloor, Imaging.ImageFormat.Jpeg)
-        End Using
-        RunScreen(Sub(d)
-                      d.Pf_NextDep.PerformClick()
-                      Using closer As New DialogCloser(DialogResult.OK)
-                          closer.Before = Sub(f)
-                                              If TypeOf f Is FrmImgDialog Then CType(f, FrmImgDialog).LblFilePath.Text = wFloor : CType(f, FrmImgDialog).BtnOK.PerformClick()
-                                          End Sub
-                          d.Pf_DiagramSplit.PerformClick()
-                      End Using
-                      Assert.True(d.PictureBox_Split.Visible)
-                      Assert.True(d.Panel_DispScaling.Visible)
-                      Assert.True(d.Controls.GetChildIndex(d.Panel_DispScaling) < d.Controls.GetChildIndex(d.Panel_Base2))
-                  End Sub)
-    End Sub
-
     ' タスクトレイのアイコンは、アイコンとメニューを持って出ている
     <Fact>
     Public Sub TrayIcon_IsShownWithItsIconAndMenu()

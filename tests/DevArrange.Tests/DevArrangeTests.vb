@@ -171,6 +171,9 @@ Public Class DevArrangeTests
                           d.Pf_DiagramSplit.PerformClick()
                       End Using
                       Assert.True(d.PictureBox_Split.Visible)
+                      ' 倍率のコンボは見えていて、切出しの図面より手前にある
+                      Assert.True(d.Panel_DispScaling.Visible)
+                      Assert.True(d.Controls.GetChildIndex(d.Panel_DispScaling) < d.Controls.GetChildIndex(d.Panel_Base2))
                       d.Cmb_DispScaling.SelectedIndex = d.Cmb_DispScaling.FindStringExact("200%")
                       Assert.Equal(1600, d.PictureBox_Split.Width)
                       S.Raise(d.PictureBox_Split, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 10, 10, 0))
