@@ -35,14 +35,36 @@ Public Class DialogCloser
         For i As Integer = Application.OpenForms.Count - 1 To 0 Step -1
             Dim f As Form = Application.OpenForms(i)
             If _known.Contains(f) OrElse Not f.Modal Then Continue For
-            ' Mono's message box draws its text itself and keeps it in a private field
-            Dim msg = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-            Texts.Add(If(msg IsNot Nothing, CStr(msg.GetValue(f)), f.Text))
-            If Before IsNot Nothing Then Before(f)
-            If Result <> DialogResult.None Then f.DialogResult = Result
+            ' Mono のファイルダイアログは縮小画像を作るスレッドが錠を持ったまま画面を待つので、その間に
+            ' 「Save」を押すと止まる。錠が取れた時だけ操作する（取れない時は次の tick で）
+            Dim wLock As Object = ThumbnailLock(f)
+            If wLock IsNot Nothing AndAlso Not Threading.Monitor.TryEnter(wLock) Then Exit For
+            Try
+                ' Mono's message box draws its text itself and keeps it in a private field
+                Dim msg = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                Texts.Add(If(msg IsNot Nothing, CStr(msg.GetValue(f)), f.Text))
+                If Before IsNot Nothing Then Before(f)
+                If Result <> DialogResult.None Then f.DialogResult = Result
+            Finally
+                If wLock IsNot Nothing Then Threading.Monitor.Exit(wLock)
+            End Try
             Exit For
         Next
     End Sub
+
+    ' Mono の MWFFileView が縮小画像を作っている時、その作成器の錠
+    Private Shared Function ThumbnailLock(c As Control) As Object
+        For Each child As Control In c.Controls
+            If child.GetType().Name = "MWFFileView" Then
+                Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+                Dim creator As Object = child.GetType().GetField("thumbCreator", flags).GetValue(child)
+                Return creator?.GetType().GetField("lockobject", flags).GetValue(creator)
+            End If
+            Dim found As Object = ThumbnailLock(child)
+            If found IsNot Nothing Then Return found
+        Next
+        Return Nothing
+    End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
         _timer.Stop()
