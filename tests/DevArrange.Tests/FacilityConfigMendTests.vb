@@ -146,6 +146,30 @@ Public Class FacilityConfigMendTests
                            End Sub)
     End Sub
 
+    ' 試用版：補充処理は見本の補充物品を出し、2品の補充を記録すると次に開いたとき前回補充日が出る
+    <Fact>
+    Public Sub MeReplenish_OnTheTrialDatabase_RecordsTwoItems_AndShowsTheirLastDate()
+        TrialDataTests.TrialDb()
+        StartTests.Exec("INSERT INTO M01_DevArrange (ArrangeCode, DepartCode, RoomCode, DeviceChange, DeviceCode, DeviceType, DeviceName, delflg) VALUES ('00000001', '0101', 'F01', '1', '0001', 'PC', 'パソコン', '0')")
+        StartTests.RunMain(Sub()
+                               Using New DialogCloser(DialogResult.OK)
+                                   Dim f As MeReplenish = OpenReplenish()
+                                   For Each wItem In {"トナー", "用紙 A4"}
+                                       Dim wRow As Integer = If(wItem = "トナー", 0, 1)
+                                       Click(f.GridMain, 3, wRow, MouseButtons.Right)
+                                       Raise(f.GridMenu, "OnItemClicked", New ToolStripItemClickedEventArgs(f.GridMenu.Items.Cast(Of ToolStripItem).Single(Function(i) i.Text = wItem)))
+                                       Click(f.GridMain, 2, wRow)
+                                   Next
+                                   Assert.Equal("1,700", f.LblTotalPrice.Text)
+                                   f.Pf_OK.PerformClick()
+                                   f.Close()
+                                   cMeReplenish = Nothing
+                                   f = OpenReplenish()
+                                   Assert.Equal({Now.ToString("yyyy/MM/dd"), Now.ToString("yyyy/MM/dd"), ""}, Enumerable.Range(0, 3).Select(Function(r) CStr(f.GridMain(5, r).Value)))
+                               End Using
+                           End Sub)
+    End Sub
+
     <Fact>
     Public Sub MeVerify_AndMeReplenish_OpenBelowTheMenu()
         Seed()

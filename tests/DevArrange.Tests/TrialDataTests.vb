@@ -109,4 +109,23 @@ Public Class TrialDataTests
                       Assert.Equal({"定期点検", "臨時点検", "故障対応"}, cMenu.cMeVerify.CmbVerifyDiv.Items.Cast(Of String))
                   End Sub)
     End Sub
+
+    ' 試用版：部署のルームが図面に出て、ルーム変更（ルームのラベルの右クリック）で名前を変えられる
+    <Fact>
+    Public Sub RoomRename_OnTheTrialDatabase_RenamesTheDepartmentsRoom()
+        TrialDb()
+        S.RunMain(Sub()
+                      Dim wDev = ShowDepartment("0102", "医事課")
+                      Dim wRoom As Control = wDev.Controls.Find("Label_Room2", False)(0)
+                      Assert.Equal("F02診察室", wRoom.Text)
+                      S.Raise(wRoom, "OnMouseDown", New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0))
+                      MaintenanceTests.OnDialog(Of RoomDialog)(Sub() S.Raise(wDev.ContextMenuStrip2, "OnItemClicked", New ToolStripItemClickedEventArgs(wDev.ルーム保守ToolStripMenuItem)),
+                                              Sub(f)
+                                                  f.DataGridView1(1, 1).Value = "処置室"
+                                                  f.BtnOK.PerformClick()
+                                              End Sub)
+                      ' ラベルは保存した行を読み直して出る
+                      Assert.Equal("F02処置室", wRoom.Text)
+                  End Sub)
+    End Sub
 End Class

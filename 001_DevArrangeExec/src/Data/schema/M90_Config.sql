@@ -52,7 +52,7 @@ INSERT INTO M90_Config (configname, number, value, devicechange, yobi1, yobi2, y
   ('DetailListInput', 1, '', '', '1', '50', '1', 'No', '', '0', '64', '3', 'Num', 'number'),
   ('DetailListInput', 2, '', '', '2', '150', '1', '項目名', '', '1', '16', '', 'Col', 'Yobi1'),
   ('DetailListInput', 3, '', '', '3', '60', '1', '幅', '', '1', '64', '3', 'Wid', 'Yobi2'),
-  ('DetailListInput', 4, '一覧1', '', '4', '60', '1', '一覧1の位置', '', '1', '64', '3', 'Col', 'Yobi10');
+  ('DetailListInput', 4, '一覧1', '', '4', '130', '1', '一覧1の位置(999:なし)', '', '1', '64', '3', 'Col', 'Yobi10');
 -- 端末一覧の項目（DevArrangeName）: value 端末配置マスタの項目, yobi1 見出し, yobi2 幅, yobi10 一覧1の位置, yobi6 フィルター条件入力の欄の位置
 INSERT INTO M90_Config (configname, number, value, devicechange, yobi1, yobi2, yobi10, yobi6) VALUES
   ('DevArrangeName', 1, 'DeviceCode', '', '端末CD', '60', '1', '1'), ('DevArrangeName', 2, 'DeviceName', '', '端末名称', '150', '2', '2'),

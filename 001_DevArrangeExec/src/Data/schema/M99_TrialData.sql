@@ -27,3 +27,18 @@ UPDATE M90_Config SET yobi45 = '3', yobi46 = '2' WHERE configname = 'DevArrangeN
 UPDATE M90_Config SET yobi45 = '4', yobi46 = '2' WHERE configname = 'DevArrangeName' AND value = 'DeviceName';
 UPDATE M90_Config SET yobi45 = '5', yobi46 = '2' WHERE configname = 'DevArrangeName' AND value = 'Assetno';
 INSERT INTO M90_Config (configname, number, value, devicechange, yobi1, yobi2, yobi45, yobi46) VALUES ('DevArrangeName', 4, 'ArrangeCode', '', '配置コード', '80', '2', '2');
+
+-- ルーム: コードの2～3文字目が図面上の位置（F01 → 1）。RoomLeft～RoomLeftWid, RoomTop～RoomTopHig は端末配置の画面の座標で、
+-- 図面（切出しの 800x600）は画面の (6, 76) から。yobi1/yobi2 は図面を動かす前の左・上（フロア図面に出す位置）
+INSERT INTO M02_Room (delflg, DepartCode, RoomCode, RoomName, line, RoomLeft, RoomLeftWid, RoomWidth, RoomTop, RoomTopHig, RoomHeigth, yobi1, yobi2) VALUES
+  ('0', '0101', 'F01', '会議室', 1, 56, 356, 300, 126, 326, 200, '56', '126'), ('0', '0101', 'F02', '書庫', 2, 406, 656, 250, 126, 326, 200, '406', '126'),
+  ('0', '0102', 'F01', '受付', 1, 56, 356, 300, 126, 326, 200, '56', '126'), ('0', '0102', 'F02', '診察室', 2, 406, 656, 250, 126, 326, 200, '406', '126'),
+  ('0', '0103', 'F01', 'サーバー室', 1, 56, 356, 300, 126, 326, 200, '56', '126'), ('0', '0103', 'F02', '事務室', 2, 406, 656, 250, 126, 326, 200, '406', '126');
+
+-- 補充物品（S01）: namecode 資産名称コード, shortname2 単価, linkdivision1 区分。補充処理は一覧1（DevIcon yobi30 "List1"）の
+-- 位置（yobi6）101 以上の FacilityAssetsName の行を補充の枠とし、value の端末の項目に補充を記録する（yobi8 分類）
+INSERT INTO M09_Name (namedivision, namecode, namename, linkdivision1, shortname1, shortname2, line) VALUES
+  ('S01', 'S001', 'トナー', '消耗品', '', '1200', 1), ('S01', 'S002', '用紙 A4', '消耗品', '', '500', 2), ('S01', 'S003', 'マウス', '備品', '', '800', 3);
+INSERT INTO M90_Config (configname, number, value, yobi1, yobi2, yobi6, yobi8) VALUES
+  ('FacilityAssetsName', 9, 'yobi40', '補充1', '60', '101', '消耗品'), ('FacilityAssetsName', 10, 'yobi41', '補充2', '60', '102', '消耗品'),
+  ('FacilityAssetsName', 11, 'yobi42', '補充3', '60', '103', '備品');
