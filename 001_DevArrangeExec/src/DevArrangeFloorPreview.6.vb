@@ -148,6 +148,7 @@ Partial Public Class DevArrangeFloorPreview
             Case Else
                 Exit Sub
         End Select
+        myPath.CloseFigure()
         targetControl.Region = New Region(myPath)
     End Sub
 

@@ -173,8 +173,8 @@ Partial Public Class DevStokFloorPreview
                                                    ani2 - lineSize * 2,
                                                    ani2 - lineSize * 2))
 
-            ' Polygon cases take no lineSize and have no hole. The figure is closed when filled
-            ' into the Region. Width and Height scale separately, so the shape stretches with the
+            ' Polygon cases take no lineSize and have no hole. The figure is closed before the
+            ' Region is made. Width and Height scale separately, so the shape stretches with the
             ' box.
             Case "Triangle"
                 wk_W = targetControl.Width
@@ -274,6 +274,7 @@ Partial Public Class DevStokFloorPreview
                                                    CInt(wk_W * 0.56),
                                                    CInt(wk_H * 0.56)))
         End Select
+        shapeTemp.CloseFigure()
         targetControl.Region = New Region(shapeTemp)
 
     End Sub

@@ -6,7 +6,7 @@ Imports DevClassLib
 ''' <summary>
 ''' フロア図面の画面（DiagramDialogPreview・FloorPreview・FloorPlot・FloorCircle・棚卸）の直した不具合：
 ''' フィルター、上書きの確認、プリンタの無い印刷、部署図面、図面の無い部署、つないだボタン、アイコンのメニュー、
-''' コメントの文字数、小窓の位置。FloorJobsTests の手順を使い、データは FloorScreensTests.Setup のもの。
+''' コメントの文字数、小窓の位置、図形の形、図形選択を閉じる。FloorJobsTests の手順を使い、データは FloorScreensTests.Setup のもの。
 ''' </summary>
 Partial Public Class FloorJobsTests
 
@@ -249,6 +249,28 @@ Partial Public Class FloorJobsTests
             cDevStokIconTree.Close()
             cDevStokIconPlot.Close()
             cDevStokFloorPreview.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Shapes_AStarIsCutToItsShape_InBothFloorScreens()
+        Dim jpg As String = FloorScreensTests.Setup()
+        Using New DialogCloser(DialogResult.OK)
+            cDevStokFloorPreview = New DevStokFloorPreview("", "", jpg, "", "U01")
+            cDevArrangeFloorPreview = New DevArrangeFloorPreview("", "", jpg, "")
+            For Each f As Form In {cDevStokFloorPreview, cDevArrangeFloorPreview}
+                f.Show()
+                Dim button As Func(Of String, Button) = Function(n) CType(AllControls(f).Single(Function(x) x.Name = n), Button)
+                button("Pf_Shape").PerformClick()
+                cShapeSelector.LstShape.SelectedItem = "Star"
+                ' 星の形の領域（空なら描かれない）で、箱の角は外
+                Dim star As PictureBox = AllControls(f).OfType(Of PictureBox).Last(Function(p) p.Name.StartsWith("PicShape"))
+                Using g As Graphics = star.CreateGraphics()
+                    Assert.False(star.Region.IsEmpty(g), f.Text)
+                End Using
+                Assert.False(star.Region.IsVisible(2, 2), f.Text)
+                button("Pf_Close").PerformClick()
+            Next
         End Using
     End Sub
 
