@@ -107,6 +107,7 @@ Partial Public Class DevArrangeFloorPreview
     Private Sub Pf_Close_Click(sender As Object, e As EventArgs) Handles Pf_Close.Click
         If IsInputWaiting("", True) Then Exit Sub
         If DevArrangeTreeViewInstance IsNot Nothing AndAlso Not DevArrangeTreeViewInstance.IsDisposed Then DevArrangeTreeViewInstance.Close()
+        If MainProc.cShapeSelector IsNot Nothing Then MainProc.cShapeSelector.Close()
         Dim cCom As New ClassCommon
         cCom.All_UNload(Me)
         Me.Close()

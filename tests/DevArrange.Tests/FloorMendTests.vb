@@ -274,4 +274,18 @@ Partial Public Class FloorJobsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub Preview_CloseTheFloor_ClosesTheShapeChooser()
+        Dim jpg As String = FloorScreensTests.Setup()
+        Using New DialogCloser(DialogResult.OK)
+            cDevArrangeFloorPreview = New DevArrangeFloorPreview("", "", jpg, "")
+            cDevArrangeFloorPreview.Show()
+            cDevArrangeFloorPreview.Pf_Shape.PerformClick()
+            Dim chooser As ShapeSelector = cShapeSelector
+            Assert.True(chooser.Visible)
+            cDevArrangeFloorPreview.Pf_Close.PerformClick()
+            Assert.True(chooser.IsDisposed)
+        End Using
+    End Sub
+
 End Class
