@@ -363,6 +363,8 @@ Public Class DevStokTotal
         Next
         ' The font scales too; for example, 9.75 at 120% gives 11.7 points.
         DepGridView.Font = New System.Drawing.Font(DepGrid_FontName, DepGrid_FontSize * (Val(r_scale) / 100))
+        ' Mono の AutoSize は見出しを1行の高さのままにするので、.NET と同じく2行の見出し（vbCrLf & 台数 など）の高さにする
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then DepGridView.ColumnHeadersHeight = TextRenderer.MeasureText(vbCrLf & wToku(0), DepGridView.ColumnHeadersDefaultCellStyle.Font).Height + 4
         DepGridView.AllowUserToDeleteRows = False
         DepGridView.AllowUserToAddRows = False
         DepGridView.AllowUserToResizeRows = False
