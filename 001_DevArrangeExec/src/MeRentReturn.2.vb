@@ -100,6 +100,7 @@ Partial Public Class MeRentReturn
                 CmbRoom.SelectedIndex = CmbRoom.FindString(wRent(1) & " ")
                 TxtUser.Text = wRent(2)
                 TxtDate1.Text = wRent(3)
+                TxtDate2.Text = wRent(4)
             End If
         End If
         LblProcMode.Text = If(ProcMode = "Return", "返却", "貸出")
