@@ -844,7 +844,7 @@ Partial Public Class DevArrange
     End Sub
 
     ''' <summary>
-    ''' 図面枠・コメント欄・アイコン一覧の大きさと位置。保存値（All_load）が無ければ設定マスタ Diagram（yobi3/4 図面、yobi5/6 コメント欄）。
+    ''' 図面枠・コメント欄・アイコン一覧の大きさと位置。保存値（All_load）が無ければ設定マスタ Diagram（yobi3/4 図面、yobi5/6 コメント欄、幅は設計の幅以上）。
     ''' w_Load "On" はフォームの大きさも合わせる、w_Undo "On" は分割表示から戻ったとき
     ''' </summary>
     Private Sub Frm_initialConfig(ByVal w_Load As String, ByVal w_Undo As String, ByVal w_Scale As Decimal)
@@ -854,7 +854,7 @@ Partial Public Class DevArrange
             R_PanelHeight = R_BaseHeight + 6 : R_PanelWidth = R_BaseWidth + 2
         End If
         If R_RemarksHeight <= 0 Then R_RemarksHeight = Math.Max(100, Val(Diagram_config(0).M90_yobi5))
-        If R_RemarksWidth <= 0 Then R_RemarksWidth = Math.Max(150, Val(Diagram_config(0).M90_yobi6))
+        If R_RemarksWidth <= 0 Then R_RemarksWidth = Math.Max(PictureBox_Remarks.Width, Val(Diagram_config(0).M90_yobi6))
         Panel_Base.SetBounds(5, 73, R_PanelWidth * w_Scale, R_PanelHeight * w_Scale)
         PictureBox_Base.SetBounds(6, 76, R_BaseWidth * w_Scale, R_BaseHeight * w_Scale)
         PictureBox_Remarks.Size = New Size(R_RemarksWidth, R_RemarksHeight)

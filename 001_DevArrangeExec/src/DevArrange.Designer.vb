@@ -202,7 +202,7 @@ Partial Class DevArrange
         Place(Label3, "", 2, 28, 300, 40) : Label3.Visible = False
         Place(Label4, "", 600, 640, 200, 24) : Label4.Visible = False
         Place(DepartTreeView, "", 0, 0, 202, 400) : DepartTreeView.CheckBoxes = True : DepartTreeView.Visible = False
-        Place(PictureBox_Remarks, "", 808, 73, 200, 300) : PictureBox_Remarks.BackColor = Color.LightYellow : PictureBox_Remarks.Visible = False
+        Place(PictureBox_Remarks, "", 808, 73, 250, 300) : PictureBox_Remarks.BackColor = Color.LightYellow : PictureBox_Remarks.Visible = False
         Place(Pf_Remarks1, "コメント１", 0, 0, 64, 24) : Place(Pf_Remarks2, "コメント２", 0, 0, 64, 24) : Place(Pf_Remarks3, "コメント３", 0, 0, 64, 24)
         Pf_Remarks1.Visible = False : Pf_Remarks2.Visible = False : Pf_Remarks3.Visible = False
         Place(Dep_GridView, "", 5, 73, 600, 300) : Dep_GridView.Columns.AddRange({Column1, Column2}) : Dep_GridView.Visible = False
