@@ -169,7 +169,7 @@ Partial Class DevArrange
         ' 図面と、その右のアイコン一覧・RFID・貸出返却
         Place(Panel_Base, "", 5, 73, 802, 606) : Panel_Base.BorderStyle = BorderStyle.FixedSingle
         Place(PictureBox_Base, "", 6, 76, 800, 600)
-        Place(Panel_Count, "", 810, 73, 270, 400) : Panel_Count.BorderStyle = BorderStyle.FixedSingle
+        Place(Panel_Count, "", 810, 110, 270, 363) : Panel_Count.BorderStyle = BorderStyle.FixedSingle
         Place(Panel_process, "", 810, 476, 270, 110)
         Place(Pf_RFIDConnect, "RFID接続", 2, 2, 80, 24) : Place(Pf_RFIDRead, "RFID読取", 84, 2, 80, 24)
         Place(groupBox_information, "読取情報", 2, 28, 264, 78)
