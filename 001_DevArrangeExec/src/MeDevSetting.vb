@@ -24,6 +24,7 @@ Public Class MeDevSetting
     End Sub
 
     Private Sub Me_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        Location = New Point(2, cMenu.Top + cMenu.Height - 40)
         Dim cDev As New ClassDevArrange
         cDev.KeyD_DevArrange.M01_ArrangeCode = R_ArrangeCode
         If cDev.DeviceSelect(13, cDev.KeyD_DevArrange, "") = "OK" Then
