@@ -1121,11 +1121,11 @@ Public Class DetailListInput
                                 End If
                             Else
                                 If MeisaiGridView.Columns(Col).HeaderText.Contains("999") Then
-                                    ' Accepts 999, or a value above 0 and below wNameConfig_Cnt,
-                                    ' the last record index.
-                                    If CInt(TextValue) = 999 OrElse (CInt(TextValue) > 0 AndAlso CInt(TextValue) < wNameConfig_Cnt) Then
+                                    ' Accepts 999, or a position from 1 to the item count (wNameConfig_Cnt is the
+                                    ' last record index).
+                                    If CInt(TextValue) = 999 OrElse (CInt(TextValue) > 0 AndAlso CInt(TextValue) <= wNameConfig_Cnt + 1) Then
                                     Else
-                                        Err = "999または1～" & wNameConfig_Cnt & "までの数字を入力してください。"
+                                        Err = "999または1～" & wNameConfig_Cnt + 1 & "までの数字を入力してください。"
                                         CheckText = True
                                     End If
                                 Else
@@ -1164,7 +1164,7 @@ Public Class DetailListInput
                                 End If
                             Else
                                 If MeisaiGridView.Columns(Col).HeaderText.Contains("999") Then
-                                    Err = "999または1～" & wNameConfig_Cnt & "までの数字を入力してください。"
+                                    Err = "999または1～" & wNameConfig_Cnt + 1 & "までの数字を入力してください。"
                                     CheckText = True
                                 Else
                                     If TextValue.Trim <> "" Then

@@ -162,18 +162,22 @@ Public Class MaintenanceTests
         CloseAll()
     End Sub
 
-    ' 一覧1の位置の見出しに 999 があるので、位置は 999 か項目の数までに限られる（範囲外の位置でプレビューが落ちない）
+    ' 一覧1の位置の見出しに 999 があるので、位置は 999 か 1～項目の数に限られる（範囲外の位置でプレビューが落ちない）
     <Fact>
     Public Sub DetailListInput_APositionBeyondTheItemsIsRefused()
         Setup()
         Using closer As New DialogCloser(DialogResult.OK)
             MainProc.cMaintenance.Pf_DetailListInput.PerformClick()
-            EditCell(MainProc.cDetailListInput.MeisaiGridView, 3, 2, "5", 0)
-            Assert.Equal({"999または1～2までの数字を入力してください。"}, closer.Texts)
+            Dim wGrid As DataGridView = MainProc.cDetailListInput.MeisaiGridView
+            EditCell(wGrid, 3, 2, "5", 0)
+            Assert.Equal({"999または1～3までの数字を入力してください。"}, closer.Texts)
             Assert.Equal("3", Value("SELECT yobi10 FROM M90_Config WHERE configname = 'DevArrangeName' AND number = 3"))
-            ' 閉じるときも同じメッセージが出るので、閉じるまで答える
-            CloseAll()
+            ' 項目の数（3）までの位置は通る
+            EditCell(wGrid, 3, 2, "2", 0)
+            Assert.Single(closer.Texts)
+            Assert.Equal("2", Value("SELECT yobi10 FROM M90_Config WHERE configname = 'DevArrangeName' AND number = 3"))
         End Using
+        CloseAll()
     End Sub
 
     <Fact>
