@@ -85,6 +85,8 @@ Partial Public Class DevArrangeFloorPreview
   ''' <remarks></remarks>
   Private Sub ContextMenuStrip4_ItemClicked(sender As Object, e As ToolStripItemClickedEventArgs) Handles ContextMenuStrip4.ItemClicked
 
+    Me.ContextMenuStrip4.Visible = False
+    Me.ContextMenuStrip4.Close()
     ' Dispatch is by menu caption, so renaming a menu item silently disables its action.
     Dim wTitle = e.ClickedItem.Text
     Select Case wTitle

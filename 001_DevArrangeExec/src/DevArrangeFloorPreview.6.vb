@@ -149,7 +149,14 @@ Partial Public Class DevArrangeFloorPreview
                 Exit Sub
         End Select
         myPath.CloseFigure()
-        targetControl.Region = New Region(myPath)
+        ' Mono の New Region(path) は Alternate の塗りを見ず外側の図形を塗りつぶすため、図形を一つずつ Xor して内側を抜く
+        Dim shapeRegion As New Region(New Rectangle(0, 0, 0, 0))
+        Dim pathIterator As New GraphicsPathIterator(myPath), subPath As New GraphicsPath
+        For i As Integer = 1 To pathIterator.SubpathCount
+            pathIterator.NextSubpath(subPath, False)
+            shapeRegion.Xor(subPath)
+        Next
+        targetControl.Region = shapeRegion
     End Sub
 
     Private Sub PicShape_MouseDown(sender As Object, e As MouseEventArgs)

@@ -275,7 +275,14 @@ Partial Public Class DevStokFloorPreview
                                                    CInt(wk_H * 0.56)))
         End Select
         shapeTemp.CloseFigure()
-        targetControl.Region = New Region(shapeTemp)
+        ' Mono の New Region(path) は Alternate の塗りを見ず外側の図形を塗りつぶすため、図形を一つずつ Xor して内側を抜く
+        Dim shapeRegion As New Region(New Rectangle(0, 0, 0, 0))
+        Dim pathIterator As New Drawing2D.GraphicsPathIterator(shapeTemp), subPath As New Drawing2D.GraphicsPath
+        For i As Integer = 1 To pathIterator.SubpathCount
+            pathIterator.NextSubpath(subPath, False)
+            shapeRegion.Xor(subPath)
+        Next
+        targetControl.Region = shapeRegion
 
     End Sub
 

@@ -99,6 +99,7 @@ Partial Public Class MeRentReturn
                 CmbDepart.SelectedIndex = Array.FindIndex(DepartMaster, Function(d) d.DepartCode = wRent(0))
                 CmbRoom.SelectedIndex = CmbRoom.FindString(wRent(1) & " ")
                 TxtUser.Text = wRent(2)
+                Call TxtUser_Validating(TxtUser, Nothing)
                 TxtDate1.Text = wRent(3)
                 TxtDate2.Text = wRent(4)
             End If

@@ -196,13 +196,13 @@ Public Class FacilityMeTests
     <Fact>
     Public Sub MeRentReturn_ALentDevice_ShowsItsLendAndReturnDates()
         Setup()
-        StartTests.Exec("UPDATE M01_DevArrange SET yobi51 = 'D001|R01|U01|26/12/01 (火) 09:00|26/12/20 (日) 10:00' WHERE ArrangeCode = 'A0000002'")
+        StartTests.Exec("UPDATE M01_DevArrange SET yobi51 = 'D001|R01|suzuki|26/12/01 (火) 09:00|26/12/20 (日) 10:00' WHERE ArrangeCode = 'A0000002'")
         Using New DialogCloser(DialogResult.OK)
             cMenu.Pf_MeRentReturn.PerformClick()
             Dim f As MeRentReturn = cMenu.cMeRentReturn
             f.TxtDevice.Text = "A0000002"
             Raise(f.TxtDevice, "OnValidating", New CancelEventArgs)
-            Assert.Equal({"返却", "26/12/01 (火) 09:00", "26/12/20 (日) 10:00"}, {f.LblProcMode.Text, f.TxtDate1.Text, f.TxtDate2.Text})
+            Assert.Equal({"返却", "suzuki", "", "26/12/01 (火) 09:00", "26/12/20 (日) 10:00"}, {f.LblProcMode.Text, f.TxtUser.Text, f.LblUser.Text, f.TxtDate1.Text, f.TxtDate2.Text})
             CloseAll()
         End Using
     End Sub

@@ -269,6 +269,10 @@ Partial Public Class FloorJobsTests
                     Assert.False(star.Region.IsEmpty(g), f.Text)
                 End Using
                 Assert.False(star.Region.IsVisible(2, 2), f.Text)
+                ' 長方形は枠だけの領域：中央は外、縁は内（図面が中に見える）
+                cShapeSelector.LstShape.SelectedItem = "Rectangle"
+                Dim box As PictureBox = AllControls(f).OfType(Of PictureBox).Last(Function(p) p.Name.StartsWith("PicShape"))
+                Assert.Equal({False, True}, {box.Region.IsVisible(box.Width \ 2, box.Height \ 2), box.Region.IsVisible(1, box.Height \ 2)})
                 button("Pf_Close").PerformClick()
             Next
         End Using
