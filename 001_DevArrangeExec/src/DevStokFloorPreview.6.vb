@@ -446,6 +446,8 @@ Partial Public Class DevStokFloorPreview
     '　アイコン選択後の右クリックメニュー
     '------------------------------------------------------------------------------------------
     Private Sub ContextMenuStrip4_ItemClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.ToolStripItemClickedEventArgs) Handles ContextMenuStrip4.ItemClicked
+        Me.ContextMenuStrip4.Visible = False
+        Me.ContextMenuStrip4.Close()
         Select Case e.ClickedItem.Text
             Case "表示イメージ出力"
                 SaveFloorImageClient("Floor", False)
