@@ -273,22 +273,11 @@ Partial Public Class FloorJobsTests
                 cShapeSelector.LstShape.SelectedItem = "Rectangle"
                 Dim box As PictureBox = AllControls(f).OfType(Of PictureBox).Last(Function(p) p.Name.StartsWith("PicShape"))
                 Assert.Equal({False, True}, {box.Region.IsVisible(box.Width \ 2, box.Height \ 2), box.Region.IsVisible(1, box.Height \ 2)})
+                ' フロアを閉じると図形選択も閉じる
+                Dim chooser As ShapeSelector = cShapeSelector
                 button("Pf_Close").PerformClick()
+                Assert.True(chooser.IsDisposed, f.Text)
             Next
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub Preview_CloseTheFloor_ClosesTheShapeChooser()
-        Dim jpg As String = FloorScreensTests.Setup()
-        Using New DialogCloser(DialogResult.OK)
-            cDevArrangeFloorPreview = New DevArrangeFloorPreview("", "", jpg, "")
-            cDevArrangeFloorPreview.Show()
-            cDevArrangeFloorPreview.Pf_Shape.PerformClick()
-            Dim chooser As ShapeSelector = cShapeSelector
-            Assert.True(chooser.Visible)
-            cDevArrangeFloorPreview.Pf_Close.PerformClick()
-            Assert.True(chooser.IsDisposed)
         End Using
     End Sub
 

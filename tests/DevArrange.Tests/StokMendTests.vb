@@ -113,18 +113,6 @@ Partial Public Class StokTests
             Assert.Equal({"台数", "資産数", "棚卸数"}, Enumerable.Range(6, 3).Select(Function(i) grid.Columns(i).HeaderText.Trim).ToArray)
             Dim row As DataGridViewRow = grid.Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells(1).Value).Contains("総合計"))
             Assert.Equal({"2", "2", "1"}, Enumerable.Range(6, 3).Select(Function(i) CStr(row.Cells(i).Value)).ToArray)
-            MainProc.cDevStokTotal.Pf_Close.PerformClick()
-            CloseAll()
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub Totals_TheHeaderRowIsAsTallAsItsTwoLineTexts()
-        Using New DialogCloser(DialogResult.OK)
-            FloorScreensTests.Setup()
-            MainProc.cMenu.Show()
-            MainProc.cMenu.Pf_DevStokTotal.PerformClick()
-            Dim grid As DataGridView = MainProc.cDevStokTotal.DepGridView
             ' 見出しの2行目（台数・資産数・棚卸数）まで入る高さ
             Assert.InRange(grid.ColumnHeadersHeight, TextRenderer.MeasureText(grid.Columns(6).HeaderText, grid.ColumnHeadersDefaultCellStyle.Font).Height, 100)
             MainProc.cDevStokTotal.Pf_Close.PerformClick()
