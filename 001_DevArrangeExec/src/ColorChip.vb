@@ -28,8 +28,9 @@ Public Class ColorChip
             Return _Selected
         End Get
         Set(Value As Boolean)
-            ' Each set doubles or halves the current height, for example 23 becomes 46 and then 23
+            ' Each change of state doubles or halves the current height, for example 23 becomes 46 and then 23
             ' again.
+            If Value = _Selected Then Exit Property
             _Selected = Value
             If _Selected Then
                 Me.Height = Me.Height * 2
