@@ -14,8 +14,8 @@ Public Class ColorDialog
     Private Set_BackColor As Color      '背景色
     Private Set_Dialog As Boolean        '[TRUE :設定画面 ]
 
-    Dim wBackColor() As String
-    Dim wForeColor() As String
+    Dim wBackColor() As String = New String() {}
+    Dim wForeColor() As String = New String() {}
     Dim wForeColorWhite() As String
 
     Dim wItemsB As Integer
@@ -240,8 +240,13 @@ Public Class ColorDialog
         g.DrawString(Set_Char2, ff, FontBrush2, 0, CSng(linePt))
 
         g.Dispose()
+        ff.Dispose()
+        FontBrush.Dispose()
+        FontBrush2.Dispose()
 
+        Dim oldImage As Image = Pic_Icon.Image
         Pic_Icon.Image = bmp
+        If oldImage IsNot Nothing Then oldImage.Dispose()
 
     End Sub
 
