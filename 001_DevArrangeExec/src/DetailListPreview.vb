@@ -258,8 +258,8 @@ Partial Public Class DetailListPreview
                 MeisaiCol_Wid(ColNo - 1) = If(wNameConfig(i).M90_yobi2.Trim <> "", CInt(wNameConfig(i).M90_yobi2), 0)
                 If Set_InputYesNo.Trim <> "" Then
                     ' Set_InputYesNo names a second field in the same entry. A name
-                    ' ConfigDataGridSet does not know gives "", and CInt then throws.
-                    MeisaiCol_InputYesNo(ColNo - 1) = CInt(ConfigDataGridSet(Set_InputYesNo, i).Trim)
+                    ' ConfigDataGridSet does not know gives "", which counts as 0.
+                    MeisaiCol_InputYesNo(ColNo - 1) = If(ConfigDataGridSet(Set_InputYesNo, i).Trim <> "", CInt(ConfigDataGridSet(Set_InputYesNo, i).Trim), 0)
                 End If
                 ' The grid gets as many columns as the highest position used. Gaps stay as columns
                 ' with an empty heading and width 0.
