@@ -99,6 +99,7 @@ Partial Public Class DevArrange
                             Dim RoomDialog = New RoomDialog(.M02_DepartCode, .M02_RoomCode, wPath)
                             RoomDialog.ShowDialog()
                             RoomDialog.Close()
+                            RoomDialog.Dispose()
                             RoomDialog = Nothing
                         End With
                     End If
