@@ -530,7 +530,7 @@ Partial Public Class DevArrange
         ' 変換先のイメージの形式を取得します
         Dim jpgImageCodecInfo As System.Drawing.Imaging.ImageCodecInfo = Nothing
         ' Takes the first JPEG encoder. This handler runs when the user confirms the save dialog
-        ' and writes the capture at quality 100.
+        ' and writes the capture in the format of the chosen extension, JPEG at quality 100.
         For Each ImageCodec As System.Drawing.Imaging.ImageCodecInfo In System.Drawing.Imaging.ImageCodecInfo.GetImageEncoders()
             If ImageCodec.FormatID = System.Drawing.Imaging.ImageFormat.Jpeg.Guid Then
                 jpgImageCodecInfo = ImageCodec
@@ -545,7 +545,14 @@ Partial Public Class DevArrange
         Params.Param(0) = enc
 
         ' 保存します
-        MyImage.Save(SaveFileDialog1.FileName, jpgImageCodecInfo, Params)
+        Select Case System.IO.Path.GetExtension(SaveFileDialog1.FileName).ToLowerInvariant()
+            Case ".png"
+                MyImage.Save(SaveFileDialog1.FileName, System.Drawing.Imaging.ImageFormat.Png)
+            Case ".tif", ".tiff"
+                MyImage.Save(SaveFileDialog1.FileName, System.Drawing.Imaging.ImageFormat.Tiff)
+            Case Else
+                MyImage.Save(SaveFileDialog1.FileName, jpgImageCodecInfo, Params)
+        End Select
     End Sub
 
     Private Sub Pf_Print_Click(sender As Object, e As EventArgs) Handles Pf_Print.Click
