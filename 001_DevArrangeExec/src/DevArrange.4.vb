@@ -492,8 +492,8 @@ Partial Public Class DevArrange
                 System.Windows.Forms.Cursor.Current = Cursors.Hand
                 If Dev_Pos <> -1 Then
                     Dim X_IconPos As Integer = Me.Left + Label_Remarks(Lbl_Pos).Left - myCursor.X
-                    Dim Y_IconPos As Integer = Me.Top + Label_Remarks(Dev_Pos).Top - myCursor.Y
-                    Label_Remarks(Dev_Pos).BringToFront()
+                    Dim Y_IconPos As Integer = Me.Top + Label_Remarks(Lbl_Pos).Top - myCursor.Y
+                    Label_Remarks(Lbl_Pos).BringToFront()
 
                 End If
             Case Windows.Forms.MouseButtons.Right
