@@ -87,6 +87,7 @@ Partial Public Class DevArrange
     '【処理概要】ルーム内のアイコン・ツールチップ・ボタンメニュー制御
     Private Sub ContextMenuStrip1_ItemClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.ToolStripItemClickedEventArgs) Handles ContextMenuStrip1.ItemClicked
         Dim cCommon As New ClassCommon
+        Dim WK_DelResult As String = ""
 
         ContextMenuStrip1.Visible = False
         Select Case e.ClickedItem.Text
@@ -178,7 +179,8 @@ Partial Public Class DevArrange
                 If Dev_Pos <> -1 Then
                     ' Characters 1-8 of the Tag are the device code passed to the delete.
                     Dim WK_DevCode As String = Mid(PictureBox_DevArrange(Dev_Pos).Tag, 1, 8)
-                    If uDelete_DepartIcon(Set_DepartCode, "", WK_DevCode, "") = "OK" Then
+                    WK_DelResult = uDelete_DepartIcon(Set_DepartCode, "", WK_DevCode, "")
+                    If WK_DelResult = "OK" Then
                         Icon_Remarks_False("Remarks", Dev_Pos)       'Devid=Dev_PosがTrueならPicBOXと配列クリア。
                         Icon_Remarks_False("Icon", Dev_Pos)          'Devid=Dev_PosがTrueならPicBOXと配列クリア。
                         Icon_Count(Set_DepartCode, R_DeviceType)       'R_DeviceTypeのicon数表示（private_sub)
@@ -187,8 +189,8 @@ Partial Public Class DevArrange
         End Select
 
         ' Both delete items return the icon to base and blank its code after the Select. For 完全削除
-        ' this runs whatever uDelete_DepartIcon returned.
-        If e.ClickedItem.Text = "削除" OrElse e.ClickedItem.Text = "完全削除" Then
+        ' this runs only when uDelete_DepartIcon returned "OK".
+        If e.ClickedItem.Text = "削除" OrElse (e.ClickedItem.Text = "完全削除" AndAlso WK_DelResult = "OK") Then
             If Dev_Pos <> -1 Then
                 Icon_BaseReturn(Dev_Pos)
                 ' The first 8 Tag characters hold the device code (read at 156); spaces mark the
@@ -204,9 +206,16 @@ Partial Public Class DevArrange
         Dim strResult As String = cDetailInput.ResultMode
         Dim strTarget As String = cDetailInput.TargetDevice
         If strResult = "Update" Then
-            ' Dev_Pos is read when the dialog closes, so it is whichever icon was picked last at
-            ' that moment.
-            Icon_ToolTipUpdate("DetailInput", Dev_Pos, strTarget)
+            ' The icon is found by its arrange code, as another icon or department may have been
+            ' picked while the dialog was open.
+            Dim wIdx As Integer = -1
+            For i As Integer = 0 To PictureBox_DevArrange.Length - 1
+                If PictureBox_DevArrange(i) IsNot Nothing AndAlso GetTargetSplitData(0, CStr(PictureBox_DevArrange(i).Tag), "|") = strTarget Then
+                    wIdx = i
+                    Exit For
+                End If
+            Next
+            Icon_ToolTipUpdate("DetailInput", wIdx, strTarget)
         End If
     End Sub
 
@@ -230,6 +239,7 @@ Partial Public Class DevArrange
                 Dim Room As New RoomDialog(Set_DepartCode, Set_RoomCode, "")
                 Room.ShowDialog()
                 Room.Close()
+                Room.Dispose()
                 Dim LabelNo As Integer
                 ' Characters 2-3 of the room code are the room number less one here: "R05" gives
                 ' label 4. A non-numeric part gives Val 0, then -1, and exits at 205.
@@ -364,6 +374,7 @@ Add_Exit:
                 Dim Depart As New RoomDialog(Set_DepartCode, "", "")
                 Depart.ShowDialog()
                 Depart.Close()
+                Depart.Dispose()
 
             Case "Lock解除"
                 If Trim(Dep_GridView.Rows(R_Row).Cells(P_DepartLock).Value) = "" Then
