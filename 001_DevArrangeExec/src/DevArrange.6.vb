@@ -52,7 +52,10 @@ Partial Public Class DevArrange
         RContextMenuStrip6_Text = e.ClickedItem.Text
         Cursor = Cursors.WaitCursor
         ' When device selection returns "NG", nothing is aligned or numbered.
-        If DeviceSub_Select() = "NG" Then Exit Sub
+        If DeviceSub_Select() = "NG" Then
+            Cursor = Cursors.Default
+            Exit Sub
+        End If
         Select Case Trim(Diagram_config(0).M90_yobi22)
             Case "端末CD"
             Case "資産番号"
@@ -201,7 +204,7 @@ Partial Public Class DevArrange
                 '----
                 Disp_Remarks_Init("On")
             Catch ex As Exception
-
+                MsgBox(ex.Message)
             End Try
         End If
         '----
