@@ -18,7 +18,10 @@ Partial Public Class DevArrange
                     Use_IconInfo(PictureBox_DevArrange(Dev_Pos).Tag)
                     ' Radius in pixels = metres * yobi31 / yobi32. For example, 3 m with yobi31 =
                     ' 200 and yobi32 = 10 gives 60 pixels.
-                    Dim W_Circle As Double = Val(TextBox7.Text) * Val(Diagram_config(0).M90_yobi31) / Val(Diagram_config(0).M90_yobi32)
+                    Dim W_Circle As Double = 0
+                    If Val(Diagram_config(0).M90_yobi32) <> 0 Then
+                        W_Circle = Val(TextBox7.Text) * Val(Diagram_config(0).M90_yobi31) / Val(Diagram_config(0).M90_yobi32)
+                    End If
                     Icon_Circle(X_IconPos, Y_IconPos, (W_Circle))
                     ' The radius is stored in metres, not pixels, so a later change of scale also
                     ' changes the drawn size when it is read back with the Alt click.
@@ -26,6 +29,7 @@ Partial Public Class DevArrange
                 Else
                     ' Outside circle mode, Enter registers the scale instead: the label text is
                     ' taken as the pixel value and the typed number as the distance.
+                    Dim W_Cancel As Boolean = False
                     If Val(Diagram_config(0).M90_yobi32) <> 0 Then
                         If Val(Diagram_config(0).M90_yobi32) <> Val(TextBox7.Text) Then
                             '入力された距離数が、設定されているものと異なる為警告する。
@@ -33,15 +37,19 @@ Partial Public Class DevArrange
                                  "設定値を初期化します。宜しいですか。", MsgBoxStyle.OkCancel)
                             If MSG_box = MsgBoxResult.Ok Then
                                 Update_Config("Diagram", 0, "yobi31", "", "yobi32")
+                            Else
+                                W_Cancel = True
                             End If
                         End If
                     Else
                         Update_Config("Diagram", 0, "yobi31", Me.Label5.Text, "yobi32", TextBox7.Text)
                     End If
-                    ' These in-memory values are set on every path through this branch, including
+                    ' These in-memory values are set on every path through this branch, except
                     ' when the user answers Cancel.
-                    Diagram_config(0).M90_yobi31 = Me.Label5.Text
-                    Diagram_config(0).M90_yobi32 = TextBox7.Text
+                    If Not W_Cancel Then
+                        Diagram_config(0).M90_yobi31 = Me.Label5.Text
+                        Diagram_config(0).M90_yobi32 = TextBox7.Text
+                    End If
                 End If
                 ' Ends circle mode, so the next Enter in TextBox7 is treated as scale input unless
                 ' an Alt click sets it again.
@@ -236,7 +244,7 @@ Partial Public Class DevArrange
             Pf_Close.Top = 4
             Pf_Remarks1.Top = Me.Pf_Close.Top
             Pf_Remarks1.Left = PictureBox_Remarks.Left + 2
-            Pf_Remarks2.Top = Me.Pf_Close.Top + Me.Pf_Close.Width + 5
+            Pf_Remarks2.Top = Me.Pf_Close.Top + Me.Pf_Close.Height + 5
             Pf_Remarks2.Left = Pf_Remarks1.Left
             Pf_Remarks3.Top = Pf_Remarks2.Top
             Pf_Remarks3.Left = Me.Pf_Close.Left + Me.Pf_Close.Width - Pf_Remarks3.Width
@@ -434,7 +442,10 @@ Partial Public Class DevArrange
                         Select_DevArrange(R_ArrangeCode)
                         ' Reads back the radius in metres that TextBox7 saved in yobi4, and
                         ' converts it with the current scale.
-                        Dim W_Cirkce As Double = Val(RDevice(0).M01_yobi(4)) * Val(Diagram_config(0).M90_yobi31) / Val(Diagram_config(0).M90_yobi32)
+                        Dim W_Cirkce As Double = 0
+                        If Val(Diagram_config(0).M90_yobi32) <> 0 Then
+                            W_Cirkce = Val(RDevice(0).M01_yobi(4)) * Val(Diagram_config(0).M90_yobi31) / Val(Diagram_config(0).M90_yobi32)
+                        End If
                         Icon_Circle(X_IconPos, Y_IconPos, W_Cirkce)
 
                     Case Else
