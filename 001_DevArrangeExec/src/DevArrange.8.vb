@@ -304,6 +304,7 @@ Partial Public Class DevArrange
 
                         Catch ex As Exception
                             MsgBox(ex.Message)
+                            IconInfo = PictureBox_DevArrange(Dev_Pos).Tag
                         End Try
                     Else
                         Label_Remarks(Dev_Pos).Text = ""
@@ -432,7 +433,7 @@ Partial Public Class DevArrange
                         'ルームコードを探して保存
                         w_LabelCode = "R99"
                         For j = 1 To 99
-                            If w_Top >= Config_Room(j).M02_RoomTop And w_Top <= Config_Room(j).M02_RoomTopHig Then
+                            If Set_DepartCode = Config_Room(j).M02_DepartCode AndAlso (w_Top >= Config_Room(j).M02_RoomTop And w_Top <= Config_Room(j).M02_RoomTopHig) Then
                                 If w_Left >= Config_Room(j).M02_RoomLeft And w_Left <= Config_Room(j).M02_RoomLeftWid Then
                                     w_LabelCode = Config_Room(j).M02_RoomCode
                                     Exit For
@@ -496,7 +497,7 @@ Partial Public Class DevArrange
                         DevCopy_Pos = Dev_Pos   'コピー用の値を取得
                         Dev_Pos = -1    '初期化
 
-                        Update_DeviceAssetInfo(GetTargetSplitData(0, IconInfo, "|"), Config_DeviceSubType(i))
+                        Update_DeviceAssetInfo(GetTargetSplitData(0, IconInfo, "|"), R_DeviceType)
                         Exit For
                     End If
                 Next
