@@ -562,9 +562,13 @@ Public Class DevArrangeFilter
 
     Private Sub Back_Filter()
         Erase wFilterValue
-        ' The second dimension is wDevice_Cnt, giving wDevice_Cnt+1 slots. A column cannot have
-        ' more distinct values than there are rows.
-        ReDim wFilterValue(wFilter_Cnt, wDevice_Cnt)
+        ' The second dimension covers wDevice_Cnt and the largest node count of any column, so
+        ' every checked node has a slot even after a reload returns fewer rows.
+        Dim wMax As Integer = wDevice_Cnt
+        For i As Integer = 0 To wFilter_Cnt - 1
+            If dtFilter(i) IsNot Nothing AndAlso dtFilter(i).Rows.Count > wMax Then wMax = dtFilter(i).Rows.Count
+        Next
+        ReDim wFilterValue(wFilter_Cnt, wMax)
         ReDim wFilterValueCnt(wFilter_Cnt)
 
         Dim v_cnt As Integer
@@ -643,6 +647,7 @@ Public Class DevArrangeFilter
                 ' position overwrite the slot but both add to the count.
                 If Val(wDevArrangeName(ii).M90_yobi6) >= 1 Then
                     ControlDisp_Row = Val(wDevArrangeName(ii).M90_yobi6) - 1
+                    If ControlDisp_Col < ControlDisp_Row + 1 Then ControlDisp_Col = ControlDisp_Row + 1
 
                     wFilterName(ControlDisp_Row) = wDevArrangeName(ii)
 
@@ -654,8 +659,8 @@ Public Class DevArrangeFilter
 
             Else
 
-                If wFilter_Cnt < ControlDisp_Row Then
-                    wFilter_Cnt = ControlDisp_Row
+                If wFilter_Cnt < ControlDisp_Col Then
+                    wFilter_Cnt = ControlDisp_Col
                 End If
 
                 dt = Nothing
