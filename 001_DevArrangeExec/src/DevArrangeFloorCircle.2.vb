@@ -68,7 +68,9 @@ Partial Public Class DevArrangeFloorCircle
                         0, 0, img.Width * 1, img.Height * 1, GraphicsUnit.Pixel, ia)
             End If
 
+            Dim oldImage As Image = PictureBox_Split.Image
             PictureBox_Split.Image = bit
+            If oldImage IsNot Nothing Then oldImage.Dispose()
 
             ' Only the source image and the Graphics are released; bit stays in use as
             ' PictureBox_Split.Image.
@@ -564,9 +566,9 @@ Partial Public Class DevArrangeFloorCircle
                         Dim splitBase() As String = DepartMaster(i).Yobi4.Split("|")
                         '減分画面上のアイコン座標(アイコン横,アイコン縦)取得
                         Dim splitIcon() As String = DepartMaster(i).Yobi5.Split("|")
-                        ' Both fields need at least four entries. Otherwise the department bounds
-                        ' keep their cleared values.
-                        If splitBase.Length >= 4 AndAlso splitIcon.Length >= 4 Then
+                        ' The base field needs at least four entries and the icon field at least
+                        ' two. Otherwise the department bounds keep their cleared values.
+                        If splitBase.Length >= 4 AndAlso splitIcon.Length >= 2 Then
                             .DepartLeft = Val(splitIcon(0)) + Val(splitBase(0))
                             .DepartTop = Val(splitIcon(1)) + Val(splitBase(1))
                             .DepartWidth = Val(splitBase(2))
