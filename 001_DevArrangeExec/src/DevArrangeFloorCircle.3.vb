@@ -174,9 +174,9 @@ Partial Public Class DevArrangeFloorCircle
         ' Icon_Count + 1 slots. The filter loops below also need every slot to be non-Nothing.
         For ii = 0 To Icon_Count
             If PictureBox_DevArrange(ii) Is Nothing = False AndAlso PictureBox_DevArrange(ii).Tag Is Nothing = False Then
-                ' This is a prefix match on the tag, whose field 0 is the arrange code. "12" also
-                ' matches "123|...". The first match wins, and -1 means none.
-                If PictureBox_DevArrange(ii).Tag.ToString.StartsWith(arrangeCode) = True Then
+                ' This is an exact match on field 0 of the tag, which is the arrange code. The
+                ' first match wins, and -1 means none.
+                If GetTargetSplitData(0, PictureBox_DevArrange(ii).Tag.ToString, "|") = arrangeCode Then
                     iconIndex = ii
                     Exit For
                 End If
@@ -214,9 +214,9 @@ Partial Public Class DevArrangeFloorCircle
                 For ii = 0 To Icon_Count
                     If PictureBox_DevArrange(ii).Tag Is Nothing = False Then
                         Dim tagDevCdName As String = GetTargetSplitData(11, CStr(PictureBox_DevArrange(ii).Tag), "|")
-                        ' This is a substring test on the joined type list. An icon whose field 11
-                        ' is empty always matches here, because IndexOf("") returns 0.
-                        If targetDeviceType.IndexOf(tagDevCdName) >= 0 Then
+                        ' This is a whole-entry test on the "|"-joined type list. An icon whose
+                        ' field 11 is empty never matches.
+                        If tagDevCdName <> "" AndAlso ("|" & targetDeviceType & "|").IndexOf("|" & tagDevCdName & "|") >= 0 Then
                             Icon_SetVisible(ii, True)
                             showIconCount += 1
                         Else
