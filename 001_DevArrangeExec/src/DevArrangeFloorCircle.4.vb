@@ -348,7 +348,7 @@ Partial Public Class DevArrangeFloorCircle
                 If Pf_Close.Enabled Then
                     Pf_Close.PerformClick()
                 ElseIf (MessageBox.Show("ただいま処理中です。中断して終了しますか？", "移設図面出力", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = System.Windows.Forms.DialogResult.Yes) Then
-                    BtnSubModeCancel.Tag = "Stop"
+                    BtnSubModeOk.Tag = "Stop"
                 End If
             Case Else
                 PnlSubModeMenu.Hide()
