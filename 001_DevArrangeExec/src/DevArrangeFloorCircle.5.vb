@@ -88,6 +88,7 @@ Partial Public Class DevArrangeFloorCircle
             ' use.
             Dim fs As New System.IO.FileStream(files(0), IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
             ExcelFullPath = fs.Name '指定したExcelファイルのｼｪｱを取得する
+            fs.Close()
 
         Catch ex As Exception
             Call MessageBox.Show("テンプレートファイル(" & tmpFilePath & ")は他のユーザーが使用中です。", "移設図面出力", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -179,6 +180,7 @@ Partial Public Class DevArrangeFloorCircle
             MessageBox.Show(System.Reflection.MethodBase.GetCurrentMethod().Name & "のExcel関連処理で想定外のエラーが発生しました" & vbCrLf &
                             ex.Message & vbCrLf &
                             ex.StackTrace)
+            Return False
         Finally
 
             'プレビュー表示中は破棄しない
@@ -228,8 +230,8 @@ Partial Public Class DevArrangeFloorCircle
 
         End Try
 
-        ' True is also returned after the Excel block has shown an error, so it does not prove a
-        ' file was saved.
+        ' True means the Excel block finished without an error; in PrintPreview mode no file is
+        ' saved.
         Return True
 
 
@@ -274,6 +276,7 @@ Partial Public Class DevArrangeFloorCircle
 
                 Dim fs As New System.IO.FileStream(files(0), IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
                 tmpFullPath = fs.Name '指定したExcelファイルのｼｪｱを取得する
+                fs.Close()
 
             Catch ex As Exception
                 MessageBox.Show(arrangeCode & "の一時ファイルは他のユーザーが使用中です。" & ex.ToString, "処理結果", MessageBoxButtons.OK, MessageBoxIcon.Information)
