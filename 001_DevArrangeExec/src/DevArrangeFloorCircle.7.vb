@@ -275,7 +275,11 @@ Partial Public Class DevArrangeFloorCircle
                     g.Clear(Color.FromName(fillColorName))
                     Dim p As New Pen(Color.FromName(borderColorName), borderWidth)
                     g.DrawPath(p, path)
+                    p.Dispose()
+                    g.Dispose()
+                    Dim oldImage As Image = CType(targetControl, PictureBox).Image
                     CType(targetControl, PictureBox).Image = bmp
+                    If oldImage IsNot Nothing Then oldImage.Dispose()
                 End If
 
             Case "Ring"
@@ -290,7 +294,10 @@ Partial Public Class DevArrangeFloorCircle
                     Dim bmp As New Bitmap(targetControl.Width, targetControl.Height)
                     Dim g As Graphics = Graphics.FromImage(bmp)
                     g.Clear(Color.FromName(fillColorName))
+                    g.Dispose()
+                    Dim oldImage As Image = CType(targetControl, PictureBox).Image
                     CType(targetControl, PictureBox).Image = bmp
+                    If oldImage IsNot Nothing Then oldImage.Dispose()
                 End If
 
             Case "DoubleRing"
@@ -307,7 +314,10 @@ Partial Public Class DevArrangeFloorCircle
                     Dim bmp As New Bitmap(targetControl.Width, targetControl.Height)
                     Dim g As Graphics = Graphics.FromImage(bmp)
                     g.Clear(Color.FromName(fillColorName))
+                    g.Dispose()
+                    Dim oldImage As Image = CType(targetControl, PictureBox).Image
                     CType(targetControl, PictureBox).Image = bmp
+                    If oldImage IsNot Nothing Then oldImage.Dispose()
                 End If
 
             Case Else
@@ -324,13 +334,10 @@ Partial Public Class DevArrangeFloorCircle
 
 #Region " アイコン画像取得 "
     Public Shared Function CreateImage(ByVal filename As String) As Drawing.Image
-        Dim fs As New System.IO.FileStream(
-            filename, System.IO.FileMode.Open,
-            System.IO.FileAccess.Read)
-        ' The image is decoded from an open stream, and the stream is closed after decoding.
-        Dim img As Drawing.Image =
-            Drawing.Image.FromStream(fs)
-        fs.Close()
+        ' The image is decoded from a copy of the file in memory, which stays with the image, so
+        ' the file itself is not held open.
+        Dim fs As New System.IO.MemoryStream(System.IO.File.ReadAllBytes(filename))
+        Dim img As Drawing.Image = Drawing.Image.FromStream(fs)
 
         Return img
     End Function
@@ -400,8 +407,8 @@ Partial Public Class DevArrangeFloorCircle
                 LblRemarks = New System.Windows.Forms.Label() With {.Name = "Label_Remarks" & idx, .Visible = False}
                 LblRemarksBack = New System.Windows.Forms.Label() With {.Name = "Label_RemarksBack" & idx, .Visible = False}
                 PicTate = New System.Windows.Forms.PictureBox() With {.Name = "PictureBox_Tate" & idx, .Visible = False}
-                PicTateBack = New System.Windows.Forms.PictureBox() With {.Name = "PictureBox_Yoko" & idx, .Visible = False}
-                PicYoko = New System.Windows.Forms.PictureBox() With {.Name = "PictureBox_Tate" & idx, .Visible = False}
+                PicTateBack = New System.Windows.Forms.PictureBox() With {.Name = "PictureBox_TateBack" & idx, .Visible = False}
+                PicYoko = New System.Windows.Forms.PictureBox() With {.Name = "PictureBox_Yoko" & idx, .Visible = False}
                 PicYokoBack = New System.Windows.Forms.PictureBox() With {.Name = "PictureBox_YokoBack" & idx, .Visible = False}
             End If
         End Sub
