@@ -220,7 +220,9 @@ Partial Public Class DevArrangeFloorPlot
                     targetPictureBox.Hide()
                     targetPictureBox.Width = NewImg.Width
                     targetPictureBox.Height = NewImg.Height
+                    Dim oldImg As Image = targetPictureBox.Image
                     targetPictureBox.Image = NewImg
+                    If oldImg IsNot Nothing AndAlso (PicImageList Is Nothing OrElse Array.IndexOf(PicImageList, oldImg) < 0) Then oldImg.Dispose()
                     targetPictureBox.Location = New Point(targetPictureBox.Left - lineSize, targetPictureBox.Top - lineSize)
                     targetPictureBox.Show()
 
@@ -234,7 +236,9 @@ Partial Public Class DevArrangeFloorPlot
                         targetPictureBox.BackColor = System.Drawing.Color.FromName(GetTargetSplitData(1, targetPictureBox.Tag.ToString, "|"))
                         Exit Select
                     End If
+                    Dim oldImg As Image = targetPictureBox.Image
                     targetPictureBox.Image = GetPicImage(GetTargetSplitData(18, targetPictureBox.Tag.ToString, "|"))
+                    If oldImg IsNot Nothing AndAlso (PicImageList Is Nothing OrElse Array.IndexOf(PicImageList, oldImg) < 0) Then oldImg.Dispose()
                     targetPictureBox.Width -= lineSize * 2
                     targetPictureBox.Height -= lineSize * 2
                     targetPictureBox.SizeMode = PictureBoxSizeMode.Zoom
@@ -261,7 +265,9 @@ Partial Public Class DevArrangeFloorPlot
                     targetPictureBox.Hide()
                     targetPictureBox.Width = NewImg.Width
                     targetPictureBox.Height = NewImg.Height
+                    Dim oldImg As Image = targetPictureBox.Image
                     targetPictureBox.Image = NewImg
+                    If oldImg IsNot Nothing AndAlso (PicImageList Is Nothing OrElse Array.IndexOf(PicImageList, oldImg) < 0) Then oldImg.Dispose()
                     targetPictureBox.Location = New Point(targetPictureBox.Left - lineSize, targetPictureBox.Top - lineSize)
                     targetPictureBox.Show()
             End Select
