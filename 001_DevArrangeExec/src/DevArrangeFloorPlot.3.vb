@@ -94,8 +94,11 @@ Partial Public Class DevArrangeFloorPlot
                     ' Quotes are doubled in the key values, so names containing ' still match.
                     lstrSQL &= " Where namedivision = '" & Replace(namedivision, "'", "''") & "'"
                     lstrSQL &= " And namecode = '" & Replace(locationName, "'", "''") & "'"
-                    cnn.Execute(lstrSQL)
-                    Call oDB.DB_Disconnect(cnn)
+                    Try
+                        cnn.Execute(lstrSQL)
+                    Finally
+                        Call oDB.DB_Disconnect(cnn)
+                    End Try
                 End If
             Else
                 oName.NameClear(recName)
@@ -126,8 +129,11 @@ Partial Public Class DevArrangeFloorPlot
             lstrSQL = "DELETE FROM M09_Name "
             lstrSQL &= " WHERE namedivision = '" & Replace(namedivision, "'", "''") & "'"
             lstrSQL &= " AND namecode = '" & Replace(locationName, "'", "''") & "'"
-            cnn.Execute(lstrSQL)
-            Call oDB.DB_Disconnect(cnn)
+            Try
+                cnn.Execute(lstrSQL)
+            Finally
+                Call oDB.DB_Disconnect(cnn)
+            End Try
         Catch ex As Exception
             retValue = False
         End Try
