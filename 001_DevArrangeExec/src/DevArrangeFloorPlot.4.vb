@@ -46,8 +46,14 @@ Partial Public Class DevArrangeFloorPlot
     ''' </summary>
     Public Shared Function CreateImage(filename As String) As Image
         Dim fs As New FileStream(filename, FileMode.Open, FileAccess.Read)
-        Dim setImage As Image = Image.FromStream(fs)
-        fs.Close()
+        Dim ms As New MemoryStream()
+        Try
+            fs.CopyTo(ms)
+        Finally
+            fs.Close()
+        End Try
+        ms.Position = 0
+        Dim setImage As Image = Image.FromStream(ms)
         Return setImage
     End Function
 
@@ -104,8 +110,8 @@ Partial Public Class DevArrangeFloorPlot
                 LblRemarks = New Label With {.Name = "Label_Remarks" & idx, .Visible = False}
                 LblRemarksBack = New Label With {.Name = "Label_RemarksBack" & idx, .Visible = False}
                 PicTate = New PictureBox With {.Name = "PictureBox_Tate" & idx, .Visible = False}
-                PicTateBack = New PictureBox With {.Name = "PictureBox_Yoko" & idx, .Visible = False}
-                PicYoko = New PictureBox With {.Name = "PictureBox_Tate" & idx, .Visible = False}
+                PicTateBack = New PictureBox With {.Name = "PictureBox_TateBack" & idx, .Visible = False}
+                PicYoko = New PictureBox With {.Name = "PictureBox_Yoko" & idx, .Visible = False}
                 PicYokoBack = New PictureBox With {.Name = "PictureBox_YokoBack" & idx, .Visible = False}
             End If
         End Sub
