@@ -24,7 +24,8 @@ Partial Public Class DevArrangeFloorPreview
     ''' box size are reused.
     ''' </summary>
     Private Sub Disp_DiagramSplit(ByVal w_Path As String, Optional ByVal mode As String = "")
-        Dim bmp As Image
+        Dim bmp As Image = Nothing
+        Dim w_gr As Graphics = Nothing
 
         ' Matrix00, 11 and 22 scale red, green and blue, and Matrix33 scales alpha. Val turns a
         ' non-numeric setting into 0, which blanks that channel.
@@ -95,11 +96,13 @@ Partial Public Class DevArrangeFloorPreview
 
             ' The target bitmap has the box size, and the ratio scales the image into it.
             Dim w_bmp As New Bitmap(PictureBox_Split.Width, PictureBox_Split.Height)
-            Dim w_gr As Graphics = Graphics.FromImage(w_bmp)
+            w_gr = Graphics.FromImage(w_bmp)
 
             ' 規定の比率に変換
             w_gr.DrawImage(bmp, New Rectangle(0, 0, CInt(bmp.Width * R_SplitRatio), CInt(bmp.Height * R_SplitRatio)), 0, 0, bmp.Width, bmp.Height, GraphicsUnit.Pixel, ia)
+            Dim w_oldImage As Image = PictureBox_Split.Image
             PictureBox_Split.Image = w_bmp
+            If w_oldImage IsNot Nothing Then w_oldImage.Dispose()
 
             bmp.Dispose()
             w_gr.Dispose()
@@ -107,6 +110,8 @@ Partial Public Class DevArrangeFloorPreview
         Catch ex As Exception
             ' Any failure while loading or drawing ends here, and the image already in the box
             ' stays as it was.
+            If w_gr IsNot Nothing Then w_gr.Dispose()
+            If bmp IsNot Nothing Then bmp.Dispose()
             MsgBox("図面が選択されていません。", , Me.Name)
             Exit Sub
         End Try
@@ -559,12 +564,12 @@ Partial Public Class DevArrangeFloorPreview
                 ' 所属部署を取得
                 For i As Integer = 0 To DepartMaster.Length - 1
                     ' The department rectangle is base (yobi5) plus offset (yobi4), unscaled,
-                    ' which matches the 100% requirement. With fewer than four fields in either,
-                    ' the bounds are not set here.
+                    ' which matches the 100% requirement. With fewer than four fields in yobi4 or
+                    ' two in yobi5, the bounds are not set here.
                     If DepartMaster(i).DepartCode = .DepartCode Then
                         Dim yobi4() As String = DepartMaster(i).Yobi4.Split("|")
                         Dim yobi5() As String = DepartMaster(i).Yobi5.Split("|")
-                        If (yobi4.Length >= 4 AndAlso yobi5.Length >= 4) Then
+                        If (yobi4.Length >= 4 AndAlso yobi5.Length >= 2) Then
                             .DepartLeft = Val(yobi5(0)) + Val(yobi4(0))
                             .DepartTop = Val(yobi5(1)) + Val(yobi4(1))
                             .DepartWidth = Val(yobi4(2))
