@@ -329,8 +329,11 @@ Partial Public Class DevArrangeFloorPreview
     ' caller.
     lstrSQL = lstrSQL & " Where delflg   = '" & "0" & "'"
     lstrSQL = lstrSQL & " And   ArrangeCode = '" & Replace(w_ArrangeCode, "'", "''") & "'"
-    Call cnn.Execute(lstrSQL)                                                                           'SQLを実行する
-    Call clsDB.DB_Disconnect(cnn)                                                                       'DBを切断する
+    Try
+      Call cnn.Execute(lstrSQL)                                                                           'SQLを実行する
+    Finally
+      Call clsDB.DB_Disconnect(cnn)                                                                       'DBを切断する
+    End Try
     clsDB = Nothing
   End Sub
   Private Sub RoomInfoUpdate(ByVal w_DepartCode As String, ByVal w_RoomCode As String, ByVal w_sql As String, ByVal w_atai As String,
@@ -373,8 +376,11 @@ Partial Public Class DevArrangeFloorPreview
     lstrSQL = lstrSQL & " Where delflg   = '" & "0" & "'"
     lstrSQL = lstrSQL & " And   departcode = '" & Replace(w_DepartCode, "'", "''") & "'"
     lstrSQL = lstrSQL & " And   Roomcode = '" & Replace(w_RoomCode, "'", "''") & "'"
-    Call cnn.Execute(lstrSQL)                                                                           'SQLを実行する
-    Call clsDB.DB_Disconnect(cnn)                                                                       'DBを切断する
+    Try
+      Call cnn.Execute(lstrSQL)                                                                           'SQLを実行する
+    Finally
+      Call clsDB.DB_Disconnect(cnn)                                                                       'DBを切断する
+    End Try
     clsDB = Nothing
   End Sub
   Private Sub Update_Name(ByVal w_NameCode As String, ByVal w_sql As String, ByVal w_Data As String,
