@@ -318,7 +318,7 @@ Partial Public Class DevArrangeFloorPreview
             'コメント入力中
             Exit Sub
         End If
-        Dim Linefont As Font = New Font("Meiryo UI", 9, FontStyle.Regular)
+        Static Linefont As Font = New Font("Meiryo UI", 9, FontStyle.Regular)
         Dim Name As New ClassName()
         Pf_Remarks1.BackColor = Pf_Close.BackColor
         Pf_Remarks2.BackColor = Pf_Close.BackColor
@@ -481,10 +481,9 @@ Partial Public Class DevArrangeFloorPreview
             Dim LeftX As Integer = (SClickObj.Left - PictureBox_Split.Left - Panel_Base2.Left)
 
             ' The hit test includes the edges, and the lowest icon index wins where icons overlap.
-            ' A hidden icon still matches here and ends the search, and the Visible check below
-            ' then drops the whole drop.
+            ' Hidden icons are skipped here, so a visible icon beneath them can still match.
             For i As Integer = 0 To Icon_Count
-                If (PictureBox_DevArrange(i).Top <= TopY And PictureBox_DevArrange(i).Bottom >= TopY) And
+                If PictureBox_DevArrange(i).Visible AndAlso (PictureBox_DevArrange(i).Top <= TopY And PictureBox_DevArrange(i).Bottom >= TopY) And
                   (PictureBox_DevArrange(i).Left <= LeftX And PictureBox_DevArrange(i).Right >= LeftX) Then
                     PlotRemarksInfo.IconIndex = i
                     Exit For
