@@ -432,7 +432,7 @@ Public Class DevHelp
                     Dim fs As New System.IO.FileStream(wPath,
                                                                System.IO.FileMode.Open,
                                                                System.IO.FileAccess.Read,
-                                                               System.IO.FileShare.ReadWrite)
+                                                               System.IO.FileShare.None)
 
                     ' FileStream.Name holds the full path. Only the first match is used.
                     sToolTitle = fs.Name
