@@ -176,6 +176,7 @@ Public Class DevStokDialogPreview
             Dim orgImage As Image = CreateImage(jpgFiles(i))
             '縮小画像の作成
             Dim thumbnailImage As Image = createThumbnail(orgImage, imgWidth, imgHeight)
+            orgImage.Dispose()
 
             Dim pnl As New Panel
             Dim lbl As New Label
@@ -476,8 +477,8 @@ Public Class DevStokDialogPreview
 
         cCom.All_UNload(Me, "Close", "", StartDir, 0, 0, 0, 0, 0, 0, "")
         Me.Close()
-        ' Clears the shared preview reference after this form closes.
-        cDevStokFloorPreview = Nothing
+        ' The floor opened from here stays open and keeps cDevStokFloorPreview, through which its
+        ' tools reach it; the next floor opened from here closes it first.
 
     End Sub
 
@@ -502,7 +503,7 @@ Public Class DevStokDialogPreview
 
                     cDevStokFloorPreview = New DevStokFloorPreview("", "", jpgFiles(i), "DiagramDialog", RUser)
                     cDevStokFloorPreview.Show()
-                    Dim orgImage As Image = CreateImage(jpgFiles(i))
+                    CreateImage(jpgFiles(i)).Dispose()
                     ' aFileName(0) is the text before the first dot, so "3F.plan.jpg" gives "3F".
                     Dim myString() As String = jpgFiles(i).Split("\"c, "/"c)
 
@@ -695,13 +696,10 @@ Public Class DevStokDialogPreview
 
     '指定されたファイル名の画像ファイルから画像データを作成する
     Public Shared Function CreateImage(ByVal filename As String) As Image
-        Dim fs As New System.IO.FileStream(filename, IO.FileMode.Open, IO.FileAccess.Read)
+        Dim fs As New System.IO.MemoryStream(System.IO.File.ReadAllBytes(filename))
 
         '画像ファイルを読み込む
         CreateImage = Image.FromStream(fs)
-
-        '閉じる
-        fs.Close()
     End Function
 
     ''' <summary>
