@@ -69,7 +69,9 @@ Partial Public Class DevStokFloorPreview
             ' Drawing through ia applies the colour matrix set above, scaled by R_SplitRatio.
             g2.DrawImage(img2, New Rectangle(0, 0, CInt(img2.Width * R_SplitRatio), CInt(img2.Height * R_SplitRatio)), 0, 0, img2.Width, img2.Height, GraphicsUnit.Pixel, ia)
 
+            Dim oldImg2 As Image = PictureBox_Split.Image
             PictureBox_Split.Image = bmp2
+            If oldImg2 IsNot Nothing Then oldImg2.Dispose()
 
             img2.Dispose()
             g2.Dispose()
@@ -160,6 +162,7 @@ Partial Public Class DevStokFloorPreview
             Font_size = CInt(Val(Diagram_config(0).M90_yobi40))
         End If
         Dim myFont As New Font(Trim(Diagram_config(0).M90_yobi39), Font_size, FontStyle.Regular)
+        myFont.Dispose()
 
         Label_Diagram.Hide()
         Me.Text = "棚卸管理（フロア図面：棚卸チェック) - " & R_SplitName
@@ -228,7 +231,7 @@ Partial Public Class DevStokFloorPreview
                 PicBox_DepartSquare(i * 4 + 2).Left = PicBox_DepartSquare_Left(i) + para_XPosZen
             End If
             PicBox_DepartSquare(i * 4 + 2).Width = Depart_Square_Width
-            If para_XPos = -1 Then
+            If para_YPos = -1 Then
                 PicBox_DepartSquare(i * 4 + 2).Top = PicBox_DepartSquare_Top(i)
             Else
                 PicBox_DepartSquare(i * 4 + 2).Top = PicBox_DepartSquare_Top(i) + para_YPosZen
