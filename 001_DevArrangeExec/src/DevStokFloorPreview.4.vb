@@ -115,7 +115,11 @@ Partial Class DevStokFloorPreview
             ' Field 18 of the "|"-separated tag holds the icon image path. The image is reloaded
             ' whether the move was saved or reverted.
             IconPath = GetTargetSplitData(18, PictureBox_DevArrange(Icon_Pos).Tag.ToString(), "|")
-            IconImage = CType(Image.FromStream(New IO.FileStream(IconPath, IO.FileMode.Open, IO.FileAccess.Read)), Bitmap)
+            Using IconStream As New IO.FileStream(IconPath, IO.FileMode.Open, IO.FileAccess.Read)
+                Using SrcImage As Image = Image.FromStream(IconStream)
+                    IconImage = New Bitmap(SrcImage)
+                End Using
+            End Using
             PictureBox_DevArrange(Icon_Pos).Image = IconImage
             PictureBox_DevArrange(Icon_Pos).SizeMode = PictureBoxSizeMode.Zoom
             PictureBox_DevArrange(Icon_Pos).BorderStyle = BorderStyle.None
@@ -503,6 +507,7 @@ Partial Class DevStokFloorPreview
                 End With
             End If
         Catch ex As Exception
+            MessageBox.Show("資産番号 " & ScanInfo.AssetNo & " を検索できませんでした。(" & ex.Message & ")", "資産番号入力", MessageBoxButtons.OK, MessageBoxIcon.Hand)
             Return -1
         Finally
             ClsDevArrange = Nothing
