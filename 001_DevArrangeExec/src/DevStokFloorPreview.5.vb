@@ -129,6 +129,11 @@ Partial Public Class DevStokFloorPreview
 
             '****deviceCodeの取得処理
             hold_deviceCode = Me.DeviceCodeSet(hold_Department, hold_deviceType, staff1, staff2)
+            If hold_deviceCode = "-1" Then
+                Me.Label_GenData.Visible = False
+                Me.Label_GenData.Top = -100
+                Exit Sub
+            End If
             '****Gridへの表示処理
             Me.GridSet(hold_Department, hold_deviceCode, hold_deviceType, staff1, staff2, GetArrangeCode, "NewPlot")
 
@@ -174,7 +179,9 @@ Partial Public Class DevStokFloorPreview
                 Me.Lbl_DepartCode.Text = hold_DeptCodeFromIcon
                 'NewタイプのArrangeCodeにdivaceTypeも含まれているので判別可能。
                 hold_deviceCode = Me.DeviceCodeSet(hold_DeptCodeFromIcon, hold_deviceType, staff1, staff2)
-                Me.GridSet(hold_DeptCodeFromIcon, hold_deviceCode, hold_deviceType, staff1, staff2)
+                If hold_deviceCode <> "-1" Then
+                    Me.GridSet(hold_DeptCodeFromIcon, hold_deviceCode, hold_deviceType, staff1, staff2)
+                End If
             End If
         End If
     End Sub
@@ -229,6 +236,7 @@ Partial Public Class DevStokFloorPreview
         Catch ex As Exception
             ' On an exception the caller receives "-1" as the device code.
             DeviceCodeSet = -1
+            MessageBox.Show("デバイスコードを取得できませんでした。" & ex.Message, System.Reflection.MethodBase.GetCurrentMethod.Name, MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             cmnDevArrange = Nothing
         End Try
@@ -591,6 +599,7 @@ Partial Public Class DevStokFloorPreview
 
         Catch ex As Exception
             Update_Device = False
+            cmn.DB_Disconnect(Me.cnn)
             MessageBox.Show(arrangeCode & "のデバイス情報を更新できませんでした。" & ex.Message & vbNewLine & ex.StackTrace, System.Reflection.MethodBase.GetCurrentMethod.Name, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
         Finally
