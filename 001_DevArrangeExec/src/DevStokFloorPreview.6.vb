@@ -69,9 +69,10 @@ Partial Public Class DevStokFloorPreview
         Dim newArrangeCode As String = ""
         Try
             newArrangeCode = (New ClassDepart).GetNewArrangeCode
-            ' This path leaves the return value True. Only exceptions return False.
+            ' This path returns False, as exceptions do.
             If newArrangeCode = "" Then
                 MessageBox.Show("関連端末更新③ができません。部署マスタ0000を確認してください。", "資産番号登録・移行", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Update_ScanDevice = False
                 Exit Function
             End If
 
