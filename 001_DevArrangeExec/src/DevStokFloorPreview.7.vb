@@ -229,12 +229,11 @@ Partial Public Class DevStokFloorPreview
         lstrSQL = lstrSQL & "        namecode = ?"
         w_Params.Add(w_NameCode)
 
-        ' A failed update is ignored here, so the disconnect below is still reached and no error
-        ' reaches the caller.
+        ' A failed update is shown to the user, and the disconnect below is still reached.
         Try
             Execute_ParamUpdate(w_Params)
         Catch ex As Exception
-
+            MsgBox("M09_Nameの更新ができませんでした。" & vbCrLf & ex.Message)
         End Try
 
         ClassDB.DB_Disconnect(cnn)
