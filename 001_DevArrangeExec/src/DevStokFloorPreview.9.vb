@@ -300,7 +300,9 @@ Partial Public Class DevStokFloorPreview
         Use_IconInfo(PictureBox_DevArrange(ix).Tag)
         ' The font is one point smaller than R_MojiFont, so R_MojiFont must be at least 2 for the
         ' size to stay above zero.
-        Label_DevCode(ix).Font = New System.Drawing.Font("ＭＳ ゴシック", R_MojiFont - 1, FontStyle.Regular)
+        If Label_DevCode(ix).Font.OriginalFontName <> "ＭＳ ゴシック" OrElse Label_DevCode(ix).Font.Size <> R_MojiFont - 1 OrElse Label_DevCode(ix).Font.Style <> FontStyle.Regular Then
+            Label_DevCode(ix).Font = New System.Drawing.Font("ＭＳ ゴシック", R_MojiFont - 1, FontStyle.Regular)
+        End If
         Select Case Cmb_DevCode.Text
             Case "端末CD"
                 Label_DevCode(ix).Text = "" & para_DeviceCode
