@@ -536,11 +536,10 @@ Public Class DevStokNameTreeView
                     Select Case e.Node.Level
                         Case 0
                         Case 1
-                            ' The menu tag holds "<top node tag>|<top node text>|<child text>",
-                            ' and both ItemClicked and TextBox1_KeyDown split it on "|". A floor
-                            ' or name that itself contains "|" shifts the parts, so selectedName
-                            ' would no longer be the whole child text.
-                            ContextMenuStrip1.Tag = e.Node.Parent.Tag.ToString & "|" & e.Node.Parent.Text & "|" & e.Node.Text
+                            ' The menu tag holds the top node tag, the top node text and the child
+                            ' text as a string array, and both ItemClicked and TextBox1_KeyDown read
+                            ' the parts back by position.
+                            ContextMenuStrip1.Tag = New String() {e.Node.Parent.Tag.ToString, e.Node.Parent.Text, e.Node.Text}
                             ' Show returns without waiting for a menu choice, so the positions
                             ' below are set before any item click reads them.
                             ContextMenuStrip1.Show(screenPos)
@@ -600,10 +599,9 @@ Public Class DevStokNameTreeView
 
         '
         ' ContextMenuStrip にセットしたタグ情報を取り出す
-        '   タグ情報のフォーマット<targetFloor>|<targetFloorName>|<selectedName>
+        '   タグ情報のフォーマット {<targetFloor>, <targetFloorName>, <selectedName>} の配列
         '
-        Dim tagText As String = ContextMenuStrip1.Tag.ToString()
-        Dim tagPara As String() = tagText.Split("|"c)
+        Dim tagPara As String() = DirectCast(ContextMenuStrip1.Tag, String())
 
         ' 選択された場所の <targetFloor>、<selectedName>
         Dim targetFloor As String = tagPara(0)
@@ -646,8 +644,8 @@ Public Class DevStokNameTreeView
                                 For Each cNode As TreeNode In gNode.Nodes
                                     If cNode.Text = selectedName Then
                                         ' The node leaves the tree before the database row is
-                                        ' deleted. If the delete fails, the tree still shows the
-                                        ' name as gone until the next rebuild.
+                                        ' deleted. The tree is rebuilt from the database after
+                                        ' the delete.
                                         cNode.Remove()
                                         Exit For
                                     End If
@@ -657,17 +655,23 @@ Public Class DevStokNameTreeView
                         Next
 
                         ' ClassName 設置場所管理マスタから対象レコード削除
+                        Dim removed As Boolean
                         Select Case Mid$(R_NameKbn, 1, 1)
                             Case "S"
                                 ' For an "S" list, LocationNameList_Remove replaces the division
                                 ' with R_NameKbn itself. For other lists it prefixes "R" to the
                                 ' top node tag, so "01" becomes "R01".
                                 Dim locationName As String = R_NameCode(R_Node2Pos)
-                                Call LocationNameList_Remove(R_NameKbn, locationName)
+                                removed = LocationNameList_Remove(R_NameKbn, locationName)
                             Case Else
                                 Dim namecode As String = R_NameCode(R_Node2Pos)
-                                Call LocationNameList_Remove(targetFloor, namecode)
+                                removed = LocationNameList_Remove(targetFloor, namecode)
                         End Select
+                        If Not removed Then
+                            MessageBox.Show(targetFloorName + "の「" + selectedName + "」を削除できませんでした。", "削除確認",
+                                MessageBoxButtons.OK)
+                        End If
+                        Call SelectionTree_Init("DeviceLocation", "upd", R_RidgeCode)
 
                     End If
                 End If
@@ -681,10 +685,9 @@ Public Class DevStokNameTreeView
 
         '
         ' ContextMenuStrip にセットしたタグ情報を取り出す
-        '   タグ情報のフォーマット<targetFloor>|<targetFloorName>|<selectedName>
+        '   タグ情報のフォーマット {<targetFloor>, <targetFloorName>, <selectedName>} の配列
         '
-        Dim tagText As String = ContextMenuStrip1.Tag.ToString()
-        Dim tagPara As String() = tagText.Split("|"c)
+        Dim tagPara As String() = DirectCast(ContextMenuStrip1.Tag, String())
 
         ' 選択された場所の <targetFloor>、<selectedName>
         Dim targetFloor As String = tagPara(0)
@@ -816,12 +819,18 @@ Public Class DevStokNameTreeView
 
         lstrSQL = lstrSQL + " Where "
 
-        ' Only namecode limits the update, so every row with that code is changed whatever its
-        ' namedivision is.
+        ' namecode and the clicked name's namedivision limit the update.
         lstrSQL = lstrSQL + "        namecode = '" + Replace(para_NameCode, "'", "''") + "'"
+        Dim floorDivision As String = R_NameKbn
+        If Mid$(R_NameKbn, 1, 1) = "R" Then floorDivision = R_FloorDivision(R_Node2Pos2)
+        lstrSQL = lstrSQL + " And namedivision = ?"
         ' A failed update is ignored, and the connection is still closed below.
         Try
-            cnn.Execute(lstrSQL)
+            Dim w_Cmd As New ADODB.Command
+            w_Cmd.ActiveConnection = cnn
+            w_Cmd.CommandText = lstrSQL
+            w_Cmd.Parameters.Append(w_Cmd.CreateParameter("namedivision", ADODB.DataTypeEnum.adVarWChar, ADODB.ParameterDirectionEnum.adParamInput, 255, floorDivision))
+            w_Cmd.Execute()
         Catch ex As Exception
 
         End Try
@@ -902,8 +911,11 @@ Public Class DevStokNameTreeView
             lstrSQL = "DELETE FROM M09_Name "
             lstrSQL = lstrSQL + " WHERE namedivision = '" + Replace(namedivision, "'", "''") + "'"
             lstrSQL = lstrSQL + " AND namecode = '" + Replace(paraNameCode, "'", "''") + "'"
-            cnn.Execute(lstrSQL)
-            DB.DB_Disconnect(cnn)
+            Try
+                cnn.Execute(lstrSQL)
+            Finally
+                DB.DB_Disconnect(cnn)
+            End Try
 
         Catch ex As Exception
             ret = False
