@@ -282,7 +282,7 @@ Public Class DevStokTotal
         For WLoopcnt = 1 To wDepDeviceList_Cnt
             If DepCol_Use(WLoopcnt) = 1 Then
                 If DepCol_Ttl(WLoopcnt) <> "*" Then
-                    If WLoopcnt <> 4 Then
+                    If WLoopcnt <> 3 Then
                         ' Each column width scales as width times the scale, rounded when stored.
                         ' For example, 50 at 120% gives 60, and the three-wide case gives 181
                         ' including the 1-pixel spacer.
@@ -292,7 +292,7 @@ Public Class DevStokTotal
                         w_Size = w_Size + 1
                     End If
                 Else
-                    For WLoopcnt1 = 0 To wDepart_Cnt
+                    For WLoopcnt1 = 0 To wDeviceType_Cnt
                         w_Size = w_Size + DepCol_wid(WLoopcnt) * 3 * (Val(r_scale) / 100)
                         w_Size = w_Size + 1
                     Next
@@ -467,9 +467,9 @@ Public Class DevStokTotal
 
             Next
             ' The in-loop subtotal fires only on a prefix change, so the last group's subtotal is
-            ' written here. This one does not test wDeviceSuuCheck, so it appears even when the
-            ' last group has no name.
-            If WBefDepartcode <> "" Then
+            ' written here. Like the in-loop subtotal, it is skipped when the last group has no
+            ' name.
+            If WBefDepartcode <> "" And wDeviceSuuCheck = 1 Then
                 For WLoopcnt = 1 To wDepDeviceList_Cnt
                     If DepCol_Use(WLoopcnt) = 1 Then
                         Select Case DepCol_Num(WLoopcnt)
@@ -533,6 +533,7 @@ Public Class DevStokTotal
         col_height = col_height + i
         DepGridView.RowCount = i
         DepGridView.Height = col_height
+        DrawSw = "Off"
         DepGridView.Visible = True
         DepGridView.CurrentCell = Nothing '一旦クリックしたカーソルを消す処理
         wAllLib = Nothing
@@ -736,9 +737,11 @@ Public Class DevStokTotal
             'リソースを解放する
             backColorBrush.Dispose()
             foreColorBrush.Dispose()
+            thinLinePen.Dispose()
+            sf.Dispose()
         Else
             ' The first body-cell paint stretches the grid to the form and turns scrollbars on,
-            ' once only. The margins 45 and 25 match Frm_InitialConfig.
+            ' once per grid build. The margins 45 and 25 match Frm_InitialConfig.
             If DrawSw = "Off" Then
                 DepGridView.Height = Me.Height - DepGridView.Top - 45
                 DepGridView.Width = Me.Width - 25
@@ -859,7 +862,7 @@ Public Class DevStokTotal
             For ix1 As Integer = 0 To wDeviceIcon_Cnt
                 ' Column 1 holds the primary icon. For yobi1 "2", column 0 also holds it, and
                 ' Get_DeviceIcon2 writes matching secondaries from column 1 on. A first match
-                ' therefore replaces column 1, which DeviceIconDataIn reads for M90_devicechange.
+                ' therefore replaces column 1; DeviceIconDataIn reads M90_devicechange from wDeviceIcon.
                 ' At most nine secondaries fit (columns 1 to 9).
                 wDeviceIconList(ix1, 1) = wDeviceIcon(ix1)
                 rDevice_Cnt += 1
@@ -928,7 +931,7 @@ Public Class DevStokTotal
                 ' Icon sets 0 to 3 match M90_devicechange 1 to 4; for example ｱｲｺﾝ切替2 is index 1
                 ' and shows icons with 2. Index 4 leaves WDisplaySw "On", so every primary icon is
                 ' shown. An index of -1 shows only icons with 0.
-                If wDeviceIconList(iX1, 1).M90_devicechange = Cmb_DeviceChange.SelectedIndex + 1 Then
+                If wDeviceIcon(iX1).M90_devicechange = Cmb_DeviceChange.SelectedIndex + 1 Then
                     WDisplaySw = "On"
                 Else
                     WDisplaySw = "Off"
