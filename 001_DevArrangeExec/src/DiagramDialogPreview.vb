@@ -172,6 +172,7 @@ Public Class DiagramDialogPreview
 
             '縮小画像作成
             Dim thumbnail As Image = createThumbnail(Img, Sagyou_Imgwidth, Sagyou_Imgheight)
+            Img.Dispose()
 
             Dim Panel1 As New Panel
             Dim Lb1 As New Label
@@ -308,6 +309,13 @@ Public Class DiagramDialogPreview
 
                 ' The detail list is cleared first, so a floor with no linked diagrams leaves it
                 ' empty.
+                Do While flpDetailList.Controls.Count > 0
+                    Dim wOld As Control = flpDetailList.Controls(0)
+                    Dim wOldImg As Image = Nothing
+                    If TypeOf wOld Is Label Then wOldImg = DirectCast(wOld, Label).Image
+                    wOld.Dispose()
+                    If wOldImg IsNot Nothing Then wOldImg.Dispose()
+                Loop
                 flpDetailList.Controls.Clear()
                 If wDiagram_Cnt > 0 Then
                     Detail_Disp()
@@ -460,7 +468,7 @@ Public Class DiagramDialogPreview
 
                     cDevArrangeFloorPreview = New DevArrangeFloorPreview("", "", jpgFiles(i), "DiagramDialog")
                     cDevArrangeFloorPreview.Show()
-                    CreateImage(jpgFiles(i))
+                    CreateImage(jpgFiles(i)).Dispose()
 
 
                     'Jpegファイル保存
@@ -647,7 +655,6 @@ Public Class DiagramDialogPreview
 
         Dim wPath As String
         wPath = StartDir
-        jpgFiles = System.IO.Directory.GetFiles(wPath, "*.jp*")
 
         For i As Integer = 0 To wDiagram_Cnt - 1
 
@@ -667,6 +674,7 @@ Public Class DiagramDialogPreview
 
                 '縮小画像作成
                 Dim thumbnail As Image = createThumbnail(Img, Sagyou_Imgwidth, Sagyou_Imgheight)
+                Img.Dispose()
 
                 Dim Lb2 As New Label
                 Lb2.Image = thumbnail
@@ -722,9 +730,8 @@ Public Class DiagramDialogPreview
     ''' </summary>
     Public Shared Function CreateImage(ByVal filename As String) As Image
         Dim image As Image
-        Dim fs As New System.IO.FileStream(filename, System.IO.FileMode.Open, System.IO.FileAccess.Read)
+        Dim fs As New System.IO.MemoryStream(System.IO.File.ReadAllBytes(filename))
         image = Image.FromStream(fs)
-        fs.Close()
 
         Return image
     End Function
