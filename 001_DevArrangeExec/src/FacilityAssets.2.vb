@@ -253,8 +253,7 @@ Partial Public Class FacilityAssets
         i_Yoko = 0
 
         Dev_Suryou = Nothing
-        ' Dev_Suryou is only allocated here and never assigned, so the Case Else branches of 台数
-        ' and 金額 write 0.
+        ' Dev_Suryou is only allocated here and never assigned.
         ReDim Dev_Suryou(10)
 
         For i = 0 To wFacilityAssetsTotal_Cnt ''列数分
@@ -287,7 +286,7 @@ Partial Public Class FacilityAssets
                                 Case 99 'ZZZ,ZZ9
                                     TotalGridView.Item(Col_Pos - 1, iRow).Value = cCom.Cobol_Format(Meisai_SuryouKei(iRow, Col_Ip), "ZZZ,ZZ9")
                                 Case Else
-                                    TotalGridView.Item(Col_Pos - 1, iRow).Value = Dev_Suryou(0)
+                                    TotalGridView.Item(Col_Pos - 1, iRow).Value = Meisai_SuryouKei(iRow, Col_Ip)
                             End Select
 
                         Case "金額"
@@ -298,7 +297,7 @@ Partial Public Class FacilityAssets
                                 Case 99
                                     TotalGridView.Item(Col_Pos - 1, iRow).Value = cCom.Cobol_Format(Meisai_KingakuKei(iRow, Col_Ip), "ZZ,ZZZ,ZZ9")
                                 Case Else
-                                    TotalGridView.Item(Col_Pos - 1, iRow).Value = Dev_Suryou(0)
+                                    TotalGridView.Item(Col_Pos - 1, iRow).Value = Meisai_KingakuKei(iRow, Col_Ip)
                             End Select
 
 
@@ -750,7 +749,7 @@ Partial Public Class FacilityAssets
         Call DataIn_Total()
         Call TotalGridView_Disp("On")
 
-        Cursor.Current = Cursors.WaitCursor
+        Cursor.Current = Cursors.Default
     End Sub
 
     Private Sub MeisaiGridView_MouseClick(sender As Object, e As System.Windows.Forms.MouseEventArgs)
