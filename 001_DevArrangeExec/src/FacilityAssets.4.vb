@@ -186,7 +186,7 @@ Partial Public Class FacilityAssets
         textFormat = TextFormatFlags.Right Or TextFormatFlags.VerticalCenter
 
         Dim rectangle As New Rectangle(New Point(e.RowBounds.Location.X, e.RowBounds.Location.Y),
-            New Size(MeisaiGridView.RowHeadersWidth - 4, e.RowBounds.Height))
+            New Size(PrintGridView.RowHeadersWidth - 4, e.RowBounds.Height))
 
 
         TextRenderer.DrawText(e.Graphics, (e.RowIndex + 1).ToString, e.InheritedRowStyle.Font, rectangle,
@@ -474,9 +474,9 @@ Partial Public Class FacilityAssets
                 objSheet = Nothing
             End If
 
-            ' On success Excel is left running for the user to view the workbook, so only the
-            ' reference is released; on error the process is quit.
-            If Result = "OK" Then    'スリープ処理中のExcelエラーチェック用
+            ' When sheets were output, Excel is left running for the user to view the workbook, so
+            ' only the reference is released; otherwise the process is quit.
+            If Result = "OK" And sheetNo > 0 Then    'スリープ処理中のExcelエラーチェック用
                 'アクティブなプロセスを終了させる
                 If Not IsNothing(objExcel) Then
                     System.Runtime.InteropServices.Marshal.ReleaseComObject(objExcel)
