@@ -115,10 +115,10 @@ Partial Public Class FacilityAssets
             ' Matching rows are packed from index 0. Unused trailing slots keep empty fields.
             Sub_i = 0
             For Main_i = 0 To wDeviceIcon_Cnt
-                ' Each slot gets room for ten sub-icons (0 to 9). An eleventh matching sub row
-                ' would throw IndexOutOfRangeException. Sub_i never exceeds Main_i, so the slot
+                ' Each slot gets room for at least ten sub-icons (0 to 9), and for every sub row
+                ' when there are more. Sub_i never exceeds Main_i, so the slot
                 ' written below already has this array.
-                ReDim DeviceIcon(I92).MainDeviceIcon(Main_i).SubDeviceIcon(9)
+                ReDim DeviceIcon(I92).MainDeviceIcon(Main_i).SubDeviceIcon(Math.Max(9, wDeviceIcon2_Cnt))
                 ' mainCnt is reused here as the sub-icon counter and restarts at 0 for every main
                 ' row.
                 mainCnt = 0
@@ -158,9 +158,13 @@ Partial Public Class FacilityAssets
     Public Shared Function CreateImage(ByVal filename As String) As Image
 
         ' Opened read-only. A missing file throws.
-        Dim FileObj As FileStream = New FileStream(filename, FileMode.Open, FileAccess.Read)
-        Dim ImageObj As Drawing.Image = System.Drawing.Image.FromStream(FileObj)
-        FileObj.Close()
+        Dim ImageObj As Drawing.Image
+        Using FileObj As FileStream = New FileStream(filename, FileMode.Open, FileAccess.Read)
+            Dim MemObj As New MemoryStream()
+            FileObj.CopyTo(MemObj)
+            MemObj.Position = 0
+            ImageObj = System.Drawing.Image.FromStream(MemObj)
+        End Using
         Return ImageObj
 
     End Function
