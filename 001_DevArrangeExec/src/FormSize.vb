@@ -229,6 +229,9 @@ Public Class FormSize
         If CheckText("TxtHeight") = True Then Exit Sub
         ' Height is checked first. Its error stops the save before width is looked at.
         If CheckText("TxtWidth") = True Then Exit Sub
+        BaseHeight = CInt(TxtHeight.Text)
+        BaseWidth = CInt(TxtWidth.Text)
+        Frm_InitialConfig()
 
         '作業領域情報を設定
         Data_Config = wConfig(0)
@@ -251,11 +254,14 @@ Public Class FormSize
             Data_Config.M90_updateterminal = System.Net.Dns.GetHostName()     '更新端末
 
             wDevClassLib.ConfigUpdate(Data_Config, lobjConfig)   'M90の更新
+        Else
+            MsgBox("設定データの更新に失敗しました。", MsgBoxStyle.OkOnly, "設定データエラー")
+            wDevClassLib = Nothing
+            Exit Sub
         End If
         wDevClassLib = Nothing '共通クラスの設定
 
-        ' This tells the maintenance screen that settings changed, even if the update above did
-        ' not run.
+        ' This tells the maintenance screen that settings changed.
         MainProc.cMaintenance.Update_sw = "On"
 
         ' Closing through the button makes All_UNload run the same way as a manual close.
