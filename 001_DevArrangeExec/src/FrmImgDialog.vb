@@ -151,9 +151,9 @@ Public Class FrmImgDialog
 
             For Each PicFilePath In ExistFile
 
-                Dim fs = New IO.FileStream(PicFilePath, IO.FileMode.Open, IO.FileAccess.Read)
-
-                DataGridView1(0, Pic_count).Value = 資料名取得(fs.Name)
+                Using fs = New IO.FileStream(PicFilePath, IO.FileMode.Open, IO.FileAccess.Read)
+                    DataGridView1(0, Pic_count).Value = 資料名取得(fs.Name)
+                End Using
                 Pic_count = Pic_count + 1
 
             Next
@@ -178,24 +178,27 @@ Public Class FrmImgDialog
                 End If
 
 
-                Dim fs = New IO.FileStream(PicFilePath, IO.FileMode.Open, IO.FileAccess.Read)
-                str資料名 = 資料名取得(PicFilePath)
+                Using fs = New IO.FileStream(PicFilePath, IO.FileMode.Open, IO.FileAccess.Read)
+                    str資料名 = 資料名取得(PicFilePath)
 
 
-                ' Once flg turns on it stays on, so a given name starts the previews at that file
-                ' and fills the rest with the files after it.
-                If w_Name = "" Or w_Name = str資料名 Then
-                    flg = "on"
-                End If
+                    ' Once flg turns on it stays on, so a given name starts the previews at that file
+                    ' and fills the rest with the files after it.
+                    If w_Name = "" Or w_Name = str資料名 Then
+                        flg = "on"
+                    End If
 
-                If flg = "on" Then
+                    If flg = "on" Then
 
 
-                    Me.PicBoxs(Pic_count).Image = Image.FromStream(fs)
-                    Me.PicBoxs(Pic_count).Tag = fs.Name
-                    Me.Lbl_図面名(Pic_count).Text = str資料名
-                    Pic_count = Pic_count + 1
-                End If
+                        Using img = Image.FromStream(fs)
+                            Me.PicBoxs(Pic_count).Image = New Bitmap(img)
+                        End Using
+                        Me.PicBoxs(Pic_count).Tag = fs.Name
+                        Me.Lbl_図面名(Pic_count).Text = str資料名
+                        Pic_count = Pic_count + 1
+                    End If
+                End Using
 
 
             Next
@@ -330,11 +333,14 @@ Public Class FrmImgDialog
 
             ' The grid holds only file names, so the path is rebuilt from the current folder.
             Dim ファイルPath As String = TxtDir.Text & "\" & Fnm
-            Dim fs As New System.IO.FileStream(ファイルPath, System.IO.FileMode.Open, System.IO.FileAccess.Read)
+            Using fs As New System.IO.FileStream(ファイルPath, System.IO.FileMode.Open, System.IO.FileAccess.Read)
 
 
-            PicBoxs(CountTabYouPaper).Image = Image.FromStream(fs)
-            PicBoxs(CountTabYouPaper).Tag = fs.Name
+                Using img = Image.FromStream(fs)
+                    PicBoxs(CountTabYouPaper).Image = New Bitmap(img)
+                End Using
+                PicBoxs(CountTabYouPaper).Tag = fs.Name
+            End Using
             Lbl_図面名(CountTabYouPaper).Text = 資料名取得(ファイルPath)
 
             CountTabYouPaper = CountTabYouPaper + 1
@@ -352,6 +358,7 @@ Public Class FrmImgDialog
         Dim Fnm As String    '抽出したファイル名を格納
 
         Fnm = DataGridView1.Rows(GridRow).Cells(GridCol).Value
+        If String.IsNullOrEmpty(Fnm) Then Exit Sub
         LblFilePath.Text = TxtDir.Text & "\" & Fnm
 
         Call PF_OK()
@@ -363,6 +370,7 @@ Public Class FrmImgDialog
 
         For CountTabYouPaper = 0 To 3
 
+            If PicBoxs(CountTabYouPaper).Image IsNot Nothing Then PicBoxs(CountTabYouPaper).Image.Dispose()
             PicBoxs(CountTabYouPaper).Image = Nothing
             Lbl_図面名(CountTabYouPaper).Text = ""
 
