@@ -740,7 +740,7 @@ Public Class RoomDialog
             If dgv.IsCurrentRowDirty Then
 
                 '---桁チェック
-                If dgv.Rows(e.RowIndex).Cells.ToString.Length > 50 Then
+                If Convert.ToString(dgv.Rows(e.RowIndex).Cells(1).Value).Length > 50 Then
                     MsgBox("入力文字数が制限を超えています")
                     e.Cancel = True
 
