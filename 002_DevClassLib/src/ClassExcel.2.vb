@@ -54,6 +54,7 @@ Partial Public Class ClassExcel
         Dim NewName As String
         Dim nDetailPos, nEndPos As Long
         Dim loopTo As Integer
+        Dim f As Progress = Nothing
 
         ' Proc picks the template file (sConfirm) and the default output name (Excel_Book). An
         ' unknown Proc stops the run here.
@@ -395,7 +396,7 @@ Skip:
             RowCnt = 0
             MidasiNo = DataGridView.Rows.Count * 右罫線
 
-            Dim f As New Progress
+            f = New Progress
 
             f.Proc_cnt1 = 0
             f.Proc_cnt2 = DataGridView.Rows.Count
@@ -743,13 +744,17 @@ Skip:
                     ' count is the last used row.
                     nDetailPos = DataGridView.Rows.Count + Midasi_Gyo + 1
                     nEndPos = CLng(objSheet.UsedRange.Rows.Count)
-                    objSheet.Range(CStr(nDetailPos) & ":" & CStr(nEndPos)).Delete
+                    If nEndPos >= nDetailPos Then
+                        objSheet.Range(CStr(nDetailPos) & ":" & CStr(nEndPos)).Delete
+                    End If
 
                     ' Columns right of the data are deleted. For example, 5 grid columns with
                     ' Col_No = 1 fill A:F, and deletion starts at column 7.
                     nDetailPos = DataGridView.Columns.Count + Col_No + 1
                     nEndPos = CLng(objSheet.UsedRange.Columns.Count)
-                    objSheet.Range(objSheet.Cells(1, nDetailPos), objSheet.Cells(1, nEndPos)).EntireColumn.Delete
+                    If nEndPos >= nDetailPos Then
+                        objSheet.Range(objSheet.Cells(1, nDetailPos), objSheet.Cells(1, nEndPos)).EntireColumn.Delete
+                    End If
             End Select
 
 ErrEnd:
@@ -888,6 +893,15 @@ ErrEnd:
             If Not IsNothing(objSheet) Then
                 System.Runtime.InteropServices.Marshal.ReleaseComObject(objSheet)
                 objSheet = Nothing
+            End If
+
+            If Not IsNothing(objDrawSheet) Then
+                System.Runtime.InteropServices.Marshal.ReleaseComObject(objDrawSheet)
+                objDrawSheet = Nothing
+            End If
+
+            If Not IsNothing(f) Then
+                f.Dispose()
             End If
             ' On success Excel is left open for the user and only the references are released.
             ' On error, Excel is quit first so no hidden instance stays behind.
