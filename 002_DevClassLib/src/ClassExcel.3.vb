@@ -375,7 +375,7 @@ Partial Public Class ClassExcel
                                     If wIconCol > Col_Cnt Then
                                         wIconCol = 1
                                         cnt = cnt + 1
-                                        If cnt > Page * 頁行 Then
+                                        If iPageStartRow + cnt > Page * 頁行 Then
                                             Call UsageGuidePrint_NewPage(Page)
                                             cnt = 0         '行の初期化
                                             iPageStartRow = Stline                                                     ' アイコンの開始位置の設定
@@ -390,7 +390,7 @@ Partial Public Class ClassExcel
                             Else
                                 cnt = cnt + 2
                             End If
-                            If cnt > Page * 頁行 Then
+                            If iPageStartRow + cnt > Page * 頁行 Then
                                 Call UsageGuidePrint_NewPage(Page)
                                 cnt = 0         '行の初期化
                                 iPageStartRow = Stline                                                     ' アイコンの開始位置の設定
@@ -417,7 +417,7 @@ Partial Public Class ClassExcel
                                             wIconRow = wIconRow + 1
                                             If wIconRow > Page * 頁行 Then
                                                 Call UsageGuidePrint_NewPage(Page)
-                                                wIconRow = 1
+                                                wIconRow = Stline
                                                 iPageStartRow = Stline
                                                 cnt = 0
                                                 wIconCol = 1
@@ -435,11 +435,11 @@ Partial Public Class ClassExcel
                                     wIconCol = wIconCol + 1
                                     If wIconCol > Col_Cnt Then                                                  ' 最後の列の場合
                                         wIconCol = 1
-                                        ' RowMax is the deepest row reached by any column in this
-                                        ' band, so the next band of columns starts from it.
-                                        cnt = RowMax
+                                        ' RowMax is the row below the deepest one any column of this
+                                        ' band reached; the next band starts one row below that.
+                                        cnt = RowMax - iPageStartRow + 1
                                         RowMax = 0
-                                        If cnt > Page * 頁行 Then
+                                        If iPageStartRow + cnt > Page * 頁行 Then
                                             Call UsageGuidePrint_NewPage(Page)
                                             cnt = 0         '行の初期化
                                             iPageStartRow = Stline
