@@ -237,9 +237,10 @@ Partial Public Class ClassExcel
 
             excel_da.SelectCommand = excel_cmd
             excel_da.Fill(excelToDt)
+            Ret = "OK"
 
         Catch ex As Exception
-            ' Ret is set only on failure, so on success it keeps whatever the caller passed in.
+            ' Ret is "OK" on success and "ERR" on failure.
             Ret = "ERR"
         Finally
             excel_con.Dispose()
