@@ -236,7 +236,9 @@ Partial Public Class ClassExcel
         LEND_Y = DataGridView.Columns.Count + SeqFLG + 1
         LEND_X = objSheet.UsedRange.Columns.Count
 
-        objSheet.Range(objSheet.Cells(1, LEND_Y), objSheet.Cells(1, LEND_X)).EntireColumn.Delete()
+        If LEND_X >= LEND_Y Then
+            objSheet.Range(objSheet.Cells(1, LEND_Y), objSheet.Cells(1, LEND_X)).EntireColumn.Delete()
+        End If
 
         Result = "OK"
 
@@ -275,7 +277,7 @@ Partial Public Class ClassExcel
             End If
 
         Catch ex As Exception
-            MessageBox.Show("このファイルは他のユーザーが使用中です。")
+            MessageBox.Show(ex.Message)
             Exit Function
         End Try
     End Function
