@@ -168,7 +168,7 @@ Partial Public Class ClassExcel
                 ' makes CInt throw, which ends in the Catch and an "NG" result.
                 wRow = If(wNameConfig(i).M90_yobi45.Trim <> "", CInt(wNameConfig(i).M90_yobi45), 999)
                 wCol = If(wNameConfig(i).M90_yobi46.Trim <> "", CInt(wNameConfig(i).M90_yobi46), 0)
-                If wRow <> 999 OrElse wRow <> 0 And wCol > 0 Then
+                If wRow <> 999 AndAlso wRow <> 0 AndAlso wCol > 0 Then
                     CellPrintNG = True
                 End If
 
