@@ -121,8 +121,8 @@ Public Class DeviceinstForm
                 Dim i As Integer = 1
                 For Each entry As ZipArchiveEntry In archive.Entries
                     ' FullName already ends with Name, so "bin/a.dll" shows as
-                    ' "1:bin/a.dll\a.dll". Directory entries have an empty Name.
-                    ListBox1.Items.Add(i & ":" & entry.FullName & "\" & entry.Name)
+                    ' "1:bin/a.dll". Directory entries have an empty Name.
+                    ListBox1.Items.Add(i & ":" & entry.FullName)
                     ' The loop runs on the UI thread, so every tenth entry pauses, scrolls and
                     ' repaints. Thirty-five entries give three pauses, 1.5 s in all.
                     If i Mod 10 = 0 Then    '10件ごとにウエイト
@@ -145,11 +145,14 @@ Public Class DeviceinstForm
 
         'Debug目的であらかじめサブ・フォルダを消去しておく。
         Try
-            ' ExtractToDirectory throws if a file already exists. Any error here, such as an
-            ' absent folder, is ignored.
+            ' ExtractToDirectory throws if a file already exists. An absent folder is ignored;
+            ' if the folder remains after an error, the error is shown and nothing is extracted.
             Directory.Delete(r_SelectedPath & "\DevArrangeFolder", True)
         Catch ex As Exception
-
+            If Directory.Exists(r_SelectedPath & "\DevArrangeFolder") Then
+                MsgBox(ex.Message)
+                Exit Sub
+            End If
         End Try
 
         ZipFile.ExtractToDirectory(r_SelectedPath & "\DevArrangeFolder.zip", r_SelectedPath & "\DevArrangeFolder")
