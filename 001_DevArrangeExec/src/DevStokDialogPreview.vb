@@ -544,8 +544,8 @@ Public Class DevStokDialogPreview
 
     ''' <summary>
     ''' Raised during ShowDialog in Pf_JpegOutput_Click, which is why that loop creates
-    ''' cDevStokFloorPreview before opening the dialog. The image is always encoded with the JPEG
-    ''' codec at quality 100, whatever extension the chosen name has.
+    ''' cDevStokFloorPreview before opening the dialog. The image is encoded in the format of the
+    ''' chosen extension, JPEG at quality 100.
     ''' </summary>
     Private Sub SaveFileDialog1_FileOk(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles SaveFileDialog1.FileOk
 
@@ -567,7 +567,14 @@ Public Class DevStokDialogPreview
 
         ' The control is captured first, then MyImage is written to the chosen file.
         cDevStokFloorPreview.SaveControlImage(cDevStokFloorPreview.PictureBox_Split)
-        cDevStokFloorPreview.MyImage.Save(SaveFileDialog1.FileName, jEncoder, myEncoderParameters)
+        Select Case System.IO.Path.GetExtension(SaveFileDialog1.FileName).ToLowerInvariant()
+            Case ".png"
+                cDevStokFloorPreview.MyImage.Save(SaveFileDialog1.FileName, System.Drawing.Imaging.ImageFormat.Png)
+            Case ".tif", ".tiff"
+                cDevStokFloorPreview.MyImage.Save(SaveFileDialog1.FileName, System.Drawing.Imaging.ImageFormat.Tiff)
+            Case Else
+                cDevStokFloorPreview.MyImage.Save(SaveFileDialog1.FileName, jEncoder, myEncoderParameters)
+        End Select
 
     End Sub
 

@@ -507,7 +507,7 @@ Public Class DiagramDialogPreview
 
     End Sub
     ''' <summary>
-    ''' The file is always encoded with the JPEG codec at quality 100, whatever extension is typed.
+    ''' The file is encoded in the format of the chosen extension, JPEG at quality 100.
     ''' </summary>
     Private Sub SaveFileDialog1_FileOk(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles SaveFileDialog1.FileOk
         'Jpegファイルに出力
@@ -533,7 +533,14 @@ Public Class DiagramDialogPreview
         ' This uses the preview that Pf_JpegOutput_Click opened. That preview is closed only after
         ' ShowDialog returns, so it is still open while this handler runs.
         cDevArrangeFloorPreview.SaveControlImage(cDevArrangeFloorPreview.PictureBox_Split)
-        cDevArrangeFloorPreview.MyImage.Save(SaveFileDialog1.FileName, myImageCodecInfo, myEncoderParameters)
+        Select Case System.IO.Path.GetExtension(SaveFileDialog1.FileName).ToLowerInvariant()
+            Case ".png"
+                cDevArrangeFloorPreview.MyImage.Save(SaveFileDialog1.FileName, System.Drawing.Imaging.ImageFormat.Png)
+            Case ".tif", ".tiff"
+                cDevArrangeFloorPreview.MyImage.Save(SaveFileDialog1.FileName, System.Drawing.Imaging.ImageFormat.Tiff)
+            Case Else
+                cDevArrangeFloorPreview.MyImage.Save(SaveFileDialog1.FileName, myImageCodecInfo, myEncoderParameters)
+        End Select
 
     End Sub
 
