@@ -395,7 +395,9 @@ Partial Public Class DevArrange
                                         img1.Width * 1,
                                         img1.Height * 1)
             End If
+            Dim oldImage As Image = PictureBox_Split.Image
             PictureBox_Split.Image = newPictureBox
+            If oldImage IsNot Nothing Then oldImage.Dispose()
             ' The drawing now lives in newPictureBox, so the source image can be released.
             img1.Dispose()
             pictureBoxGraphics.Dispose()

@@ -120,7 +120,9 @@ Partial Public Class DevArrangeFloorPlot
                 Using g As Graphics = Graphics.FromImage(bit)
                     g.DrawImage(img, New Rectangle(0, 0, img.Width, img.Height), 0, 0, img.Width, img.Height, GraphicsUnit.Pixel, ia)
                 End Using
+                Dim oldImage As Image = PictureBox_Split.Image
                 PictureBox_Split.Image = bit
+                If oldImage IsNot Nothing Then oldImage.Dispose()
             End Using
             Panel_Base2.Controls.Add(PictureBox_Split)
         Catch ex As Exception
