@@ -372,10 +372,9 @@ Partial Public Class DevArrangeFloorPlot
             If PictureBox_DevArrange(iconIndex) Is Nothing Then Continue For
             If PictureBox_DevArrange(iconIndex).Tag Is Nothing Then Continue For
             Dim targetPictureBox As PictureBox = CType(PictureBox_DevArrange(iconIndex), PictureBox)
-            ' This is a prefix match, and the first icon in index order wins. An arrangeCode of
-            ' "12" also matches a tag starting "123|", and an empty arrangeCode matches the first
-            ' icon that has a tag.
-            If targetPictureBox.Tag.ToString.StartsWith(arrangeCode) Then
+            ' This is an exact match on field 0 of the tag, which is the arrange code. The first
+            ' icon in index order wins.
+            If GetTargetSplitData(0, targetPictureBox.Tag.ToString, "|") = arrangeCode Then
                 ret = iconIndex
                 Exit For
             End If

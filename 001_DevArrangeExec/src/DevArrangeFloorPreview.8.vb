@@ -168,7 +168,7 @@ Partial Public Class DevArrangeFloorPreview
     Public Function GetIconIndex(ByVal arrangeCode As String) As Integer
         For ii As Integer = 0 To Icon_Count
             If PictureBox_DevArrange(ii) IsNot Nothing AndAlso PictureBox_DevArrange(ii).Tag IsNot Nothing AndAlso
-               PictureBox_DevArrange(ii).Tag.ToString.StartsWith(arrangeCode) Then Return ii
+               GetTargetSplitData(0, PictureBox_DevArrange(ii).Tag.ToString, "|") = arrangeCode Then Return ii
         Next
         Return -1
     End Function
