@@ -242,9 +242,9 @@ Partial Public Class DevArrangeFloorCircle
                         Dim targetIconExist As Boolean = False
                         If PictureBox_DevArrange(ii).Tag Is Nothing = False Then
                             Dim tagDevCdName As String = GetTargetSplitData(11, CStr(PictureBox_DevArrange(ii).Tag), "|")
-                            ' The empty check keeps icons with no type out of the match, unlike
-                            ' the "Target" mode.
-                            If tagDevCdName <> "" AndAlso targetDeviceType.IndexOf(tagDevCdName) >= 0 Then
+                            ' The empty check keeps icons with no type out of the match, and a
+                            ' type matches only a whole entry of the "|"-joined list.
+                            If tagDevCdName <> "" AndAlso ("|" & targetDeviceType & "|").IndexOf("|" & tagDevCdName & "|") >= 0 Then
                                 If assetNo = "" Then
                                     targetIconExist = True
                                 Else

@@ -422,10 +422,9 @@ Partial Public Class DevArrangeFloorPlot
                 For index = 0 To Icon_Count
                     If PictureBox_DevArrange(index).Tag Is Nothing Then Continue For
                     Dim strdev_type As String = GetTargetSplitData(11, PictureBox_DevArrange(index).Tag, "|")
-                    ' IndexOf makes this a substring match, so a type that appears inside another
-                    ' listed type also shows. An empty type always matches here, while "Search"
-                    ' excludes empty types.
-                    If targetDeviceType.IndexOf(strdev_type) >= 0 Then
+                    ' A type matches only a whole entry of the "|"-joined list, and an empty type
+                    ' never matches.
+                    If strdev_type <> "" AndAlso ("|" & targetDeviceType & "|").IndexOf("|" & strdev_type & "|") >= 0 Then
                         Icon_SetVisible(index, True)
                         totalVisibleCount += 1
                     Else
@@ -449,7 +448,7 @@ Partial Public Class DevArrangeFloorPlot
                     Dim assetnoFind As Boolean = False
                     If PictureBox_DevArrange(index).Tag Is Nothing Then Continue For
                     Dim strdev_type As String = GetTargetSplitData(11, PictureBox_DevArrange(index).Tag, "|")
-                    If strdev_type <> "" AndAlso targetDeviceType.IndexOf(strdev_type) >= 0 Then
+                    If strdev_type <> "" AndAlso ("|" & targetDeviceType & "|").IndexOf("|" & strdev_type & "|") >= 0 Then
                         ' An empty asset filter shows every icon whose type matches. Otherwise an
                         ' icon with no tooltip, or one whose parse throws, is hidden.
                         If strdev_assetno = "" Then
