@@ -55,7 +55,9 @@ Partial Public Class DevArrangeFloorCircle
                         If GetTargetSplitData(18, .Tag.ToString, "|").Trim = "" Then
                             .BackColor = Color.FromName(GetTargetSplitData(1, .Tag.ToString, "|"))
                         Else
+                            Dim oldImg As Image = .Image
                             .Image = GetPicImage(GetTargetSplitData(18, .Tag.ToString, "|"))
+                            If oldImg IsNot Nothing AndAlso (PicImageList Is Nothing OrElse Array.IndexOf(PicImageList, oldImg) < 0) Then oldImg.Dispose()
                             ' This reverses the Plot/Load growth, so it must get the same
                             ' lineSize. Each Plot or Load grows the box again, so calls must
                             ' alternate with a cancel.

@@ -245,7 +245,9 @@ Partial Public Class DevStokFloorPreview
                     If wPicture = "" Then
                         pic.BackColor = Color.FromName(GetTargetSplitData(1, pic.Tag.ToString))
                     Else
+                        Dim oldImg As Image = pic.Image
                         pic.Image = GetPicImage(wPicture)
+                        If oldImg IsNot Nothing AndAlso (PicImageList Is Nothing OrElse Array.IndexOf(PicImageList, oldImg) < 0) Then oldImg.Dispose()
                         pic.Size = New Size(pic.Width - lineSize * 2, pic.Height - lineSize * 2)
                         pic.Location = New Point(pic.Left + lineSize, pic.Top + lineSize)
                     End If
