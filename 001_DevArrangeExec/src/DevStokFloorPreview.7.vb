@@ -69,8 +69,11 @@ Partial Public Class DevStokFloorPreview
 
         ' Execute_ParamUpdate reads the shared lstrSQL, so it must run right after the text is
         ' built here.
-        Execute_ParamUpdate(w_Params)
-        ClassDB.DB_Disconnect(cnn)
+        Try
+            Execute_ParamUpdate(w_Params)
+        Finally
+            ClassDB.DB_Disconnect(cnn)
+        End Try
 
         ClassDB = Nothing
 
@@ -137,8 +140,11 @@ Partial Public Class DevStokFloorPreview
         lstrSQL = lstrSQL & " And   Roomcode = ?"
         w_Params.Add(w_RoomCode)
 
-        Execute_ParamUpdate(w_Params)
-        ClassDB.DB_Disconnect(cnn)
+        Try
+            Execute_ParamUpdate(w_Params)
+        Finally
+            ClassDB.DB_Disconnect(cnn)
+        End Try
 
         ClassDB = Nothing
 

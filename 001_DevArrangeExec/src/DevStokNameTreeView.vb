@@ -265,9 +265,11 @@ Public Class DevStokNameTreeView
                     lstrSQL = lstrSQL + " Where namedivision = '" + Replace(namedivision, "'", "''") + "'"
                     lstrSQL = lstrSQL + " And namecode = '" + Replace(locationName, "'", "''") + "'"
 
-                    cnn.Execute(lstrSQL)
-
-                    cc.DB_Disconnect(cnn)
+                    Try
+                        cnn.Execute(lstrSQL)
+                    Finally
+                        cc.DB_Disconnect(cnn)
+                    End Try
                 End If
 
                 ''レコードなしの場合
