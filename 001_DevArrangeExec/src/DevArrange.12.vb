@@ -786,9 +786,7 @@ Partial Public Class DevArrange
     End Function
 
     Public Shared Function CreateImage(ByVal filename As String) As Image
-        Using fs As New System.IO.FileStream(filename, IO.FileMode.Open, IO.FileAccess.Read)
-            Return Image.FromStream(fs)
-        End Using
+        Return Image.FromStream(New System.IO.MemoryStream(System.IO.File.ReadAllBytes(filename)))
     End Function
 
     ''' <summary>部署の木（フロアごとに "部署コード 部署名"）を作る</summary>

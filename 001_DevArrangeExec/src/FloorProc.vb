@@ -56,11 +56,9 @@ Module FloorProc
         Return ""
     End Function
 
-    ''' <summary>画像ファイルを読み込む（ファイルは開いたままにしない）</summary>
+    ''' <summary>画像ファイルを読み込む（ファイルは開いたままにせず、画像はメモリ上の写しから作る）</summary>
     Public Function CreateImage(ByVal filename As String) As Image
-        Using fs As New System.IO.FileStream(filename, IO.FileMode.Open, IO.FileAccess.Read)
-            Return Image.FromStream(fs)
-        End Using
+        Return Image.FromStream(New System.IO.MemoryStream(System.IO.File.ReadAllBytes(filename)))
     End Function
 
     ''' <summary>
