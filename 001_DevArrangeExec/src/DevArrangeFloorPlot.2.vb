@@ -35,9 +35,9 @@ Partial Public Class DevArrangeFloorPlot
         topPosit = Label_GenData.Top - PictureBox_Split.Top - Panel_Base2.Top
         leftPosit = Label_GenData.Left - PictureBox_Split.Left - Panel_Base2.Left
         ' Loops run 0 To Icon_Count inclusive, so the icon arrays hold Icon_Count+1 entries. The
-        ' first hit wins, and the edges count as inside.
+        ' first visible hit wins, and the edges count as inside.
         For j = 0 To Icon_Count         'プロットアイコン検索                                                              
-            If PictureBox_DevArrange(j).Top <= topPosit And _
+            If PictureBox_DevArrange(j).Visible AndAlso PictureBox_DevArrange(j).Top <= topPosit And _
                PictureBox_DevArrange(j).Bottom >= topPosit And _
                PictureBox_DevArrange(j).Left <= leftPosit And _
                PictureBox_DevArrange(j).Right >= leftPosit Then

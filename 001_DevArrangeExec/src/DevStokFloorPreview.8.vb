@@ -443,9 +443,9 @@ Partial Public Class DevStokFloorPreview
             ' at 300,200 with Panel_Base2 at 10,50 and PictureBox_Split at 0,-20 gives top
             ' 200+20-50=170 and left 300-0-10=290.
             For i = 0 To Icon_Count
-                ' Edges count as inside, and the first icon in index order wins where icons
-                ' overlap. Only the label's corner is tested, not its whole area.
-                If PictureBox_DevArrange(i).Top <= SyabanTop And PictureBox_DevArrange(i).Bottom >= SyabanTop And
+                ' Edges count as inside, and the first visible icon in index order wins where
+                ' icons overlap. Only the label's corner is tested, not its whole area.
+                If PictureBox_DevArrange(i).Visible AndAlso PictureBox_DevArrange(i).Top <= SyabanTop And PictureBox_DevArrange(i).Bottom >= SyabanTop And
                         PictureBox_DevArrange(i).Left <= SyabanLeft And PictureBox_DevArrange(i).Right >= SyabanLeft Then
                     PlotRemarksInfo.IconIndex = i
                     Exit For
