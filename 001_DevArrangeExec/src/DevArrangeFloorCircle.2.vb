@@ -281,7 +281,7 @@ Partial Public Class DevArrangeFloorCircle
                             PicBox_DepartSquare(ii * 4 + 2).Left = PicBox_DepartSquare_Left(ii) + para_XPosZen
                         End If
                         PicBox_DepartSquare(ii * 4 + 2).Width = Font_Height
-                        If para_XPos = -1 Then
+                        If para_YPos = -1 Then
                             PicBox_DepartSquare(ii * 4 + 2).Top = PicBox_DepartSquare_Top(ii)
                         Else
                             PicBox_DepartSquare(ii * 4 + 2).Top = PicBox_DepartSquare_Top(ii) + para_YPosZen

@@ -255,7 +255,7 @@ Partial Public Class DevArrangeFloorPreview
                             PicBox_DepartSquare(i * 4 + 2).Left = PicBox_DepartSquare_Left(i) + para_XPosZen
                         End If
                         PicBox_DepartSquare(i * 4 + 2).Width = m_Height
-                        If para_XPos = -1 Then
+                        If para_YPos = -1 Then
                             PicBox_DepartSquare(i * 4 + 2).Top = PicBox_DepartSquare_Top(i)
                         Else
                             PicBox_DepartSquare(i * 4 + 2).Top = PicBox_DepartSquare_Top(i) + para_YPosZen
