@@ -426,11 +426,11 @@ Partial Public Class DevArrangeFloorPreview
     ' Matches on namecode only, with no delflg condition.
     lstrSQL = lstrSQL & " Where "                                                                       ' ////SQL文
     lstrSQL = lstrSQL & "        namecode = '" & Replace(w_NameCode, "'", "''") & "'"
-    ' Unlike the other update methods, database errors here are swallowed and the connection is
-    ' still closed.
+    ' A database error here is shown to the user, and the connection is still closed.
     Try
       Call cnn.Execute(lstrSQL)                                                                           'SQLを実行する
     Catch ex As Exception
+      MsgBox("M09_Nameの更新ができませんでした。" & vbCrLf & ex.Message)
     End Try
     Call clsDB.DB_Disconnect(cnn)                                                                       'DBを切断する
     clsDB = Nothing

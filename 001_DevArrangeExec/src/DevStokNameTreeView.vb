@@ -826,7 +826,7 @@ Public Class DevStokNameTreeView
         Dim floorDivision As String = R_NameKbn
         If Mid$(R_NameKbn, 1, 1) = "R" Then floorDivision = R_FloorDivision(R_Node2Pos2)
         lstrSQL = lstrSQL + " And namedivision = ?"
-        ' A failed update is ignored, and the connection is still closed below.
+        ' A failed update is shown to the user, and the connection is still closed below.
         Try
             Dim w_Cmd As New ADODB.Command
             w_Cmd.ActiveConnection = cnn
@@ -834,7 +834,7 @@ Public Class DevStokNameTreeView
             w_Cmd.Parameters.Append(w_Cmd.CreateParameter("namedivision", ADODB.DataTypeEnum.adVarWChar, ADODB.ParameterDirectionEnum.adParamInput, 255, floorDivision))
             w_Cmd.Execute()
         Catch ex As Exception
-
+            MsgBox("M09_Nameの更新ができませんでした。" & vbCrLf & ex.Message)
         End Try
         DB.DB_Disconnect(cnn)
         DB = Nothing
