@@ -216,7 +216,9 @@ Partial Public Class DevArrangeFloorCircle
         Call Use_IconInfo(IconInfo)
 
         ' R_MojiFont must be above 1; Font throws for a size of zero or less.
-        Label_DevCode(ix).Font = New Font("ＭＳ ゴシック", R_MojiFont - 1, FontStyle.Regular)
+        If Label_DevCode(ix).Font.OriginalFontName <> "ＭＳ ゴシック" OrElse Label_DevCode(ix).Font.Size <> R_MojiFont - 1 OrElse Label_DevCode(ix).Font.Style <> FontStyle.Regular Then
+            Label_DevCode(ix).Font = New Font("ＭＳ ゴシック", R_MojiFont - 1, FontStyle.Regular)
+        End If
 
         Select Case Cmb_DevCode.Text
             Case "端末CD"

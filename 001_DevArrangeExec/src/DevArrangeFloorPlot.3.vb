@@ -516,7 +516,9 @@ Partial Public Class DevArrangeFloorPlot
         Dim onj_DevAdoSql As New ClassCommon
         Call Use_IconInfo(PictureBox_DevArrange(ix).Tag)
         ' The font is one point smaller than R_MojiFont.
-        Label_DevCode(ix).Font = New Font("ＭＳ ゴシック", R_MojiFont - 1, FontStyle.Regular)  'モジ数
+        If Label_DevCode(ix).Font.OriginalFontName <> "ＭＳ ゴシック" OrElse Label_DevCode(ix).Font.Size <> R_MojiFont - 1 OrElse Label_DevCode(ix).Font.Style <> FontStyle.Regular Then
+            Label_DevCode(ix).Font = New Font("ＭＳ ゴシック", R_MojiFont - 1, FontStyle.Regular)  'モジ数
+        End If
         Select Case Cmb_DevCode.Text
             Case "端末CD"
                 Label_DevCode(ix).Text = para_DeviceCode

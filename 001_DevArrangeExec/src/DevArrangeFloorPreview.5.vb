@@ -238,7 +238,9 @@ Partial Public Class DevArrangeFloorPreview
         Use_IconInfo(CType(PictureBox_DevArrange(ix).Tag, String))
 
         '管理コードとアイコン文字を付加
-        Label_DevCode(ix).Font = New Drawing.Font("ＭＳ ゴシック", R_MojiFont - 1, FontStyle.Regular)
+        If Label_DevCode(ix).Font.OriginalFontName <> "ＭＳ ゴシック" OrElse Label_DevCode(ix).Font.Size <> R_MojiFont - 1 OrElse Label_DevCode(ix).Font.Style <> FontStyle.Regular Then
+            Label_DevCode(ix).Font = New Drawing.Font("ＭＳ ゴシック", R_MojiFont - 1, FontStyle.Regular)
+        End If
 
         Select Case Cmb_DevCode.Text
 
