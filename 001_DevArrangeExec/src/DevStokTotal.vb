@@ -858,12 +858,12 @@ Public Class DevStokTotal
         ' データごとに副系の検索は行う
         rDevice_Cnt = 0
         If wDeviceIcon_Cnt >= 0 Then
-            ReDim wDeviceIconList(wDeviceIcon_Cnt, 9)
+            ReDim wDeviceIconList(wDeviceIcon_Cnt, Math.Max(9, wDeviceIcon2_Cnt + 1))
             For ix1 As Integer = 0 To wDeviceIcon_Cnt
                 ' Column 1 holds the primary icon. For yobi1 "2", column 0 also holds it, and
                 ' Get_DeviceIcon2 writes matching secondaries from column 1 on. A first match
                 ' therefore replaces column 1; DeviceIconDataIn reads M90_devicechange from wDeviceIcon.
-                ' At most nine secondaries fit (columns 1 to 9).
+                ' Columns 1 to 9 are always there, and more when there are more secondaries.
                 wDeviceIconList(ix1, 1) = wDeviceIcon(ix1)
                 rDevice_Cnt += 1
                 If wDeviceIcon(ix1).M90_yobi1 = "2" Then
