@@ -120,102 +120,105 @@ Partial Public Class ClassExcel
         FrmProgressBar.Proc_Max = DataGridView.Rows.Count
         FrmProgressBar.TopMost = True
         FrmProgressBar.Show()
+        Try
 
-        For Row_Idx As Integer = 0 To DataGridView.Rows.Count - 1
-            SetCnt = 0
-            For Column_Idx As Integer = 0 To DataGridView.Columns.Count - 1
-                If SeqFLG = 1 Then
-                    If Column_Idx = 0 Then
-                        copysu = copysu + 1
-                        WkArr(Row_Idx, Column_Idx) = copysu
-                        SetCnt = SetCnt + 1
+            For Row_Idx As Integer = 0 To DataGridView.Rows.Count - 1
+                SetCnt = 0
+                For Column_Idx As Integer = 0 To DataGridView.Columns.Count - 1
+                    If SeqFLG = 1 Then
+                        If Column_Idx = 0 Then
+                            copysu = copysu + 1
+                            WkArr(Row_Idx, Column_Idx) = copysu
+                            SetCnt = SetCnt + 1
+                        End If
                     End If
-                End If
-                L_Text = ""
+                    L_Text = ""
 
-                If DataGridView.Rows(Row_Idx).Cells(Column_Idx).Value IsNot Nothing Then
-                    L_Text = DataGridView.Rows(Row_Idx).Cells(Column_Idx).Value.ToString
-                End If
-                WkArr(Row_Idx, SetCnt) = L_Text
-                SetCnt = SetCnt + 1
-            Next
-            COPYCNT = COPYCNT + 1
-            '描画を行う前に待ち時間を設定
-            System.Threading.Thread.Sleep(SleepTime)
-            '-----------------------------
-            'プログレスバー表示・プログレス・ステップ更新
-            FrmProgressBar.Lbl_Progress2.Text = COPYCNT
-            ' A ProgressBar animates forward moves but draws backward moves at once, so the value
-            ' steps one past COPYCNT and back. At the maximum, Maximum is raised by one so the
-            ' extra step is allowed, then restored.
-            If FrmProgressBar.ProgressBar1.Value < COPYCNT Then
-                If COPYCNT < FrmProgressBar.ProgressBar1.Maximum Then
-                    FrmProgressBar.ProgressBar1.Value = COPYCNT + 1
-                    FrmProgressBar.ProgressBar1.Value = COPYCNT
+                    If DataGridView.Rows(Row_Idx).Cells(Column_Idx).Value IsNot Nothing Then
+                        L_Text = DataGridView.Rows(Row_Idx).Cells(Column_Idx).Value.ToString
+                    End If
+                    WkArr(Row_Idx, SetCnt) = L_Text
+                    SetCnt = SetCnt + 1
+                Next
+                COPYCNT = COPYCNT + 1
+                '描画を行う前に待ち時間を設定
+                System.Threading.Thread.Sleep(SleepTime)
+                '-----------------------------
+                'プログレスバー表示・プログレス・ステップ更新
+                FrmProgressBar.Lbl_Progress2.Text = COPYCNT
+                ' A ProgressBar animates forward moves but draws backward moves at once, so the value
+                ' steps one past COPYCNT and back. At the maximum, Maximum is raised by one so the
+                ' extra step is allowed, then restored.
+                If FrmProgressBar.ProgressBar1.Value < COPYCNT Then
+                    If COPYCNT < FrmProgressBar.ProgressBar1.Maximum Then
+                        FrmProgressBar.ProgressBar1.Value = COPYCNT + 1
+                        FrmProgressBar.ProgressBar1.Value = COPYCNT
+                    Else
+                        FrmProgressBar.ProgressBar1.Maximum = FrmProgressBar.ProgressBar1.Maximum + 1
+                        FrmProgressBar.ProgressBar1.Value = COPYCNT + 1
+                        FrmProgressBar.ProgressBar1.Value = COPYCNT
+                        FrmProgressBar.ProgressBar1.Maximum = FrmProgressBar.ProgressBar1.Maximum - 1
+                    End If
                 Else
-                    FrmProgressBar.ProgressBar1.Maximum = FrmProgressBar.ProgressBar1.Maximum + 1
-                    FrmProgressBar.ProgressBar1.Value = COPYCNT + 1
                     FrmProgressBar.ProgressBar1.Value = COPYCNT
-                    FrmProgressBar.ProgressBar1.Maximum = FrmProgressBar.ProgressBar1.Maximum - 1
                 End If
-            Else
+
                 FrmProgressBar.ProgressBar1.Value = COPYCNT
-            End If
+                FrmProgressBar.Lbl_Progress2.Update()
+            Next
 
-            FrmProgressBar.ProgressBar1.Value = COPYCNT
-            FrmProgressBar.Lbl_Progress2.Update()
-        Next
+            ' The range always spans Columns.Count + 1 columns, matching the array width, whether or
+            ' not the number column was added.
+            xlsPosSet = objSheet.Cells(DataGridView.Rows.Count + Midasi_Gyo, DataGridView.Columns.Count + 1).Address(RowAbsolute:=False, ColumnAbsolute:=False)
+            '範囲を指定
+            CopyCellStr2 = xlsRetu & CStr(Midasi_Gyo + 1) & ":" & xlsPosSet
+            ' One array assignment writes the whole block in a single COM call. All values go in as
+            ' strings.
+            objSheet.Range(CopyCellStr2) = WkArr
 
-        ' The range always spans Columns.Count + 1 columns, matching the array width, whether or
-        ' not the number column was added.
-        xlsPosSet = objSheet.Cells(DataGridView.Rows.Count + Midasi_Gyo, DataGridView.Columns.Count + 1).Address(RowAbsolute:=False, ColumnAbsolute:=False)
-        '範囲を指定
-        CopyCellStr2 = xlsRetu & CStr(Midasi_Gyo + 1) & ":" & xlsPosSet
-        ' One array assignment writes the whole block in a single COM call. All values go in as
-        ' strings.
-        objSheet.Range(CopyCellStr2) = WkArr
+            FrmProgressBar.Lbl_Progress1.Height = 50
+            FrmProgressBar.Lbl_Progress1.TextAlign = ContentAlignment.MiddleLeft
+            FrmProgressBar.Lbl_Progress1.Text = Title_Name & "のＥＸＣＥＬシートを加工しています。" & vbCrLf & "少々、お待ち下さい。･･･"
+            FrmProgressBar.ProgressBar1.Visible = False
+            FrmProgressBar.Lbl_Progress2.Visible = False
+            FrmProgressBar.Lbl_Progress3.Visible = False
+            FrmProgressBar.Lbl_Progress4.Visible = False
+            FrmProgressBar.Lbl_Progress1.Update()
 
-        FrmProgressBar.Lbl_Progress1.Height = 50
-        FrmProgressBar.Lbl_Progress1.TextAlign = ContentAlignment.MiddleLeft
-        FrmProgressBar.Lbl_Progress1.Text = Title_Name & "のＥＸＣＥＬシートを加工しています。" & vbCrLf & "少々、お待ち下さい。･･･"
-        FrmProgressBar.ProgressBar1.Visible = False
-        FrmProgressBar.Lbl_Progress2.Visible = False
-        FrmProgressBar.Lbl_Progress3.Visible = False
-        FrmProgressBar.Lbl_Progress4.Visible = False
-        FrmProgressBar.Lbl_Progress1.Update()
+            '数量
+            objSheet.Range("A" & CStr(DataGridView.Rows.Count + Midasi_Gyo + 1)).select
+            ' This helper cell just below the data holds the 1 used as the multiplier. The row delete
+            ' after the page setup removes it again.
+            objExcel.Selection.NumberFormatLocal = "#,###"
 
-        '数量
-        objSheet.Range("A" & CStr(DataGridView.Rows.Count + Midasi_Gyo + 1)).select
-        ' This helper cell just below the data holds the 1 used as the multiplier. The row delete
-        ' after the page setup removes it again.
-        objExcel.Selection.NumberFormatLocal = "#,###"
-
-        '1
-        objExcel.ActiveCell.FormulaR1C1 = "1"
+            '1
+            objExcel.ActiveCell.FormulaR1C1 = "1"
 
 
-        ' Selection and ActiveCell belong to objExcel's active window, so objSheet must be the
-        ' active sheet.
-        objSheet.Range("A" & CStr(DataGridView.Rows.Count + Midasi_Gyo + 1)).select
-        objExcel.Selection.Copy
+            ' Selection and ActiveCell belong to objExcel's active window, so objSheet must be the
+            ' active sheet.
+            objSheet.Range("A" & CStr(DataGridView.Rows.Count + Midasi_Gyo + 1)).select
+            objExcel.Selection.Copy
 
-        Dim COL_NO As String
-        For Column_Idx As Integer = 0 To DataGridView.Columns.Count - 1
-            Dim dgvCol As DataGridViewColumn = DataGridView.Columns(Column_Idx)
-            ' Only headers ending in these words get converted. The letter is 1-based and includes
-            ' the SeqFLG shift.
-            If Trim(dgvCol.HeaderText).EndsWith("単価") Or Trim(dgvCol.HeaderText).EndsWith("数量") Or Trim(dgvCol.HeaderText).EndsWith("金額") Or Trim(dgvCol.HeaderText).EndsWith("計") Then
-                COL_NO = ConvertToLetter(Column_Idx + 1 + SeqFLG)
-                '数量
-                objSheet.Range(COL_NO & CStr(Midasi_Gyo + 1) & ":" & COL_NO & DataGridView.Rows.Count + Midasi_Gyo).select
-                ' Paste 12 with operation 4 multiplies each selected cell by the copied 1 and
-                ' brings its "#,###" format, turning the text written from the array into numbers.
-                objExcel.Selection.PasteSpecial(Paste:=12, Operation:=4, SkipBlanks:=False, Transpose:=False)
+            Dim COL_NO As String
+            For Column_Idx As Integer = 0 To DataGridView.Columns.Count - 1
+                Dim dgvCol As DataGridViewColumn = DataGridView.Columns(Column_Idx)
+                ' Only headers ending in these words get converted. The letter is 1-based and includes
+                ' the SeqFLG shift.
+                If Trim(dgvCol.HeaderText).EndsWith("単価") Or Trim(dgvCol.HeaderText).EndsWith("数量") Or Trim(dgvCol.HeaderText).EndsWith("金額") Or Trim(dgvCol.HeaderText).EndsWith("計") Then
+                    COL_NO = ConvertToLetter(Column_Idx + 1 + SeqFLG)
+                    '数量
+                    objSheet.Range(COL_NO & CStr(Midasi_Gyo + 1) & ":" & COL_NO & DataGridView.Rows.Count + Midasi_Gyo).select
+                    ' Paste 12 with operation 4 multiplies each selected cell by the copied 1 and
+                    ' brings its "#,###" format, turning the text written from the array into numbers.
+                    objExcel.Selection.PasteSpecial(Paste:=12, Operation:=4, SkipBlanks:=False, Transpose:=False)
 
-            End If
-        Next
-        FrmProgressBar.Close()
-        FrmProgressBar.Dispose()
+                End If
+            Next
+        Finally
+            FrmProgressBar.Close()
+            FrmProgressBar.Dispose()
+        End Try
 
         With objSheet.PageSetup
             ' These print titles are fixed to rows 1 and 2, whatever Midasi_Gyo is.
