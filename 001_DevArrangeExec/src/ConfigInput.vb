@@ -456,8 +456,8 @@ Public Class ConfigInput
             Next
             clsConfig = New DevClassLib.ClassConfig
             Dim w_Updatemay As String           '更新可否
-            ' The record is stamped and saved only when ConfigUpdate_Open returns "OK". Update_sw
-            ' is set to "On" either way.
+            ' The record is stamped and saved, and Update_sw set to "On", only when
+            ' ConfigUpdate_Open returns "OK"; otherwise the failure is shown.
             w_Updatemay = clsConfig.ConfigUpdate_Open(Data_Config.M90_line, lobjDevice)
             If w_Updatemay = "OK" Then
                 Data_Config.M90_updatedate = Format(Now, "yyyy/MM/dd HH:mm:ss")
@@ -466,9 +466,11 @@ Public Class ConfigInput
                 Data_Config.M90_updateterminal = GetHostName()
                 '
                 clsConfig.ConfigUpdate(Data_Config, lobjDevice)
+                cMaintenance.Update_sw = "On"
+            Else
+                MsgBox("設定データの更新に失敗しました。", MsgBoxStyle.OkOnly, "設定データエラー")
             End If
             '
-            cMaintenance.Update_sw = "On"
             clsConfig = Nothing
             '
         End If
