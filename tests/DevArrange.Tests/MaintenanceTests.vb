@@ -106,6 +106,12 @@ Public Class MaintenanceTests
             Assert.Equal({"754", "1034", "760", "1040"}, {"yobi3", "yobi4", "yobi1", "yobi2"}.Select(Function(f) Value("SELECT " & f & " FROM M90_Config WHERE configname = 'Diagram'")))
             Assert.Null(MainProc.cFormSize)
             Assert.Equal("On", MainProc.cMaintenance.Update_sw)
+            ' 打った高さと幅は Enter を押さずに保存しても、その値で残る
+            MainProc.cMaintenance.Pf_FormSize.PerformClick()
+            MainProc.cFormSize.TxtHeight.Text = "720"
+            MainProc.cFormSize.TxtWidth.Text = "1020"
+            MainProc.cFormSize.Pf_Set.PerformClick()
+            Assert.Equal({"720", "1020"}, {"yobi3", "yobi4"}.Select(Function(f) Value("SELECT " & f & " FROM M90_Config WHERE configname = 'Diagram'")))
         End Using
         CloseAll()
     End Sub
@@ -322,13 +328,19 @@ Public Class MaintenanceTests
             wEmpty.Close()
         End Using
         Dim wDev As DevArrangeExec.DevArrange = MainProc.cDevArrange
+        Dim wEmptyRow As String = Nothing
         OnDialog(Of FrmImgDialog)(Sub() wDev.Pf_DiagramSplit.PerformClick(),
                  Sub(f)
                      Dim wGrid As DataGridView = f.DataGridView1
+                     ' 一番下の空の行をダブルクリックしても、選んだことにはならない
+                     wGrid.CurrentCell = wGrid(0, wGrid.RowCount - 1)
+                     Raise(wGrid, "OnCellDoubleClick", New DataGridViewCellEventArgs(0, wGrid.RowCount - 1))
+                     wEmptyRow = f.RetPath
                      Dim wRow As Integer = wGrid.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells(0).Value) = "cut.jpg").Index
                      wGrid.CurrentCell = wGrid(0, wRow)
                      Raise(wGrid, "OnCellDoubleClick", New DataGridViewCellEventArgs(0, wRow))
                  End Sub)
+        Assert.Equal("", wEmptyRow)
         ' 選んだ画像が切取りの画面に（図面の大きさに合わせて）出る
         Assert.True(wDev.PictureBox_Split.Visible)
         Assert.NotNull(wDev.PictureBox_Split.Image)
