@@ -52,10 +52,15 @@ Public Class FacilityConfigMendTests
     <Fact>
     Public Sub FacilityAssets_ListDrawsTheJapaneseNamesItsCellsHold_AndTheRowNumbers()
         Seed()
+        ' パソコンには副アイコンが 11 ある（10 を超えても種別ごとのタブが作れる）
+        StartTests.Exec("UPDATE M90_Config SET yobi1 = '2' WHERE configname = 'DevIcon' AND yobi3 = 'PC'")
+        StartTests.Exec("INSERT INTO M90_Config (configname, number, value, remarks, devicechange, yobi1, yobi3) VALUES " &
+                        String.Join(", ", Enumerable.Range(1, 11).Select(Function(i) "('DevIcon2', " & i & ", 'PC', '機種" & i & "', '1', '3', 'PC" & i & "')")))
         StartTests.RunMain(Sub()
                                Using New DialogCloser(DialogResult.OK)
                                    cMenu.Pf_FacilityAssets.PerformClick()
                                End Using
+                               Assert.Equal({"パソコン", "プリンタ"}, cFacilityAsset.TabControl.TabPages.Cast(Of TabPage).Select(Function(t) t.Text).ToArray)
                                Dim g As DataGridView = cFacilityAsset.MeisaiGridView
                                Assert.Equal("受付端末", g(2, 0).Value)
                                Dim wCell As Rectangle = g.GetCellDisplayRectangle(2, 0, False)
