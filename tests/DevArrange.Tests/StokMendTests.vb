@@ -106,6 +106,9 @@ Partial Public Class StokTests
     Public Sub Totals_EachTypeBlockFollowsTheTotals()
         Using New DialogCloser(DialogResult.OK)
             FloorScreensTests.Setup()
+            ' PC は副アイコンを持つ（副アイコンはアイコン切替2）。種別の絞り込みは PC 自身のアイコン切替1 で行う
+            Query("UPDATE M90_Config SET yobi1 = '2' WHERE configname = 'DevIcon' AND yobi3 = 'PC'")
+            Query("INSERT INTO M90_Config (configname, number, value, remarks, devicechange, yobi1, yobi3) VALUES ('DevIcon2', 1, 'PC', 'ノート', '2', '3', 'PCN')")
             MainProc.cMenu.Show()
             MainProc.cMenu.Pf_DevStokTotal.PerformClick()
             Dim grid As DataGridView = MainProc.cDevStokTotal.DepGridView
