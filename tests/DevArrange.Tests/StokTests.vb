@@ -111,12 +111,15 @@ Public Class StokTests
     Public Sub Totals_FromTheMenu_CountDevicesAssetsAndChecked_AndTheTrialTurnsTheExcelOutputOff()
         Using c As New DialogCloser(DialogResult.OK)
             FloorScreensTests.Setup()
+            ' 階 01（K05 の名前 1F）の部署 0101 を足す。D001 の D0 には名前が無いので、部署計は 01 の1行だけ
+            Query("INSERT INTO M10_Depart (delflg, DepartCode, DepartName, ShortName1, yobi1) VALUES ('0', '0101', '医事課', '医事', '01')")
             MainProc.cMenu.Show()
             MainProc.cMenu.Pf_DevStokTotal.PerformClick()
             Dim total As DevStokTotal = MainProc.cDevStokTotal
             ' 総合計：台数 2、資産数 2、棚卸数 1
             Dim row As DataGridViewRow = total.DepGridView.Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells(1).Value).Contains("総合計"))
             Assert.Equal({"2", "2", "1"}, Enumerable.Range(2, 3).Select(Function(i) CStr(row.Cells(i).Value)).ToArray)
+            Assert.Equal({"医事", "＜　部署計　＞", "＜＜　総合計　＞＞"}, total.DepGridView.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(1).Value).Trim).ToArray)
             Assert.Equal({"試用版は【集計出力】ボタンは使用できません。"}, c.Texts)
             Assert.False(total.Pf_Cnt.Enabled)
             total.Pf_Close.PerformClick()
