@@ -83,6 +83,8 @@ Public Class StokTests
         Using New DialogCloser(DialogResult.OK)
             Dim stok As DevStokFloorPreview = OpenFloor()
             Query("INSERT INTO M09_Name (namedivision, namecode, namename) VALUES ('S02', '0100', 'メーカA')")
+            ' 別の区分の同じコード（修正・削除で変わらない）
+            Query("INSERT INTO M09_Name (namedivision, namecode, namename) VALUES ('S03', '110', '別')")
             Raise(Icon(stok, "A0000002"), "OnMouseDoubleClick", Mouse())
             stok.GridScan.CurrentCell = stok.GridScan.Rows(2).Cells(1)
             Raise(stok.GridScan, "OnCellMouseClick", New DataGridViewCellMouseEventArgs(1, 2, 5, 5, Mouse()))
@@ -102,7 +104,11 @@ Public Class StokTests
             Key(tree.TextBox1, Keys.Enter)
             click("メーカA", MouseButtons.Right)
             FloorScreensTests.ItemClick(tree.ContextMenuStrip1, tree.ContextMenuStrip1.Items.Cast(Of ToolStripItem).Single(Function(i) i.Text = "削除"))
-            Assert.Equal("S02|110|メーカC", Query("SELECT namedivision || '|' || namecode || '|' || namename FROM M09_Name WHERE namedivision = 'S02'"))
+            Assert.Equal("S02|110|メーカC;S03|110|別", Query("SELECT namedivision || '|' || namecode || '|' || namename FROM M09_Name WHERE namedivision IN ('S02', 'S03') ORDER BY namedivision"))
+            ' 削除の後で残った名前を削除すると、その名前の行が消える
+            click("メーカC", MouseButtons.Right)
+            FloorScreensTests.ItemClick(tree.ContextMenuStrip1, tree.ContextMenuStrip1.Items.Cast(Of ToolStripItem).Single(Function(i) i.Text = "削除"))
+            Assert.Equal("S03|110|別", Query("SELECT namedivision || '|' || namecode || '|' || namename FROM M09_Name WHERE namedivision IN ('S02', 'S03')"))
             CloseAll()
         End Using
     End Sub
