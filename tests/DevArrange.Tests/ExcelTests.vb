@@ -47,10 +47,13 @@ Public Class ExcelTests
 
     <Fact>
     Public Sub Excel_LabelPrint_PreviewsTheDeviceValuesAtTheConfiguredCells()
+        ' 3・4 は行だけ・列だけの設定で、どこにも書かない
         Sql("INSERT INTO M01_DevArrange (ArrangeCode, DepartCode, DeviceCode, DeviceName, delflg) VALUES ('A0001', 'D1', 'PC-001', '受付PC', '0')",
             "INSERT INTO M90_Config (configname, number, value, yobi45, yobi46) VALUES ('DevArrangeName', 0, 'DeviceCode', '3', '2')",
             "INSERT INTO M90_Config (configname, number, value, yobi45, yobi46) VALUES ('DevArrangeName', 1, 'DeviceName', '4', '2')",
-            "INSERT INTO M90_Config (configname, number, value, yobi45, yobi46) VALUES ('DevArrangeName', 2, 'remarks', '', '')")
+            "INSERT INTO M90_Config (configname, number, value, yobi45, yobi46) VALUES ('DevArrangeName', 2, 'remarks', '', '')",
+            "INSERT INTO M90_Config (configname, number, value, yobi45, yobi46) VALUES ('DevArrangeName', 3, 'DeviceCode', '7', '')",
+            "INSERT INTO M90_Config (configname, number, value, yobi45, yobi46) VALUES ('DevArrangeName', 4, 'DeviceName', '', '2')")
         Dim dev As New ClassDevArrange
         dev.KeyD_DevArrange.M01_ArrangeCode = "A0001"
         Assert.Equal("OK", dev.DeviceSelect(13, dev.KeyD_DevArrange, "", 0, 0, 0, 0, ""))
@@ -83,18 +86,25 @@ Public Class ExcelTests
     Public Sub Excel_Print_FacilityAssetsCnt_SavesTheGridWithTitleNumbersAndTrimmedSheet()
         Dim g = Grid({"種別", "台数", "金額"}, {"PC", "3", "150000"}, {"プリンタ", "1", "30000"})
         Dim saved As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", "XslOut", "資産管理集計表＜PC＞.xlsx")
+        Dim stok As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", "XslOut", "棚卸詳細表-01.xlsx")
         File.Delete(saved)
+        File.Delete(stok)
         Using closer As New DialogCloser(DialogResult.OK)
             ' 保存ダイアログでは「Save」を押す
             closer.Before = Sub(f) f.Controls.OfType(Of Button).FirstOrDefault(Function(b) b.Text = "Save")?.PerformClick()
             ' FacilityAssets.2.vb の Pf_Cnt と同じ引数
             Assert.Equal("OK", New ClassExcel().Excel_Print("FacilityAssetsCnt", "XslPath", "MS Gothic", 9, "", "", g, 2, 1, "", "1", 0, 0, 0, Nothing, 0, "", "＜PC＞", 0, 0, 1, 1, Nothing))
+            ' DevArrangeAllList2.vb の Pf_Excel と同じ引数で、テンプレートの範囲（100行目）を越える99行
+            Assert.Equal("OK", New ClassExcel().Excel_Print("StokMeisai", "XslPath", "MS Gothic", 9, "01", "01", Grid({"資産番号"}, Enumerable.Range(1, 99).Select(Function(i) {"S-" & i}).ToArray()), 2))
         End Using
         Assert.Equal({"#資産管理集計表＜＜PC＞＞" & vbTab & "A1:D4" & vbTab, "1" & vbTab & "資産管理集計表＜＜PC＞＞",
                       "2" & vbTab & "№" & vbTab & "種別" & vbTab & "台数" & vbTab & "金額",
                       "3" & vbTab & "1" & vbTab & "PC" & vbTab & "3" & vbTab & "150000",
                       "4" & vbTab & "2" & vbTab & "プリンタ" & vbTab & "1" & vbTab & "30000"}, File.ReadAllLines(saved))
         File.Delete(saved)
+        ' 棚卸詳細表は最後の行も残る
+        Assert.Equal("101" & vbTab & "99" & vbTab & "S-99", File.ReadAllLines(stok).Last())
+        File.Delete(stok)
     End Sub
 
     <Fact>
@@ -107,6 +117,13 @@ Public Class ExcelTests
         End Using
         Assert.Equal({"#凡例 (2)" & vbTab & "A1:J36" & vbTab, "1" & vbTab & vbTab & "パソコン" & vbTab & "PC" & vbTab & vbTab & vbTab & vbTab & "プリンタ" & vbTab & "PR",
                       "2" & vbTab & vbTab & "ハブ" & vbTab & "HUB"}, Printed("アイコン凡例.xlsx"))
+        ' 75個：1ページ（36行）に72個、73個目からは2ページ目の始め（37行目）から
+        Sql(Enumerable.Range(4, 72).Select(Function(i) "INSERT INTO M90_Config (configname, number, value, remarks, devicechange, yobi1, yobi3) VALUES ('DevIcon', " & i & ", 'I" & i & "', 'アイコン" & i & "', '1', '1', 'I" & i & "')").ToArray())
+        Using New DialogCloser(DialogResult.OK)
+            Assert.Equal("OK", New ClassExcel().Excel_UsageGuidePrint("1", "0"))
+        End Using
+        Assert.Equal({"37" & vbTab & vbTab & "アイコン73" & vbTab & "I73" & vbTab & vbTab & vbTab & vbTab & "アイコン74" & vbTab & "I74", "38" & vbTab & vbTab & "アイコン75" & vbTab & "I75"},
+                     Printed("アイコン凡例.xlsx").Skip(37))
     End Sub
 
     <Fact>
