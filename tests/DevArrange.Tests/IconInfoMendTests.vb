@@ -10,7 +10,7 @@ Imports S = DevArrange.Tests.StartTests
 ''' </summary>
 Partial Public Class DevArrangeTests
 
-    Private Shared Sub RunScreenOnFloor(wCheck As Action(Of DevArrangeExec.DevArrange))
+    Private Shared Sub RunScreenOnFloor(wCheck As Action(Of DevArrangeExec.DevArrange), ParamArray wSeed() As String)
         DataAccessTests.FreshDb()
         Dim wPlan As String = Path.Combine(Path.GetTempPath(), "plan_" & Guid.NewGuid().ToString("N") & ".png")
         Using wBmp As New Bitmap(800, 600)
@@ -22,6 +22,9 @@ Partial Public Class DevArrangeTests
         S.Exec("INSERT INTO M90_Config (configname, number, value, remarks, devicechange, yobi1, yobi2, yobi3, yobi4, yobi6, yobi7, yobi8, yobi12, yobi13) VALUES ('DevIcon', 1, '00', 'パソコン', '1', '1', '20', 'PC', 'PC', '12', '32', '40', 'LightBlue', 'Black')")
         S.Exec("INSERT INTO M01_DevArrange (ArrangeCode, DepartCode, RoomCode, DeviceChange, DeviceCode, DeviceType, DeviceName, IconTop, IconTopHig, IconLeft, IconLeftWid, SplitIconTop, SplitIconLeft, other, delflg, serialno, yobi3) " &
                "VALUES ('00000003', '0101', 'R99', '1', '0003', 'PC', 'パソコン', 200, 232, 300, 340, 190, 290, '00000003|LightBlue|Black||||PC||12|32|40|PC|パソコン|||||||', '0', 0, 'floor.jpg')")
+        For Each wSql In wSeed
+            S.Exec(wSql)
+        Next
         S.RunMain(Sub()
                       Using closer As New DialogCloser(DialogResult.OK)
                           cMenu.Pf_DevArrange.PerformClick()
@@ -31,7 +34,8 @@ Partial Public Class DevArrangeTests
                   End Sub)
     End Sub
 
-    ' 端末配置で一覧の PC を図面へ置くと、棚卸管理のフロアにも種別の大きさ（40x32）で出る
+    ' 端末配置で一覧の PC を図面へ置き、出たサブタイプの一覧から PC1 を選ぶと、機器区分（yobi15）は種別 PC で、
+    ' 棚卸管理のフロアにも種別の大きさ（40x32）で出る
     <Fact>
     Public Sub AnIconPlacedInDevArrange_ShowsAtItsTypesSizeOnTheInventoryFloor()
         RunScreenOnFloor(Sub(d)
@@ -41,8 +45,10 @@ Partial Public Class DevArrangeTests
                       Cursor.Position = d.PointToScreen(New Point(200, 150))
                       S.Raise(wList, "OnMouseMove", New MouseEventArgs(MouseButtons.Left, 0, 5, 5, 0))
                       S.Raise(wList, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+                      S.Raise(d.Controls.Find("Label_DeviceSub0", True)(0), "OnClick", EventArgs.Empty)
                       Dim wCode As String = Scalar("SELECT arrangecode FROM M01_DevArrange WHERE arrangecode <> '00000003' AND delflg = '0'")
                       Assert.NotEqual("", wCode)
+                      Assert.Equal("PC", Scalar("SELECT yobi15 FROM M01_DevArrange WHERE arrangecode = '" & wCode & "'"))
                       Using closer As New DialogCloser(DialogResult.OK)
                           cMenu.Pf_DevStokDialogPreview.PerformClick()
                           Dim wFloor As Label = cDevStokDialogPreview.flpDialogList.Controls.Cast(Of Control).SelectMany(Function(p) p.Controls.OfType(Of Label)).Single(Function(l) l.Text = "floor.jpg")
@@ -50,7 +56,8 @@ Partial Public Class DevArrangeTests
                       End Using
                       Dim wIcon As PictureBox = cDevStokFloorPreview.PictureBox_Split.Controls.OfType(Of PictureBox).Single(Function(p) p.Tag IsNot Nothing AndAlso p.Tag.ToString.StartsWith(wCode))
                       Assert.Equal(New Size(40, 32), wIcon.Size)
-                  End Sub)
+                  End Sub, "UPDATE M90_Config SET yobi1 = '2' WHERE configname = 'DevIcon'",
+                  "INSERT INTO M90_Config (configname, number, value, remarks, yobi3) VALUES ('DevIcon2', 1, 'PC', 'ノートPC', 'PC1')")
     End Sub
 
     <Runtime.InteropServices.DllImport("libX11.so.6")>
