@@ -55,6 +55,7 @@ Partial Public Class DevArrangeTests
                   End Sub)
         Dim wNear = Function(c As Color, t As Color) Math.Abs(CInt(c.R) - t.R) < 20 AndAlso Math.Abs(CInt(c.G) - t.G) < 20 AndAlso Math.Abs(CInt(c.B) - t.B) < 20
         Dim wGreen, wBlue As Integer
+        Assert.Equal({&H89, &H50, &H4E, &H47}, File.ReadAllBytes(wFile).Take(4).Select(Function(b) CInt(b)))
         Using wBmp As New Bitmap(wFile)
             For y As Integer = 0 To wBmp.Height - 1 Step 2
                 For x As Integer = 0 To wBmp.Width - 1 Step 2
@@ -88,6 +89,19 @@ Partial Public Class DevArrangeTests
                       LeftClick(Icon(d, 4))
                       d.Pf_Lending.PerformClick()
                       Assert.Equal("00000004", Application.OpenForms.OfType(Of MeRentReturn).Single().TxtDevice.Text)
+                  End Sub)
+    End Sub
+
+    ' 0003 の詳細入力を開いたまま 0004 を左クリックし、名前を直して保存すると、0003 のツールチップが変わり 0004 のは変わらない
+    <Fact>
+    Public Sub DetailInput_SavedAfterAnotherIconIsClicked_UpdatesItsOwnIconsTooltip()
+        RunScreen(Sub(d)
+                      IconMenu(d, 3, "詳細入力")
+                      LeftClick(Icon(d, 4))
+                      cDetailInput.Controls(0).Controls(1).Text = "受付のパソコン"
+                      cDetailInput.Pf_Save.PerformClick()
+                      Assert.Contains("端末名称：受付のパソコン", d.ToolTip1.GetToolTip(Icon(d, 3)))
+                      Assert.DoesNotContain("受付のパソコン", d.ToolTip1.GetToolTip(Icon(d, 4)))
                   End Sub)
     End Sub
 
