@@ -56,7 +56,21 @@ Partial Public Class FloorJobsTests
             ' 出力：対象一覧を読んで保存先を聞く（やめれば何も作らない）
             c.BtnSubModeOk.PerformClick()
             Assert.Equal({"移設図面の保存ファイル名を指定"}, closer.Texts)
-            c.Close()
+            ' 保存して出力を始め、1台目で中断（BtnSubModeCancel）に「はい」：2台目の画像は作らずに画面を閉じる
+            ' 前に作った移設図面の上書きは聞かれないよう、消しておく
+            For Each wFile In Directory.GetFiles(Path.GetDirectoryName(Path.GetDirectoryName(target)), "*.xlsx") : File.Delete(wFile) : Next
+            closer.Result = DialogResult.None
+            closer.Before = Sub(f)
+                                Dim save As Button = f.Controls.OfType(Of Button).FirstOrDefault(Function(b) b.Text = "Save")
+                                If save IsNot Nothing Then save.PerformClick() Else f.DialogResult = DialogResult.Yes
+                            End Sub
+            AddHandler c.LblSubModeMsg2.TextChanged, Sub() If c.LblSubModeMsg2.Text = "1 / 2" Then c.BtnSubModeCancel.PerformClick()
+            c.BtnSubModeOk.PerformClick()
+            Dim images As String = Path.Combine(Path.GetDirectoryName(target), "D001")
+            Assert.Contains("ただいま処理中です。中断して終了しますか？", closer.Texts)
+            Assert.True(File.Exists(Path.Combine(images, "Client_1_A0000001.jpg")))
+            Assert.False(File.Exists(Path.Combine(images, "Client_2_A0000002.jpg")))
+            Assert.True(c.IsDisposed)
             list.Close()
         End Using
     End Sub
@@ -112,7 +126,7 @@ Partial Public Class FloorJobsTests
 
     <Fact>
     Public Sub DepartDrawings_FindTheDrawingStoredWithABackslash()
-        FloorScreensTests.Setup()
+        Dim jpg As String = FloorScreensTests.Setup()
         Dim dir As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", "Diagram")
         Using b As New Bitmap(40, 30)
             b.Save(Path.Combine(dir, "D001.jpg"), Imaging.ImageFormat.Jpeg)
@@ -122,9 +136,17 @@ Partial Public Class FloorJobsTests
         Using closer As New DialogCloser(DialogResult.OK)
             cMenu.Show()
             cMenu.Pf_DiagramDialogPreview.PerformClick()
+            ' 開いたあとでフロアのフォルダに、フロアより前に並ぶ図面が増えても、出力するのはチェックしたフロア
+            Dim added As String() = {"0a.jpg", "0b.jpg"}.Select(Function(n) Path.Combine(Path.GetDirectoryName(jpg), n)).ToArray
+            For Each f In added : File.Copy(jpg, f, True) : Next
             FloorMenu("部署図面")
+            For Each f In added : File.Delete(f) : Next
             Assert.Empty(closer.Texts)
             Assert.Contains(AllControls(cDiagramDialogPreview.flpDetailList).OfType(Of Label), Function(l) l.Text = "総務課")
+            cDiagramDialogPreview.flpDialogList.Controls.Cast(Of Control).Single(Function(p) p.Controls.OfType(Of Label).Single.Text = "floor.jpg").Controls.OfType(Of CheckBox).Single.Checked = True
+            closer.Result = DialogResult.Cancel
+            cDiagramDialogPreview.Pf_JpegOutput.PerformClick()
+            Assert.Equal({"floor.jpgを出力します。"}, closer.Texts)
             cDiagramDialogPreview.Pf_Close.PerformClick()
             cMenu.Hide()
         End Using
