@@ -185,6 +185,9 @@ Public Class StokTests
     Public Sub Shapes_ClickAShape_DragItsLowerAndRightHandles_SavesTheNewSize()
         Using New DialogCloser(DialogResult.OK)
             Dim stok As DevStokFloorPreview = OpenFloor()
+            ' フロアの一覧を閉じても、開いたフロアは開いたままで使える
+            MainProc.cDevStokDialogPreview.Pf_Close.PerformClick()
+            Assert.False(stok.IsDisposed)
             stok.Pf_Shape.PerformClick()
             MainProc.cShapeSelector.LstShape.SelectedItem = "Star"
             MainProc.cShapeSelector.Close()
