@@ -395,7 +395,9 @@ Partial Public Class DevArrange
                                         img1.Width * 1,
                                         img1.Height * 1)
             End If
+            Dim oldImage As Image = PictureBox_Split.Image
             PictureBox_Split.Image = newPictureBox
+            If oldImage IsNot Nothing Then oldImage.Dispose()
             ' The drawing now lives in newPictureBox, so the source image can be released.
             img1.Dispose()
             pictureBoxGraphics.Dispose()
@@ -530,7 +532,7 @@ Partial Public Class DevArrange
         ' 変換先のイメージの形式を取得します
         Dim jpgImageCodecInfo As System.Drawing.Imaging.ImageCodecInfo = Nothing
         ' Takes the first JPEG encoder. This handler runs when the user confirms the save dialog
-        ' and writes the capture at quality 100.
+        ' and writes the capture in the format of the chosen extension, JPEG at quality 100.
         For Each ImageCodec As System.Drawing.Imaging.ImageCodecInfo In System.Drawing.Imaging.ImageCodecInfo.GetImageEncoders()
             If ImageCodec.FormatID = System.Drawing.Imaging.ImageFormat.Jpeg.Guid Then
                 jpgImageCodecInfo = ImageCodec
@@ -545,7 +547,14 @@ Partial Public Class DevArrange
         Params.Param(0) = enc
 
         ' 保存します
-        MyImage.Save(SaveFileDialog1.FileName, jpgImageCodecInfo, Params)
+        Select Case System.IO.Path.GetExtension(SaveFileDialog1.FileName).ToLowerInvariant()
+            Case ".png"
+                MyImage.Save(SaveFileDialog1.FileName, System.Drawing.Imaging.ImageFormat.Png)
+            Case ".tif", ".tiff"
+                MyImage.Save(SaveFileDialog1.FileName, System.Drawing.Imaging.ImageFormat.Tiff)
+            Case Else
+                MyImage.Save(SaveFileDialog1.FileName, jpgImageCodecInfo, Params)
+        End Select
     End Sub
 
     Private Sub Pf_Print_Click(sender As Object, e As EventArgs) Handles Pf_Print.Click

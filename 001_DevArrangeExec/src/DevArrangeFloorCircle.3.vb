@@ -55,7 +55,9 @@ Partial Public Class DevArrangeFloorCircle
                         If GetTargetSplitData(18, .Tag.ToString, "|").Trim = "" Then
                             .BackColor = Color.FromName(GetTargetSplitData(1, .Tag.ToString, "|"))
                         Else
+                            Dim oldImg As Image = .Image
                             .Image = GetPicImage(GetTargetSplitData(18, .Tag.ToString, "|"))
+                            If oldImg IsNot Nothing AndAlso (PicImageList Is Nothing OrElse Array.IndexOf(PicImageList, oldImg) < 0) Then oldImg.Dispose()
                             ' This reverses the Plot/Load growth, so it must get the same
                             ' lineSize. Each Plot or Load grows the box again, so calls must
                             ' alternate with a cancel.
@@ -174,9 +176,9 @@ Partial Public Class DevArrangeFloorCircle
         ' Icon_Count + 1 slots. The filter loops below also need every slot to be non-Nothing.
         For ii = 0 To Icon_Count
             If PictureBox_DevArrange(ii) Is Nothing = False AndAlso PictureBox_DevArrange(ii).Tag Is Nothing = False Then
-                ' This is a prefix match on the tag, whose field 0 is the arrange code. "12" also
-                ' matches "123|...". The first match wins, and -1 means none.
-                If PictureBox_DevArrange(ii).Tag.ToString.StartsWith(arrangeCode) = True Then
+                ' This is an exact match on field 0 of the tag, which is the arrange code. The
+                ' first match wins, and -1 means none.
+                If GetTargetSplitData(0, PictureBox_DevArrange(ii).Tag.ToString, "|") = arrangeCode Then
                     iconIndex = ii
                     Exit For
                 End If
@@ -214,9 +216,9 @@ Partial Public Class DevArrangeFloorCircle
                 For ii = 0 To Icon_Count
                     If PictureBox_DevArrange(ii).Tag Is Nothing = False Then
                         Dim tagDevCdName As String = GetTargetSplitData(11, CStr(PictureBox_DevArrange(ii).Tag), "|")
-                        ' This is a substring test on the joined type list. An icon whose field 11
-                        ' is empty always matches here, because IndexOf("") returns 0.
-                        If targetDeviceType.IndexOf(tagDevCdName) >= 0 Then
+                        ' This is a whole-entry test on the "|"-joined type list. An icon whose
+                        ' field 11 is empty never matches.
+                        If tagDevCdName <> "" AndAlso ("|" & targetDeviceType & "|").IndexOf("|" & tagDevCdName & "|") >= 0 Then
                             Icon_SetVisible(ii, True)
                             showIconCount += 1
                         Else
@@ -242,9 +244,9 @@ Partial Public Class DevArrangeFloorCircle
                         Dim targetIconExist As Boolean = False
                         If PictureBox_DevArrange(ii).Tag Is Nothing = False Then
                             Dim tagDevCdName As String = GetTargetSplitData(11, CStr(PictureBox_DevArrange(ii).Tag), "|")
-                            ' The empty check keeps icons with no type out of the match, unlike
-                            ' the "Target" mode.
-                            If tagDevCdName <> "" AndAlso targetDeviceType.IndexOf(tagDevCdName) >= 0 Then
+                            ' The empty check keeps icons with no type out of the match, and a
+                            ' type matches only a whole entry of the "|"-joined list.
+                            If tagDevCdName <> "" AndAlso ("|" & targetDeviceType & "|").IndexOf("|" & tagDevCdName & "|") >= 0 Then
                                 If assetNo = "" Then
                                     targetIconExist = True
                                 Else

@@ -216,7 +216,9 @@ Partial Public Class DevArrangeFloorCircle
         Call Use_IconInfo(IconInfo)
 
         ' R_MojiFont must be above 1; Font throws for a size of zero or less.
-        Label_DevCode(ix).Font = New Font("ＭＳ ゴシック", R_MojiFont - 1, FontStyle.Regular)
+        If Label_DevCode(ix).Font.OriginalFontName <> "ＭＳ ゴシック" OrElse Label_DevCode(ix).Font.Size <> R_MojiFont - 1 OrElse Label_DevCode(ix).Font.Style <> FontStyle.Regular Then
+            Label_DevCode(ix).Font = New Font("ＭＳ ゴシック", R_MojiFont - 1, FontStyle.Regular)
+        End If
 
         Select Case Cmb_DevCode.Text
             Case "端末CD"
@@ -348,7 +350,7 @@ Partial Public Class DevArrangeFloorCircle
                 If Pf_Close.Enabled Then
                     Pf_Close.PerformClick()
                 ElseIf (MessageBox.Show("ただいま処理中です。中断して終了しますか？", "移設図面出力", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = System.Windows.Forms.DialogResult.Yes) Then
-                    BtnSubModeCancel.Tag = "Stop"
+                    BtnSubModeOk.Tag = "Stop"
                 End If
             Case Else
                 PnlSubModeMenu.Hide()

@@ -35,9 +35,9 @@ Partial Public Class DevArrangeFloorPlot
         topPosit = Label_GenData.Top - PictureBox_Split.Top - Panel_Base2.Top
         leftPosit = Label_GenData.Left - PictureBox_Split.Left - Panel_Base2.Left
         ' Loops run 0 To Icon_Count inclusive, so the icon arrays hold Icon_Count+1 entries. The
-        ' first hit wins, and the edges count as inside.
+        ' first visible hit wins, and the edges count as inside.
         For j = 0 To Icon_Count         'プロットアイコン検索                                                              
-            If PictureBox_DevArrange(j).Top <= topPosit And _
+            If PictureBox_DevArrange(j).Visible AndAlso PictureBox_DevArrange(j).Top <= topPosit And _
                PictureBox_DevArrange(j).Bottom >= topPosit And _
                PictureBox_DevArrange(j).Left <= leftPosit And _
                PictureBox_DevArrange(j).Right >= leftPosit Then
@@ -220,7 +220,9 @@ Partial Public Class DevArrangeFloorPlot
                     targetPictureBox.Hide()
                     targetPictureBox.Width = NewImg.Width
                     targetPictureBox.Height = NewImg.Height
+                    Dim oldImg As Image = targetPictureBox.Image
                     targetPictureBox.Image = NewImg
+                    If oldImg IsNot Nothing AndAlso (PicImageList Is Nothing OrElse Array.IndexOf(PicImageList, oldImg) < 0) Then oldImg.Dispose()
                     targetPictureBox.Location = New Point(targetPictureBox.Left - lineSize, targetPictureBox.Top - lineSize)
                     targetPictureBox.Show()
 
@@ -234,7 +236,9 @@ Partial Public Class DevArrangeFloorPlot
                         targetPictureBox.BackColor = System.Drawing.Color.FromName(GetTargetSplitData(1, targetPictureBox.Tag.ToString, "|"))
                         Exit Select
                     End If
+                    Dim oldImg As Image = targetPictureBox.Image
                     targetPictureBox.Image = GetPicImage(GetTargetSplitData(18, targetPictureBox.Tag.ToString, "|"))
+                    If oldImg IsNot Nothing AndAlso (PicImageList Is Nothing OrElse Array.IndexOf(PicImageList, oldImg) < 0) Then oldImg.Dispose()
                     targetPictureBox.Width -= lineSize * 2
                     targetPictureBox.Height -= lineSize * 2
                     targetPictureBox.SizeMode = PictureBoxSizeMode.Zoom
@@ -261,7 +265,9 @@ Partial Public Class DevArrangeFloorPlot
                     targetPictureBox.Hide()
                     targetPictureBox.Width = NewImg.Width
                     targetPictureBox.Height = NewImg.Height
+                    Dim oldImg As Image = targetPictureBox.Image
                     targetPictureBox.Image = NewImg
+                    If oldImg IsNot Nothing AndAlso (PicImageList Is Nothing OrElse Array.IndexOf(PicImageList, oldImg) < 0) Then oldImg.Dispose()
                     targetPictureBox.Location = New Point(targetPictureBox.Left - lineSize, targetPictureBox.Top - lineSize)
                     targetPictureBox.Show()
             End Select
@@ -366,10 +372,9 @@ Partial Public Class DevArrangeFloorPlot
             If PictureBox_DevArrange(iconIndex) Is Nothing Then Continue For
             If PictureBox_DevArrange(iconIndex).Tag Is Nothing Then Continue For
             Dim targetPictureBox As PictureBox = CType(PictureBox_DevArrange(iconIndex), PictureBox)
-            ' This is a prefix match, and the first icon in index order wins. An arrangeCode of
-            ' "12" also matches a tag starting "123|", and an empty arrangeCode matches the first
-            ' icon that has a tag.
-            If targetPictureBox.Tag.ToString.StartsWith(arrangeCode) Then
+            ' This is an exact match on field 0 of the tag, which is the arrange code. The first
+            ' icon in index order wins.
+            If GetTargetSplitData(0, targetPictureBox.Tag.ToString, "|") = arrangeCode Then
                 ret = iconIndex
                 Exit For
             End If
@@ -417,10 +422,9 @@ Partial Public Class DevArrangeFloorPlot
                 For index = 0 To Icon_Count
                     If PictureBox_DevArrange(index).Tag Is Nothing Then Continue For
                     Dim strdev_type As String = GetTargetSplitData(11, PictureBox_DevArrange(index).Tag, "|")
-                    ' IndexOf makes this a substring match, so a type that appears inside another
-                    ' listed type also shows. An empty type always matches here, while "Search"
-                    ' excludes empty types.
-                    If targetDeviceType.IndexOf(strdev_type) >= 0 Then
+                    ' A type matches only a whole entry of the "|"-joined list, and an empty type
+                    ' never matches.
+                    If strdev_type <> "" AndAlso ("|" & targetDeviceType & "|").IndexOf("|" & strdev_type & "|") >= 0 Then
                         Icon_SetVisible(index, True)
                         totalVisibleCount += 1
                     Else
@@ -444,7 +448,7 @@ Partial Public Class DevArrangeFloorPlot
                     Dim assetnoFind As Boolean = False
                     If PictureBox_DevArrange(index).Tag Is Nothing Then Continue For
                     Dim strdev_type As String = GetTargetSplitData(11, PictureBox_DevArrange(index).Tag, "|")
-                    If strdev_type <> "" AndAlso targetDeviceType.IndexOf(strdev_type) >= 0 Then
+                    If strdev_type <> "" AndAlso ("|" & targetDeviceType & "|").IndexOf("|" & strdev_type & "|") >= 0 Then
                         ' An empty asset filter shows every icon whose type matches. Otherwise an
                         ' icon with no tooltip, or one whose parse throws, is hidden.
                         If strdev_assetno = "" Then

@@ -94,8 +94,11 @@ Partial Public Class DevArrangeFloorPlot
                     ' Quotes are doubled in the key values, so names containing ' still match.
                     lstrSQL &= " Where namedivision = '" & Replace(namedivision, "'", "''") & "'"
                     lstrSQL &= " And namecode = '" & Replace(locationName, "'", "''") & "'"
-                    cnn.Execute(lstrSQL)
-                    Call oDB.DB_Disconnect(cnn)
+                    Try
+                        cnn.Execute(lstrSQL)
+                    Finally
+                        Call oDB.DB_Disconnect(cnn)
+                    End Try
                 End If
             Else
                 oName.NameClear(recName)
@@ -126,8 +129,11 @@ Partial Public Class DevArrangeFloorPlot
             lstrSQL = "DELETE FROM M09_Name "
             lstrSQL &= " WHERE namedivision = '" & Replace(namedivision, "'", "''") & "'"
             lstrSQL &= " AND namecode = '" & Replace(locationName, "'", "''") & "'"
-            cnn.Execute(lstrSQL)
-            Call oDB.DB_Disconnect(cnn)
+            Try
+                cnn.Execute(lstrSQL)
+            Finally
+                Call oDB.DB_Disconnect(cnn)
+            End Try
         Catch ex As Exception
             retValue = False
         End Try
@@ -510,7 +516,9 @@ Partial Public Class DevArrangeFloorPlot
         Dim onj_DevAdoSql As New ClassCommon
         Call Use_IconInfo(PictureBox_DevArrange(ix).Tag)
         ' The font is one point smaller than R_MojiFont.
-        Label_DevCode(ix).Font = New Font("ＭＳ ゴシック", R_MojiFont - 1, FontStyle.Regular)  'モジ数
+        If Label_DevCode(ix).Font.OriginalFontName <> "ＭＳ ゴシック" OrElse Label_DevCode(ix).Font.Size <> R_MojiFont - 1 OrElse Label_DevCode(ix).Font.Style <> FontStyle.Regular Then
+            Label_DevCode(ix).Font = New Font("ＭＳ ゴシック", R_MojiFont - 1, FontStyle.Regular)  'モジ数
+        End If
         Select Case Cmb_DevCode.Text
             Case "端末CD"
                 Label_DevCode(ix).Text = para_DeviceCode

@@ -329,8 +329,11 @@ Partial Public Class DevArrangeFloorPreview
     ' caller.
     lstrSQL = lstrSQL & " Where delflg   = '" & "0" & "'"
     lstrSQL = lstrSQL & " And   ArrangeCode = '" & Replace(w_ArrangeCode, "'", "''") & "'"
-    Call cnn.Execute(lstrSQL)                                                                           'SQLを実行する
-    Call clsDB.DB_Disconnect(cnn)                                                                       'DBを切断する
+    Try
+      Call cnn.Execute(lstrSQL)                                                                           'SQLを実行する
+    Finally
+      Call clsDB.DB_Disconnect(cnn)                                                                       'DBを切断する
+    End Try
     clsDB = Nothing
   End Sub
   Private Sub RoomInfoUpdate(ByVal w_DepartCode As String, ByVal w_RoomCode As String, ByVal w_sql As String, ByVal w_atai As String,
@@ -373,8 +376,11 @@ Partial Public Class DevArrangeFloorPreview
     lstrSQL = lstrSQL & " Where delflg   = '" & "0" & "'"
     lstrSQL = lstrSQL & " And   departcode = '" & Replace(w_DepartCode, "'", "''") & "'"
     lstrSQL = lstrSQL & " And   Roomcode = '" & Replace(w_RoomCode, "'", "''") & "'"
-    Call cnn.Execute(lstrSQL)                                                                           'SQLを実行する
-    Call clsDB.DB_Disconnect(cnn)                                                                       'DBを切断する
+    Try
+      Call cnn.Execute(lstrSQL)                                                                           'SQLを実行する
+    Finally
+      Call clsDB.DB_Disconnect(cnn)                                                                       'DBを切断する
+    End Try
     clsDB = Nothing
   End Sub
   Private Sub Update_Name(ByVal w_NameCode As String, ByVal w_sql As String, ByVal w_Data As String,
@@ -420,11 +426,11 @@ Partial Public Class DevArrangeFloorPreview
     ' Matches on namecode only, with no delflg condition.
     lstrSQL = lstrSQL & " Where "                                                                       ' ////SQL文
     lstrSQL = lstrSQL & "        namecode = '" & Replace(w_NameCode, "'", "''") & "'"
-    ' Unlike the other update methods, database errors here are swallowed and the connection is
-    ' still closed.
+    ' A database error here is shown to the user, and the connection is still closed.
     Try
       Call cnn.Execute(lstrSQL)                                                                           'SQLを実行する
     Catch ex As Exception
+      MsgBox("M09_Nameの更新ができませんでした。" & vbCrLf & ex.Message)
     End Try
     Call clsDB.DB_Disconnect(cnn)                                                                       'DBを切断する
     clsDB = Nothing

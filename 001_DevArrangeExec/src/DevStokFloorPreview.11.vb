@@ -220,7 +220,7 @@ Partial Public Class DevStokFloorPreview
     Public Function GetIconIndex(ByVal arrangeCode As String) As Integer
         For ii As Integer = 0 To Icon_Count
             If PictureBox_DevArrange(ii) IsNot Nothing AndAlso PictureBox_DevArrange(ii).Tag IsNot Nothing AndAlso
-               PictureBox_DevArrange(ii).Tag.ToString.StartsWith(arrangeCode) Then Return ii
+               GetTargetSplitData(0, PictureBox_DevArrange(ii).Tag.ToString, "|") = arrangeCode Then Return ii
         Next
         Return -1
     End Function
@@ -245,7 +245,9 @@ Partial Public Class DevStokFloorPreview
                     If wPicture = "" Then
                         pic.BackColor = Color.FromName(GetTargetSplitData(1, pic.Tag.ToString))
                     Else
+                        Dim oldImg As Image = pic.Image
                         pic.Image = GetPicImage(wPicture)
+                        If oldImg IsNot Nothing AndAlso (PicImageList Is Nothing OrElse Array.IndexOf(PicImageList, oldImg) < 0) Then oldImg.Dispose()
                         pic.Size = New Size(pic.Width - lineSize * 2, pic.Height - lineSize * 2)
                         pic.Location = New Point(pic.Left + lineSize, pic.Top + lineSize)
                     End If

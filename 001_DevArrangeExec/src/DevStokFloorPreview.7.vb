@@ -69,8 +69,11 @@ Partial Public Class DevStokFloorPreview
 
         ' Execute_ParamUpdate reads the shared lstrSQL, so it must run right after the text is
         ' built here.
-        Execute_ParamUpdate(w_Params)
-        ClassDB.DB_Disconnect(cnn)
+        Try
+            Execute_ParamUpdate(w_Params)
+        Finally
+            ClassDB.DB_Disconnect(cnn)
+        End Try
 
         ClassDB = Nothing
 
@@ -137,8 +140,11 @@ Partial Public Class DevStokFloorPreview
         lstrSQL = lstrSQL & " And   Roomcode = ?"
         w_Params.Add(w_RoomCode)
 
-        Execute_ParamUpdate(w_Params)
-        ClassDB.DB_Disconnect(cnn)
+        Try
+            Execute_ParamUpdate(w_Params)
+        Finally
+            ClassDB.DB_Disconnect(cnn)
+        End Try
 
         ClassDB = Nothing
 
@@ -229,12 +235,11 @@ Partial Public Class DevStokFloorPreview
         lstrSQL = lstrSQL & "        namecode = ?"
         w_Params.Add(w_NameCode)
 
-        ' A failed update is ignored here, so the disconnect below is still reached and no error
-        ' reaches the caller.
+        ' A failed update is shown to the user, and the disconnect below is still reached.
         Try
             Execute_ParamUpdate(w_Params)
         Catch ex As Exception
-
+            MsgBox("M09_Nameの更新ができませんでした。" & vbCrLf & ex.Message)
         End Try
 
         ClassDB.DB_Disconnect(cnn)

@@ -172,6 +172,7 @@ Public Class DiagramDialogPreview
 
             '縮小画像作成
             Dim thumbnail As Image = createThumbnail(Img, Sagyou_Imgwidth, Sagyou_Imgheight)
+            Img.Dispose()
 
             Dim Panel1 As New Panel
             Dim Lb1 As New Label
@@ -308,6 +309,13 @@ Public Class DiagramDialogPreview
 
                 ' The detail list is cleared first, so a floor with no linked diagrams leaves it
                 ' empty.
+                Do While flpDetailList.Controls.Count > 0
+                    Dim wOld As Control = flpDetailList.Controls(0)
+                    Dim wOldImg As Image = Nothing
+                    If TypeOf wOld Is Label Then wOldImg = DirectCast(wOld, Label).Image
+                    wOld.Dispose()
+                    If wOldImg IsNot Nothing Then wOldImg.Dispose()
+                Loop
                 flpDetailList.Controls.Clear()
                 If wDiagram_Cnt > 0 Then
                     Detail_Disp()
@@ -460,7 +468,7 @@ Public Class DiagramDialogPreview
 
                     cDevArrangeFloorPreview = New DevArrangeFloorPreview("", "", jpgFiles(i), "DiagramDialog")
                     cDevArrangeFloorPreview.Show()
-                    CreateImage(jpgFiles(i))
+                    CreateImage(jpgFiles(i)).Dispose()
 
 
                     'Jpegファイル保存
@@ -499,7 +507,7 @@ Public Class DiagramDialogPreview
 
     End Sub
     ''' <summary>
-    ''' The file is always encoded with the JPEG codec at quality 100, whatever extension is typed.
+    ''' The file is encoded in the format of the chosen extension, JPEG at quality 100.
     ''' </summary>
     Private Sub SaveFileDialog1_FileOk(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles SaveFileDialog1.FileOk
         'Jpegファイルに出力
@@ -525,7 +533,14 @@ Public Class DiagramDialogPreview
         ' This uses the preview that Pf_JpegOutput_Click opened. That preview is closed only after
         ' ShowDialog returns, so it is still open while this handler runs.
         cDevArrangeFloorPreview.SaveControlImage(cDevArrangeFloorPreview.PictureBox_Split)
-        cDevArrangeFloorPreview.MyImage.Save(SaveFileDialog1.FileName, myImageCodecInfo, myEncoderParameters)
+        Select Case System.IO.Path.GetExtension(SaveFileDialog1.FileName).ToLowerInvariant()
+            Case ".png"
+                cDevArrangeFloorPreview.MyImage.Save(SaveFileDialog1.FileName, System.Drawing.Imaging.ImageFormat.Png)
+            Case ".tif", ".tiff"
+                cDevArrangeFloorPreview.MyImage.Save(SaveFileDialog1.FileName, System.Drawing.Imaging.ImageFormat.Tiff)
+            Case Else
+                cDevArrangeFloorPreview.MyImage.Save(SaveFileDialog1.FileName, myImageCodecInfo, myEncoderParameters)
+        End Select
 
     End Sub
 
@@ -647,7 +662,6 @@ Public Class DiagramDialogPreview
 
         Dim wPath As String
         wPath = StartDir
-        jpgFiles = System.IO.Directory.GetFiles(wPath, "*.jp*")
 
         For i As Integer = 0 To wDiagram_Cnt - 1
 
@@ -667,6 +681,7 @@ Public Class DiagramDialogPreview
 
                 '縮小画像作成
                 Dim thumbnail As Image = createThumbnail(Img, Sagyou_Imgwidth, Sagyou_Imgheight)
+                Img.Dispose()
 
                 Dim Lb2 As New Label
                 Lb2.Image = thumbnail
@@ -722,9 +737,8 @@ Public Class DiagramDialogPreview
     ''' </summary>
     Public Shared Function CreateImage(ByVal filename As String) As Image
         Dim image As Image
-        Dim fs As New System.IO.FileStream(filename, System.IO.FileMode.Open, System.IO.FileAccess.Read)
+        Dim fs As New System.IO.MemoryStream(System.IO.File.ReadAllBytes(filename))
         image = Image.FromStream(fs)
-        fs.Close()
 
         Return image
     End Function

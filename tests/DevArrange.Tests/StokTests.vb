@@ -83,6 +83,8 @@ Public Class StokTests
         Using New DialogCloser(DialogResult.OK)
             Dim stok As DevStokFloorPreview = OpenFloor()
             Query("INSERT INTO M09_Name (namedivision, namecode, namename) VALUES ('S02', '0100', 'メーカA')")
+            ' 別の区分の同じコード（修正・削除で変わらない）
+            Query("INSERT INTO M09_Name (namedivision, namecode, namename) VALUES ('S03', '110', '別')")
             Raise(Icon(stok, "A0000002"), "OnMouseDoubleClick", Mouse())
             stok.GridScan.CurrentCell = stok.GridScan.Rows(2).Cells(1)
             Raise(stok.GridScan, "OnCellMouseClick", New DataGridViewCellMouseEventArgs(1, 2, 5, 5, Mouse()))
@@ -102,7 +104,11 @@ Public Class StokTests
             Key(tree.TextBox1, Keys.Enter)
             click("メーカA", MouseButtons.Right)
             FloorScreensTests.ItemClick(tree.ContextMenuStrip1, tree.ContextMenuStrip1.Items.Cast(Of ToolStripItem).Single(Function(i) i.Text = "削除"))
-            Assert.Equal("S02|110|メーカC", Query("SELECT namedivision || '|' || namecode || '|' || namename FROM M09_Name WHERE namedivision = 'S02'"))
+            Assert.Equal("S02|110|メーカC;S03|110|別", Query("SELECT namedivision || '|' || namecode || '|' || namename FROM M09_Name WHERE namedivision IN ('S02', 'S03') ORDER BY namedivision"))
+            ' 削除の後で残った名前を削除すると、その名前の行が消える
+            click("メーカC", MouseButtons.Right)
+            FloorScreensTests.ItemClick(tree.ContextMenuStrip1, tree.ContextMenuStrip1.Items.Cast(Of ToolStripItem).Single(Function(i) i.Text = "削除"))
+            Assert.Equal("S03|110|別", Query("SELECT namedivision || '|' || namecode || '|' || namename FROM M09_Name WHERE namedivision IN ('S02', 'S03')"))
             CloseAll()
         End Using
     End Sub
@@ -111,12 +117,15 @@ Public Class StokTests
     Public Sub Totals_FromTheMenu_CountDevicesAssetsAndChecked_AndTheTrialTurnsTheExcelOutputOff()
         Using c As New DialogCloser(DialogResult.OK)
             FloorScreensTests.Setup()
+            ' 階 01（K05 の名前 1F）の部署 0101 を足す。D001 の D0 には名前が無いので、部署計は 01 の1行だけ
+            Query("INSERT INTO M10_Depart (delflg, DepartCode, DepartName, ShortName1, yobi1) VALUES ('0', '0101', '医事課', '医事', '01')")
             MainProc.cMenu.Show()
             MainProc.cMenu.Pf_DevStokTotal.PerformClick()
             Dim total As DevStokTotal = MainProc.cDevStokTotal
             ' 総合計：台数 2、資産数 2、棚卸数 1
             Dim row As DataGridViewRow = total.DepGridView.Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells(1).Value).Contains("総合計"))
             Assert.Equal({"2", "2", "1"}, Enumerable.Range(2, 3).Select(Function(i) CStr(row.Cells(i).Value)).ToArray)
+            Assert.Equal({"医事", "＜　部署計　＞", "＜＜　総合計　＞＞"}, total.DepGridView.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(1).Value).Trim).ToArray)
             Assert.Equal({"試用版は【集計出力】ボタンは使用できません。"}, c.Texts)
             Assert.False(total.Pf_Cnt.Enabled)
             total.Pf_Close.PerformClick()
@@ -176,6 +185,9 @@ Public Class StokTests
     Public Sub Shapes_ClickAShape_DragItsLowerAndRightHandles_SavesTheNewSize()
         Using New DialogCloser(DialogResult.OK)
             Dim stok As DevStokFloorPreview = OpenFloor()
+            ' フロアの一覧を閉じても、開いたフロアは開いたままで使える
+            MainProc.cDevStokDialogPreview.Pf_Close.PerformClick()
+            Assert.False(stok.IsDisposed)
             stok.Pf_Shape.PerformClick()
             MainProc.cShapeSelector.LstShape.SelectedItem = "Star"
             MainProc.cShapeSelector.Close()
