@@ -300,7 +300,7 @@ Partial Public Class DevArrange
             End If
 
             If sw_Err = "OK" Then
-                Dim suggestPath = w_Common.Get_Defalut("資料先Path") + w_Common.Get_Defalut("JpegPath")
+                Dim suggestPath = w_Common.Get_Default("資料先Path") + w_Common.Get_Default("JpegPath")
 
                 ' 色々な情報を取得
                 Dim fileinfo = New System.IO.FileInfo(suggestPath)
@@ -426,7 +426,7 @@ Partial Public Class DevArrange
         Dim w_Common As New ClassCommon
         Dim w_Dep As New ClassDepart
 
-        Dim w_DiagramPath As String = w_Common.Get_Defalut("資料先Path") & w_Common.Get_Defalut("DiagramPath") & "\"
+        Dim w_DiagramPath As String = w_Common.Get_Default("資料先Path") & w_Common.Get_Default("DiagramPath") & "\"
 
         w_Dep.KeyD_Depart.M10_DepartCode = Set_DepartCode
         Dim w_FullPath As String
@@ -470,7 +470,7 @@ Partial Public Class DevArrange
         ' folder with a generated name and shows no dialog.
         If Trim(SelectPath) = "" Then
             SaveFileDialog1.Title = "PNG,TIF,JPEGファイルの保存"
-            SelectPath = w_Common.Get_Defalut("資料先Path") & w_Common.Get_Defalut("JpegOutPath")
+            SelectPath = w_Common.Get_Default("資料先Path") & w_Common.Get_Default("JpegOutPath")
             SaveFileDialog1.InitialDirectory = System.IO.Path.GetFullPath(SelectPath)
             SaveFileDialog1.FileName = Set_DepartCode + "-" + Set_DepartName + "(配置図)-" + R_DeviceChange ' 2014/10/02　R_DeviceChange
             SaveFileDialog1.AddExtension = True

@@ -775,7 +775,7 @@ Partial Public Class DevArrange
     ''' <summary>ルームに落とした資料を図面フォルダに写し、そのパスを返す</summary>
     Private Function documentIn(ByVal w_File As String) As String
         Dim cCommon As New ClassCommon
-        Dim w_Path As String = cCommon.Get_Defalut("資料先Path") & cCommon.Get_Defalut("DiagramPath") & "\" & System.IO.Path.GetFileName(w_File)
+        Dim w_Path As String = cCommon.Get_Default("資料先Path") & cCommon.Get_Default("DiagramPath") & "\" & System.IO.Path.GetFileName(w_File)
         System.IO.File.Copy(w_File, w_Path, True)
         Return w_Path
     End Function

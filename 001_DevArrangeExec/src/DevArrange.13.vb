@@ -302,7 +302,7 @@ Partial Public Class DevArrange
     ''' <summary>フロアの全部署の配置図を画像出力フォルダに保存する</summary>
     Private Sub Pf_BuilJpegOutput_Click(sender As Object, e As EventArgs) Handles Pf_BuilJpegOutput.Click
         Dim w_Common As New ClassCommon
-        SelectPath = System.IO.Path.GetFullPath(w_Common.Get_Defalut("資料先Path") & w_Common.Get_Defalut("JpegOutPath"))
+        SelectPath = System.IO.Path.GetFullPath(w_Common.Get_Default("資料先Path") & w_Common.Get_Default("JpegOutPath"))
         For i As Integer = 0 To Cmb_Dep.Items.Count - 1
             Cmb_Dep.SelectedIndex = i
             Pf_JpegOutput_Click(sender, e)
@@ -337,7 +337,7 @@ Partial Public Class DevArrange
     Private Sub Pf_DevPlotExcelOutput_Click(sender As Object, e As EventArgs) Handles Pf_DevPlotExcelOutput.Click
         Dim w_Common As New ClassCommon
         R_OutputMode = "DevPlotExcelOutput"
-        SelectPath = System.IO.Path.GetFullPath(w_Common.Get_Defalut("資料先Path") & w_Common.Get_Defalut("XslOutPath"))
+        SelectPath = System.IO.Path.GetFullPath(w_Common.Get_Default("資料先Path") & w_Common.Get_Default("XslOutPath"))
         Pf_JpegOutput_Click(sender, e)
         Dim w_Jpeg As String = SelectPath & "\" & Set_DepartCode & "-" & R_DeviceChange & ".jpg"
         R_OutputMode = ""

@@ -39,7 +39,7 @@ Partial Public Class DevArrange
 
         Cursor.Current = Cursors.WaitCursor
 
-        R_資料先Path = cClass.Get_Defalut("資料先Path")
+        R_資料先Path = cClass.Get_Default("資料先Path")
         '--- Config (デフォルト設定マスターから各項目のコントロール位置・サイズを一括取得して、
         Select_Config("Diagram", "")
         Me.Visible = False              'フォームのVisibleをFalse

@@ -134,7 +134,7 @@ Public Class DevArrangeAllList2
         If wRows.Count = 0 Then Return
         Dim wDepart As String = wRows(0).M01_DepartCode.Trim
         Dim cCom As New ClassCommon
-        Dim wDir As String = IO.Path.Combine(cCom.Get_Defalut("資料先Path") & cCom.Get_Defalut("XslOutPath"), "移設", "Relocation_Tmp")
+        Dim wDir As String = IO.Path.Combine(cCom.Get_Default("資料先Path") & cCom.Get_Default("XslOutPath"), "移設", "Relocation_Tmp")
         IO.Directory.CreateDirectory(wDir)
         IO.File.WriteAllLines(IO.Path.Combine(wDir, "Target" & wDepart & ".Txt"), {"#|FileHeader|FloorImage|" & wRows(0).M01_yobi(3).Trim}.Concat(
                               wRows.Where(Function(r) r.M01_DepartCode.Trim = wDepart).Select(Function(r) r.M01_ArrangeCode.Trim)))

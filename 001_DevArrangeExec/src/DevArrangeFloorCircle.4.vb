@@ -370,9 +370,9 @@ Partial Public Class DevArrangeFloorCircle
         Dim classCommon As New ClassCommon
 
         RelocationInfo.Clear()
-        RelocationInfo.baseDirName = classCommon.Get_Defalut("資料先Path")
-        RelocationInfo.inputDirName = classCommon.Get_Defalut("XslPath")
-        RelocationInfo.outputDirName = classCommon.Get_Defalut("XslOutPath")
+        RelocationInfo.baseDirName = classCommon.Get_Default("資料先Path")
+        RelocationInfo.inputDirName = classCommon.Get_Default("XslPath")
+        RelocationInfo.outputDirName = classCommon.Get_Default("XslOutPath")
         RelocationInfo.outputSubDirName = "移設"
         RelocationInfo.outputPath = RelocationInfo.baseDirName & RelocationInfo.outputDirName & "\" & RelocationInfo.outputSubDirName
         ' A path starting with ".." is resolved against the current working directory.

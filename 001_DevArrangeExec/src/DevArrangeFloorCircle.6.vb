@@ -164,9 +164,9 @@ Partial Public Class DevArrangeFloorCircle
             RelocationInfo.Clear()
 
             'ディレクトリ基準取得(取得時に最後に"\"がついています)
-            RelocationInfo.baseDirName = .Get_Defalut("資料先Path")
-            RelocationInfo.inputDirName = .Get_Defalut("XslPath")
-            RelocationInfo.outputDirName = .Get_Defalut("XslOutPath")
+            RelocationInfo.baseDirName = .Get_Default("資料先Path")
+            RelocationInfo.inputDirName = .Get_Default("XslPath")
+            RelocationInfo.outputDirName = .Get_Default("XslOutPath")
             RelocationInfo.outputSubDirName = "移設"
 
             ' baseDirName already ends in "\", so it is joined directly.

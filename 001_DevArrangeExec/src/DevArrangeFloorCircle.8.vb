@@ -92,7 +92,7 @@ Partial Public Class DevArrangeFloorCircle
                 If wFloor = "" AndAlso wDepart.DepartCode = cDev.Back_DevArrange(0).M01_DepartCode.Trim Then wFloor = Split(wDepart.Yobi5, "|").Last.Trim
             Next
         End If
-        strRetPath = If(wFloor.IndexOfAny({"\"c, "/"c}) >= 0, wFloor, cCom.Get_Defalut("資料先Path") & cCom.Get_Defalut("JpegPath") & "\" & wFloor).Replace(IO.Path.DirectorySeparatorChar, "\"c)
+        strRetPath = If(wFloor.IndexOfAny({"\"c, "/"c}) >= 0, wFloor, cCom.Get_Default("資料先Path") & cCom.Get_Default("JpegPath") & "\" & wFloor).Replace(IO.Path.DirectorySeparatorChar, "\"c)
         R_SplitName = Split(strRetPath, "\").Last
         R_RidgeCode = GetRidgeCodeFromImage(R_SplitName)
         Me.Text = "フロア図面 - " & R_SplitName & "（" & GetRidgeName(R_RidgeCode) & "）"

@@ -364,7 +364,7 @@ Public Class DevHelp
 
         Cursor.Current = Cursors.WaitCursor
 
-        FileFullName = cCom.Get_Defalut("資料先Path") & cCom.Get_Defalut("ManualPath") & PdfFileName
+        FileFullName = cCom.Get_Default("資料先Path") & cCom.Get_Default("ManualPath") & PdfFileName
 
         Try
             ' The file opens through the shell, which .NET Framework uses by default, so the
@@ -410,7 +410,7 @@ Public Class DevHelp
         Dim strPath As String = ""
         Dim wPath As String
 
-        strPath = cCom.Get_Defalut("資料先Path") & cCom.Get_Defalut("XslPath")
+        strPath = cCom.Get_Default("資料先Path") & cCom.Get_Default("XslPath")
 
         Dim sToolTitle As String = ""
 

@@ -85,14 +85,14 @@ Public Class DevStokDialogPreview
 
         ' The two settings are joined with +, so a directory separator must come from one of the
         ' two values themselves.
-        If Trim(StartDir) = "" Then StartDir = cCom.Get_Defalut("資料先Path") + cCom.Get_Defalut("JpegPath")
+        If Trim(StartDir) = "" Then StartDir = cCom.Get_Default("資料先Path") + cCom.Get_Default("JpegPath")
 
         ' Layout is sized before Floor_Disp so the thumbnails flow into the final panel width.
         Call Frm_InitialConfig()
 
         Call Floor_Disp()
 
-        Dim sDir As String = cCom.Get_Defalut("資料先Path") + cCom.Get_Defalut("DiagramPath")
+        Dim sDir As String = cCom.Get_Default("資料先Path") + cCom.Get_Default("DiagramPath")
 
         jpgFilesDetail = System.IO.Directory.GetFiles(sDir, "*.jp*")
 
@@ -512,7 +512,7 @@ Public Class DevStokDialogPreview
                     Dim sDir As String = ""
 
                     SaveFileDialog1.Title = "PNG,TIF,JPEGファイルの保存"
-                    sDir = cCom.Get_Defalut("資料先Path") + cCom.Get_Defalut("JpegOutPath")
+                    sDir = cCom.Get_Default("資料先Path") + cCom.Get_Default("JpegOutPath")
                     SaveFileDialog1.InitialDirectory = System.IO.Path.GetFullPath(sDir)
                     SaveFileDialog1.FileName = aFileName(0) + "-フロア図面"
                     SaveFileDialog1.AddExtension = True

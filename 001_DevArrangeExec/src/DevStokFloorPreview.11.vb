@@ -363,7 +363,7 @@ Partial Public Class DevStokFloorPreview
         End If
         wList.Add(R_SplitName & "|" & R_FloorLeft & "|" & R_FloorTop)
         Try
-            Dim wDir As String = cCom.Get_Defalut("資料先Path") & cCom.Get_Defalut("ConfigPath")
+            Dim wDir As String = cCom.Get_Default("資料先Path") & cCom.Get_Default("ConfigPath")
             IO.Directory.CreateDirectory(wDir)
             IO.File.WriteAllLines(wDir & "\" & System.Net.Dns.GetHostName & "-" & Me.Name & "~Scroll.INI", wList)
         Catch ex As Exception

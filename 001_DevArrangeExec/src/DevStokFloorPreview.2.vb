@@ -22,9 +22,9 @@ Partial Public Class DevStokFloorPreview
 
         SaveFloorImageMap = True
         Dim cClass As New ClassCommon
-        Dim j_File As String = cClass.Get_Defalut("JpegOutPath")
+        Dim j_File As String = cClass.Get_Default("JpegOutPath")
         '資料先は拡張マスタから取得
-        Dim s_File As String = cClass.Get_Defalut("資料先Path") & j_File
+        Dim s_File As String = cClass.Get_Default("資料先Path") & j_File
 
         Try
             For F_Index = 0 To Me.Icon_Count

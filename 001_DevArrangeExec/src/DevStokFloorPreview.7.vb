@@ -703,7 +703,7 @@ Partial Public Class DevStokFloorPreview
 
         Try
 
-            r_RoomPath = ClassCommon.Get_Defalut("資料先Path") & ClassCommon.Get_Defalut("ConfigPath")
+            r_RoomPath = ClassCommon.Get_Default("資料先Path") & ClassCommon.Get_Default("ConfigPath")
 
             r_RoomDir = r_RoomPath & "\" & System.Net.Dns.GetHostName & "-" & r_RoomName & ".INI"
 

@@ -78,7 +78,7 @@ Public Class DiagramDialogPreview
         End Try
 
         If Trim(StartDir) = "" Then
-            StartDir = aClassCommon.Get_Defalut("資料先Path") & aClassCommon.Get_Defalut("JpegPath")
+            StartDir = aClassCommon.Get_Default("資料先Path") & aClassCommon.Get_Default("JpegPath")
         End If
 
         '初期設定
@@ -88,7 +88,7 @@ Public Class DiagramDialogPreview
         Floor_Disp()
 
         Dim wPath As String
-        wPath = aClassCommon.Get_Defalut("資料先Path") & aClassCommon.Get_Defalut("DiagramPath")
+        wPath = aClassCommon.Get_Default("資料先Path") & aClassCommon.Get_Default("DiagramPath")
         ' Full paths of the diagram folder, used by Detail_Disp to check that each linked diagram
         ' file exists before loading it.
         jpgFilesDetail = System.IO.Directory.GetFiles(wPath, "*.jp*")
@@ -478,7 +478,7 @@ Public Class DiagramDialogPreview
 
                     Dim wPath As String = ""
                     SaveFileDialog1.Title = "PNG,TIF,JPEGファイルの保存"
-                    wPath = aClassCommon.Get_Defalut("資料先Path") & aClassCommon.Get_Defalut("JpegOutPath")
+                    wPath = aClassCommon.Get_Default("資料先Path") & aClassCommon.Get_Default("JpegOutPath")
                     SaveFileDialog1.InitialDirectory = System.IO.Path.GetFullPath(wPath)
                     SaveFileDialog1.FileName = wJpeg(0) & "-" & "フロア図面"
                     SaveFileDialog1.AddExtension = True

@@ -255,7 +255,7 @@ Partial Public Class FacilityAssets
 
         Dim cXL As New ClassExcel
 
-        StartDir = cCom.Get_Defalut("資料先Path") & cCom.Get_Defalut("XslPath")
+        StartDir = cCom.Get_Default("資料先Path") & cCom.Get_Default("XslPath")
         Dim newFile As New System.IO.FileInfo(StartDir & "\" & PrintFile)
 
         Dim ExcelFile As String = System.IO.Path.Combine(newFile.DirectoryName, newFile.Name)
@@ -382,7 +382,7 @@ Partial Public Class FacilityAssets
                 Dim StartPath As String
                 Dim saveFile As String = ""
 
-                StartPath = cCom.Get_Defalut("資料先Path") & cCom.Get_Defalut("XslOutPath")
+                StartPath = cCom.Get_Default("資料先Path") & cCom.Get_Default("XslOutPath")
                 ExcelPath = System.IO.Path.GetFullPath(StartPath & "\" & PrintFile2)
                 Dim localnm As String = ""
                 Dim newnm As String = ""

@@ -131,7 +131,7 @@ Module FloorProc
     ''' <summary>画像出力先（資料先Path＋JpegOutPath）の "■連棟_図面_日時" ＋ 種類 ＋ ".jpg"</summary>
     Public Function FloorImageName(ByVal ridgeCode As String, ByVal splitName As String, ByVal kind As String) As String
         Dim cCom As New ClassCommon
-        Return cCom.Get_Defalut("資料先Path") & cCom.Get_Defalut("JpegOutPath") & "\■" & ridgeCode & "_" &
+        Return cCom.Get_Default("資料先Path") & cCom.Get_Default("JpegOutPath") & "\■" & ridgeCode & "_" &
                GetTargetSplitData(0, splitName, ".") & "_" & Now.ToString("yyyyMMddHHmmss") & kind & ".jpg"
     End Function
 

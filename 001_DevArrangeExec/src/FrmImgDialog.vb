@@ -67,7 +67,7 @@ Public Class FrmImgDialog
         ' An empty folder after loading falls back to the two default path settings joined
         ' together.
         If TxtDir.Text = "" Then
-            StartDir = c.Get_Defalut("資料先Path") + c.Get_Defalut("JpegPath")
+            StartDir = c.Get_Default("資料先Path") + c.Get_Default("JpegPath")
             TxtDir.Text = StartDir
         Else
             ' A folder passed to the constructor wins over the text loaded into TxtDir.

@@ -506,11 +506,11 @@ Partial Public Class MeReplenish
 
     Private Sub GetDefaultIni()
         Dim cls As New ClassCommon
-        DEFAULT_BasePath = cls.Get_Defalut("資料先Path")
+        DEFAULT_BasePath = cls.Get_Default("資料先Path")
         ' No separator is added between the base path and the sub path. Only a trailing backslash
         ' is appended.
-        DEFAULT_DiagramPath = DEFAULT_BasePath & cls.Get_Defalut("DiagramPath") & "\"
-        DEFAULT_JpegPath = DEFAULT_BasePath & cls.Get_Defalut("JpegPath") & "\"
+        DEFAULT_DiagramPath = DEFAULT_BasePath & cls.Get_Default("DiagramPath") & "\"
+        DEFAULT_JpegPath = DEFAULT_BasePath & cls.Get_Default("JpegPath") & "\"
         cls = Nothing
     End Sub
 

@@ -24,7 +24,7 @@ Partial Public Class MeVerify
         Me.Height = wHeight
         Me.Text = "点検登録"
         ProcMode = "Verify"
-        DEFAULT_BasePath = cCom.Get_Defalut("資料先Path")
+        DEFAULT_BasePath = cCom.Get_Default("資料先Path")
         PicCalendar = Calendar_Boxes(Me, 1, CalendarBoxCount)
         InputDate1 = Now.Date
         CalendarSelectedDate = InputDate1

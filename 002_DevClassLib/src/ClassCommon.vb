@@ -23,7 +23,7 @@ Public Class ClassCommon
     ''' デフォルトIniファイルの値。資料先Path は exe のフォルダからの位置を絶対パスにし、最後に区切りを付けて返す。
     ''' ほかのキー（XslPath など）は 資料先Path の下のフォルダ名をそのまま返す。
     ''' </summary>
-    Public Function Get_Defalut(ByVal wKey As String) As String
+    Public Function Get_Default(ByVal wKey As String) As String
         Dim wValue As String = Ini_Read(Path.Combine(DataDir, "Default.ini"), wKey)
         If wKey <> "資料先Path" Then Return wValue
         wValue = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, wValue.Replace("\"c, Path.DirectorySeparatorChar)))
@@ -59,7 +59,7 @@ Public Class ClassCommon
 
     ' フォームごとの保存ファイル: 資料先Path & ConfigPath の "<ホスト名>-<フォーム名>.INI"
     Private Function Form_File(ByVal wForm As Form) As String
-        Dim wDir As String = Get_Defalut("資料先Path") & Get_Defalut("ConfigPath")
+        Dim wDir As String = Get_Default("資料先Path") & Get_Default("ConfigPath")
         Directory.CreateDirectory(wDir)
         Return Path.Combine(wDir, System.Net.Dns.GetHostName & "-" & wForm.Name & ".INI")
     End Function

@@ -161,7 +161,7 @@ Skip:
         Row_No = 1
         Sheet_Name = ""
         Col_No = 1
-        InPath = Common.Get_Defalut("資料先Path") & Common.Get_Defalut(XslDir)
+        InPath = Common.Get_Default("資料先Path") & Common.Get_Default(XslDir)
 
         FI = New System.IO.FileInfo(InPath & "\" & sConfirm)
         NewName = System.IO.Path.Combine(FI.DirectoryName, FI.Name)
@@ -782,7 +782,7 @@ ErrEnd:
             System.Windows.Forms.Cursor.Current = Cursors.Default
 
             If Result = "OK" Then
-                Dim OutDir As String = Common.Get_Defalut("資料先Path") & Common.Get_Defalut("XslOutPath")
+                Dim OutDir As String = Common.Get_Default("資料先Path") & Common.Get_Default("XslOutPath")
                 Dim File_Name As String
 
                 ' Only the "Input" export puts DepartCode and DepName in front of the book

@@ -286,7 +286,7 @@ Partial Public Class ClassExcel
 
         Excel_Out_Filepath = ""
 
-        OutPath = wCommon.Get_Defalut("資料先Path") & wCommon.Get_Defalut("XslPath")
+        OutPath = wCommon.Get_Default("資料先Path") & wCommon.Get_Default("XslPath")
 
         Dim FileInfo As FileInfo = New System.IO.FileInfo(OutPath & "\" & OutFileName)
         Dim OutFile As String = Path.Combine(FileInfo.DirectoryName, FileInfo.Name)

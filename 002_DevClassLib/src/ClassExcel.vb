@@ -102,7 +102,7 @@ Partial Public Class ClassExcel
         Dim wClassCom As New ClassCommon
         Dim wRet As String = "OK"
 
-        Dim XslPath As String = wClassCom.Get_Defalut("資料先Path") & wClassCom.Get_Defalut("XslPath")
+        Dim XslPath As String = wClassCom.Get_Default("資料先Path") & wClassCom.Get_Default("XslPath")
         Dim FileRtn As String = ""
 
         Dim wFileLabel As String = "端末ラベル.xlsx"

@@ -95,11 +95,11 @@ Public Class DataAccessTests
     End Sub
 
     <Fact>
-    Public Sub Get_Defalut_PointsAtShippedFolders_AndNoKeyShips()
+    Public Sub Get_Default_PointsAtShippedFolders_AndNoKeyShips()
         Dim c As New ClassCommon
-        Dim basePath As String = c.Get_Defalut("資料先Path")
+        Dim basePath As String = c.Get_Default("資料先Path")
         For Each k In {"XslPath", "XslOutPath", "JpegPath", "JpegOutPath", "DiagramPath", "ManualPath", "ConfigPath"}
-            Assert.True(Directory.Exists(basePath & c.Get_Defalut(k)), k)
+            Assert.True(Directory.Exists(basePath & c.Get_Default(k)), k)
         Next
         Assert.Equal("", c.Get_Key("ConnecPassword4"))
     End Sub
@@ -108,7 +108,7 @@ Public Class DataAccessTests
     Public Sub All_load_GivesBackWhatAll_UNloadSaved()
         Dim c As New ClassCommon
         Using f As New Form With {.Name = "DataAccessTestsForm", .StartPosition = FormStartPosition.Manual}
-            File.Delete(c.Get_Defalut("資料先Path") & c.Get_Defalut("ConfigPath") & "/" & Net.Dns.GetHostName & "-" & f.Name & ".INI")
+            File.Delete(c.Get_Default("資料先Path") & c.Get_Default("ConfigPath") & "/" & Net.Dns.GetHostName & "-" & f.Name & ".INI")
             Dim txt As New TextBox, scale As String = "100", remarks As String = "", h As Integer = 7, w As Integer = 7
             c.All_load(f, txt, "", scale, "", "", h, w, 0, 0, 0, 0, remarks)
             Assert.Equal({-1, -1, 7, 7}, {f.Top, f.Left, h, w})

@@ -213,7 +213,7 @@ Public Class MaintenanceTests
         Assert.Equal(" 操作 ", wHelp.TabControl.TabPages(0).Text)
         Assert.Equal({"操作マニュアル", "古い手引き"}, wHelp.DataGridView1.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells(0).Value.ToString).ToArray)
         Dim c As New ClassCommon
-        Assert.True(File.Exists(c.Get_Defalut("資料先Path") & c.Get_Defalut("ManualPath") & "\操作マニュアル.PDF"))
+        Assert.True(File.Exists(c.Get_Default("資料先Path") & c.Get_Default("ManualPath") & "\操作マニュアル.PDF"))
         ' マニュアルの無い行は開けないと出る
         For Each wRow In {0, 1}
             Using closer As New DialogCloser(DialogResult.OK)
@@ -315,7 +315,7 @@ Public Class MaintenanceTests
         ShowDepartment()
         MainProc.cDevArrange.PictureBox_Split.Image = Nothing
         Dim c As New ClassCommon
-        Dim wDir As String = c.Get_Defalut("資料先Path") & c.Get_Defalut("JpegPath")
+        Dim wDir As String = c.Get_Default("資料先Path") & c.Get_Default("JpegPath")
         Using b As New Bitmap(400, 300)
             b.Save(Path.Combine(wDir, "cut.jpg"), Imaging.ImageFormat.Jpeg)
         End Using
