@@ -219,7 +219,7 @@ Partial Public Class DevArrange
         End If
     End Sub
 
-    Private Sub ContextMenuStrip1_2temClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.ToolStripItemClickedEventArgs) Handles ContextMenuStrip2.ItemClicked
+    Private Sub ContextMenuStrip2_ItemClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.ToolStripItemClickedEventArgs) Handles ContextMenuStrip2.ItemClicked
         Dim flg = True
         Dim cRoom As New ClassRoom
         Dim cDevArrange As New ClassDevArrange

@@ -442,11 +442,11 @@ Partial Public Class DevArrange
                         Select_DevArrange(R_ArrangeCode)
                         ' Reads back the radius in metres that TextBox7 saved in yobi4, and
                         ' converts it with the current scale.
-                        Dim W_Cirkce As Double = 0
+                        Dim W_Circle As Double = 0
                         If Val(Diagram_config(0).M90_yobi32) <> 0 Then
-                            W_Cirkce = Val(RDevice(0).M01_yobi(4)) * Val(Diagram_config(0).M90_yobi31) / Val(Diagram_config(0).M90_yobi32)
+                            W_Circle = Val(RDevice(0).M01_yobi(4)) * Val(Diagram_config(0).M90_yobi31) / Val(Diagram_config(0).M90_yobi32)
                         End If
-                        Icon_Circle(X_IconPos, Y_IconPos, W_Cirkce)
+                        Icon_Circle(X_IconPos, Y_IconPos, W_Circle)
 
                     Case Else
                         PictureBox_DevArrange(Dev_Pos).Image = Nothing

@@ -30,7 +30,7 @@ Partial Public Class DevArrange
         Dim w_PosY As Integer                        'アイコンの配置先Y座標
         Dim w_MovedX As Integer                      'アイコンを動かしたときのX座標
         Dim w_MovedY As Integer                      'アイコンを動かしたときのY座標
-        Dim w_MovedHight As Integer                  'アイコンを動かしたときの高さ
+        Dim w_MovedHeight As Integer                  'アイコンを動かしたときの高さ
         Dim w_MovedWidth As Integer                  'アイコンを動かしたときの幅
         Dim w_HyojiFlg As String = "On"      'マウス位置がベースの中にあるならfalse,外にあるならtrue
 

@@ -168,7 +168,7 @@ Partial Public Class DevArrange
                         R_FrameTop = PictureBox_Frame(Frame_Pos).Top
                         R_FrameHeight = PictureBox_Frame(Frame_Pos).Height
                         R_FrameLeft = PictureBox_Frame(Frame_Pos).Left
-                        R_FrameWidht = PictureBox_Frame(Frame_Pos).Width
+                        R_FrameWidth = PictureBox_Frame(Frame_Pos).Width
                     End If
                 Next iX
                 ' Tag keeps the edge's top and left at press time, each formatted by Cobol_Format
@@ -563,17 +563,17 @@ Partial Public Class DevArrange
     End Sub
 
     ''' <summary>
-    ''' Cuts the trimmed text into w_LineSuu pieces of w_Lenght characters, each ending in CrLf.
-    ''' Blank pieces are left out, and text past w_LineSuu * w_Lenght is dropped. For example,
+    ''' Cuts the trimmed text into w_LineSuu pieces of w_Length characters, each ending in CrLf.
+    ''' Blank pieces are left out, and text past w_LineSuu * w_Length is dropped. For example,
     ''' "ABCDEFG" with 3 and 3 gives "ABC", "DEF" and "G" on separate lines.
     ''' </summary>
-    Private Function Remarks_CrLfAdd(ByVal w_Remarks As String, ByVal w_Lenght As Integer, ByVal w_LineSuu As Integer) As String
+    Private Function Remarks_CrLfAdd(ByVal w_Remarks As String, ByVal w_Length As Integer, ByVal w_LineSuu As Integer) As String
         Dim work As String
         work = ""
         For i = 1 To w_LineSuu
-            If Trim(Mid(Trim(w_Remarks), (i - 1) * w_Lenght + 1, (i) * w_Lenght)) = "" Then
+            If Trim(Mid(Trim(w_Remarks), (i - 1) * w_Length + 1, (i) * w_Length)) = "" Then
             Else
-                work = work & Mid(Trim(w_Remarks), (i - 1) * w_Lenght + 1, w_Lenght) & vbCrLf
+                work = work & Mid(Trim(w_Remarks), (i - 1) * w_Length + 1, w_Length) & vbCrLf
             End If
         Next
         Remarks_CrLfAdd = work

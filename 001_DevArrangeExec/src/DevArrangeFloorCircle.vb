@@ -222,7 +222,7 @@ Partial Public Class DevArrangeFloorCircle
     Private R_FrameTop As Integer     '図形の座標の保持
     Private R_FrameHeight As Integer     '図形の座標の保持
     Private R_FrameLeft As Integer
-    Private R_FrameWidht As Integer
+    Private R_FrameWidth As Integer
     Private R_FramePos_Mod As Integer
 
     '平面図座標の保持

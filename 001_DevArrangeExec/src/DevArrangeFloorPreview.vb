@@ -251,7 +251,7 @@ Partial Public Class DevArrangeFloorPreview
     Private R_FrameTop As Integer
     Private R_FrameHeight As Integer
     Private R_FrameLeft As Integer
-    Private R_FrameWidht As Integer
+    Private R_FrameWidth As Integer
     Private R_FramePos_Mod As Integer
 
     Private R_RoomTop As Integer

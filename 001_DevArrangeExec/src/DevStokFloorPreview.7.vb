@@ -576,18 +576,18 @@ Partial Public Class DevStokFloorPreview
 
     '-------------------------------------------------------------------------------
     '備考の適切な長さで改行コードを付加する処理
-    Private Function Remarks_CrLfAdd(ByVal paraRemarks As String, ByVal w_Lenght As Integer, ByVal w_LineSuu As Integer) As String
+    Private Function Remarks_CrLfAdd(ByVal paraRemarks As String, ByVal w_Length As Integer, ByVal w_LineSuu As Integer) As String
 
         Const Cr As String = vbCrLf
         Dim w_Remarks As String = ""
 
         Dim w_i As Integer
         For w_i = 1 To w_LineSuu
-            ' The blank test looks at w_i * w_Lenght characters, more than the piece added, so a
+            ' The blank test looks at w_i * w_Length characters, more than the piece added, so a
             ' blank piece is kept when text follows within that window. Example: "ABCDEFGHIJ" with
             ' length 4 and 2 lines gives "ABCD", "EFGH", and "IJ" is dropped.
-            If Trim(Mid(VB.Trim(paraRemarks), (w_i - 1) * w_Lenght + 1, w_i * w_Lenght)) <> "" Then
-                w_Remarks = w_Remarks & Mid(VB.Trim(paraRemarks), (w_i - 1) * w_Lenght + 1, w_Lenght) & Cr
+            If Trim(Mid(VB.Trim(paraRemarks), (w_i - 1) * w_Length + 1, w_i * w_Length)) <> "" Then
+                w_Remarks = w_Remarks & Mid(VB.Trim(paraRemarks), (w_i - 1) * w_Length + 1, w_Length) & Cr
             End If
         Next
 

@@ -291,7 +291,7 @@ Partial Public Class DevStokFloorPreview
     Private R_FrameTop As Integer                                  'カード部屋分割列基準上座標
     Private R_FrameHeight As Integer                                          'カード部屋分割列高さ y No.39
     Private R_FrameLeft As Integer                                 'カード部屋分割列基準左座標
-    Private R_FrameWidht As Integer                                '            列幅   x No.39
+    Private R_FrameWidth As Integer                                '            列幅   x No.39
     Private R_FramePos_Mod As Integer        ' デバッグ用
 
     Private R_RoomTop As Integer                                  'カード部屋分割列上座標

@@ -714,9 +714,9 @@ Public Class DevStokNameTreeView
                             ' ClassName 設置場所管理マスタへの挿入処理
                             '---------------------------------------------------------------------------------
                             Dim floorDivision As String = R_FloorDivision(R_Node2Pos2)
-                            ' Inset_Name takes the new code from a lookup on the clicked name's
+                            ' Insert_Name takes the new code from a lookup on the clicked name's
                             ' code and puts the row into the clicked floor's division.
-                            Call Inset_Name(LocationName, TextBox1.Text, floorDivision)
+                            Call Insert_Name(LocationName, TextBox1.Text, floorDivision)
 
                             Label1.Visible = False
                             TextBox1.Text = ""
@@ -841,7 +841,7 @@ Public Class DevStokNameTreeView
     End Sub
 
 
-    Private Sub Inset_Name(
+    Private Sub Insert_Name(
         ByVal para_NameCode As String, ByVal para_NameName As String, ByVal para_FloorDivision As String)
 
         Dim ObjName As New ClassName

@@ -56,7 +56,7 @@ Partial Public Class FacilityAssets
     ''' Builds the main and sub icon lists for each device type in the drop-down from the "DevIcon"
     ''' settings. If the read returns "NG", both counts stay -1.
     ''' </summary>
-    Private Sub TabControl_TitolSet()
+    Private Sub TabControl_TitleSet()
 
         Dim Main_i As Integer
         Dim Sub_i As Integer

@@ -46,7 +46,7 @@ Partial Public Class FacilityAssets
         Cmb_DispScaling.Items.AddRange({"80%", "100%", "120%", "150%"})
         Cmb_DispScaling.Text = r_scale & "%"
         R_Devicechange = "1"
-        Call TabControl_TitolSet()
+        Call TabControl_TitleSet()
         ' 端末種別（DevIcon）ごとのタブ。集計は「全体」1つ
         TabControl.TabPages.Clear()
         For Each wMain As MainDeviceIcon_type In DeviceIcon(R_Devicechange).MainDeviceIcon

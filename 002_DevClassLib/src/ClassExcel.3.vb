@@ -49,7 +49,7 @@ Partial Public Class ClassExcel
         Dim TargetData() As String
 
         Dim TranTextAlign As String
-        Dim IconCellHight As Integer
+        Dim IconCellHeight As Integer
         Dim IconCellWidth As Integer
         Dim fvalue As Decimal
         Dim MemoRow As Integer
@@ -90,7 +90,7 @@ Partial Public Class ClassExcel
         ' Row 0 holds the layout settings. Val gives 0 for a blank or non-numeric field.
         If wUsageGuidePrint_Cnt >= 0 Then           '2行目からアイコンがあるので確認必要性なし
             IconCellWidth = Val(wUsageGuidePrint(0).M90_yobi1)
-            IconCellHight = Val(wUsageGuidePrint(0).M90_yobi2)
+            IconCellHeight = Val(wUsageGuidePrint(0).M90_yobi2)
             TranTextAlign = Trim(wUsageGuidePrint(0).M90_yobi3)
             fvalue = Val(wUsageGuidePrint(0).M90_yobi4)
 
@@ -149,7 +149,7 @@ Partial Public Class ClassExcel
         Dim wdata As New ClassConfig()
 
         Dim TranTextAlign As String = ""
-        Dim IconCellHight As Integer
+        Dim IconCellHeight As Integer
         Dim IconCellWidth As Integer
         Dim fvalue As Decimal
 
@@ -235,7 +235,7 @@ Partial Public Class ClassExcel
         End If
         If wUsageGuidePrint_Cnt >= 0 Then           '2行目からアイコンがあるので確認必要性なし
             IconCellWidth = Val(wUsageGuidePrint(0).M90_yobi1)
-            IconCellHight = Val(wUsageGuidePrint(0).M90_yobi2)
+            IconCellHeight = Val(wUsageGuidePrint(0).M90_yobi2)
             TranTextAlign = Trim(wUsageGuidePrint(0).M90_yobi3)
             fvalue = Val(wUsageGuidePrint(0).M90_yobi4)
 
@@ -326,7 +326,7 @@ Partial Public Class ClassExcel
             objWorkBook.Sheets(1).cells.ClearContents()
 
             ' Every row gets the same height, so a page is always 頁行 rows of equal size.
-            objSheet.Rows.RowHeight = IconCellHight             '//セルの高さを指定
+            objSheet.Rows.RowHeight = IconCellHeight             '//セルの高さを指定
             objSheet.Cells.Font.Name = TranTextAlign            '//使用するフォント種類
             objSheet.Cells.Font.Size = fvalue                   '//使用するフォントサイズ
 

@@ -188,13 +188,13 @@ Partial Public Class ClassExcel
     ''' Excel→DataTable
     ''' </summary>
     ''' <param name="Proc">""：行数指定, それ以外：すべて</param>
-    ''' <param name="Titol">TRUE:タイトルあり、False:無し</param>
+    ''' <param name="Title">TRUE:タイトルあり、False:無し</param>
     ''' <param name="Items">取得行数</param>
     ''' <param name="P_fileNm">Excelファイル名</param>
     ''' <param name="Ret">OK:正常,ERR:異常</param>
     ''' <param name="P_sheetNm">シート名</param>
     ''' <returns>戻り値</returns>
-    Public Function excelToDt(ByVal Proc As String, ByVal Titol As Boolean, ByVal Items As Integer, ByVal P_fileNm As String, ByRef Ret As String _
+    Public Function excelToDt(ByVal Proc As String, ByVal Title As Boolean, ByVal Items As Integer, ByVal P_fileNm As String, ByRef Ret As String _
                               , Optional ByVal P_sheetNm As String = "Sheet1") As DataTable
         Dim excel_con As System.Data.OleDb.OleDbConnection = New System.Data.OleDb.OleDbConnection
         Dim excel_cmd As System.Data.OleDb.OleDbCommand = New System.Data.OleDb.OleDbCommand
@@ -203,7 +203,7 @@ Partial Public Class ClassExcel
 
         Try
             If Proc = "" Then
-                If Not Titol Then
+                If Not Title Then
                     ' Needs the ACE OLE DB 15.0 provider installed. HDR=YES makes the first row
                     ' the column names, and HDR=NO makes it data.
                     excel_con.ConnectionString = "Provider=Microsoft.ACE.OLEDB.15.0; Data Source=" & P_fileNm _
@@ -221,7 +221,7 @@ Partial Public Class ClassExcel
                                         & Replace(P_sheetNm, "]", "") & "$] "
 
             Else
-                If Not Titol Then
+                If Not Title Then
                     excel_con.ConnectionString = "Provider=Microsoft.ACE.OLEDB.15.0; Data Source=" & P_fileNm _
                                                    & ";Extended Properties=""Excel 12.0;HDR=NO;"""
                 Else
@@ -252,13 +252,13 @@ Partial Public Class ClassExcel
     ''' Excel→DataTable
     ''' </summary>
     ''' <param name="Proc">""：すべて, "TOP"：行数指定</param>
-    ''' <param name="Titol">TRUE:タイトルあり、False:無し</param>
+    ''' <param name="Title">TRUE:タイトルあり、False:無し</param>
     ''' <param name="Items">取得行数</param>
     ''' <param name="P_fileNm">Excelファイル名</param>
     ''' <param name="Ret">OK:正常,ERR:異常</param>
     ''' <param name="P_sheetNm">シート名</param>
     ''' <returns>戻り値</returns>
-    Public Function excelToDt2(ByVal Proc As String, ByVal Titol As Boolean, ByVal Items As Integer, ByVal P_fileNm As String, ByRef Ret As String _
+    Public Function excelToDt2(ByVal Proc As String, ByVal Title As Boolean, ByVal Items As Integer, ByVal P_fileNm As String, ByRef Ret As String _
                                , Optional ByVal P_sheetNm As String = "Sheet1") As DataTable
         Dim le As Long
         Dim lef As String

@@ -254,10 +254,10 @@ Partial Public Class ClassExcel
     ''' XslName is a search pattern. Returns the full name of the first match that opens for
     ''' reading, or an empty string.
     ''' </summary>
-    Function template_Cheack(ByVal Dir As String, ByVal XslName As String) As String
+    Function template_Check(ByVal Dir As String, ByVal XslName As String) As String
         'テンプレートをコピーして指定の名前をつけて保存
         Dim file As System.IO.FileStream
-        Template_Cheack = ""
+        Template_Check = ""
         Try
             Dim FleArr() As String = System.IO.Directory.GetFiles(Dir, XslName)
             If FleArr.Length = 0 Then
@@ -269,7 +269,7 @@ Partial Public Class ClassExcel
                         Dir, System.IO.FileMode.Open, _
                         System.IO.FileAccess.Read, _
                         System.IO.FileShare.ReadWrite)
-                        Template_Cheack = file.Name
+                        Template_Check = file.Name
                         file.Close()
                         Exit For
                     Else

@@ -48,7 +48,7 @@ Public Class ClassName
                 p = KeyD_Name.M09_namedivision.Split(","c).Select(Function(s) CObj(Trim(s).Trim("'"c).Replace("''", "'"))).ToList()
                 sql = "SELECT * FROM M09_Name WHERE namedivision IN (" & String.Join(",", p.Select(Function(s) "?")) & ")"
             Case 18
-                ' DevStokNameTreeView.Inset_Name: a lookup on the clicked name's code, in any division (as its
+                ' DevStokNameTreeView.Insert_Name: a lookup on the clicked name's code, in any division (as its
                 ' Update_Name); the caller adds 10 to the code found.
                 sql = "SELECT * FROM M09_Name WHERE namecode = ?"
                 p(0) = KeyD_Name.M09_namecode
