@@ -1,6 +1,6 @@
 Imports DevArrangeExec
 
-''' <summary>受け入れ（issue 16・21）で見つけて直した不具合</summary>
+''' <summary>受け入れで見つけて直した不具合</summary>
 Public Class AcceptDevArrangeTests
 
     ' メニューの「終了」はタスクトレイのアイコンを消してから終わる（出したままだと Mono ではトレイのある画面で

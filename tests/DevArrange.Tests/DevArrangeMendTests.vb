@@ -5,7 +5,7 @@ Imports DevClassLib
 Imports S = DevArrange.Tests.StartTests
 
 ''' <summary>
-''' 端末配置（DevArrange）の直した不具合（issue 16）。DevArrangeTests の RunScreen で開いた画面（部署 0101 総務課、緑の図面・
+''' 端末配置（DevArrange）の直した不具合。DevArrangeTests の RunScreen で開いた画面（部署 0101 総務課、緑の図面・
 ''' ルーム R01・端末 0003 と 0004、0102 経理課）をコントロールから操作する。
 ''' </summary>
 Partial Public Class DevArrangeTests

@@ -4,7 +4,7 @@ Imports DevArrangeExec
 Imports DevClassLib
 
 ''' <summary>
-''' 棚卸管理・棚卸集計表の直した所（issue 20、26）：メニューから開き、利用者と同じイベントを上げてデータベースと画面を見る。
+''' 棚卸管理・棚卸集計表の直した所：メニューから開き、利用者と同じイベントを上げてデータベースと画面を見る。
 ''' StokTests の手順（OpenFloor など）を使う。図面・端末は FloorScreensTests.Setup（部署 D001、端末 A0000001 資産 AS1 棚卸済、A0000002 資産 AS2、種別 PC は画像なし）。
 ''' </summary>
 Partial Public Class StokTests
