@@ -371,10 +371,9 @@ Partial Public Class DevArrangeFloorPlot
         For iconIndex As Integer = 0 To Icon_Count
             If PictureBox_DevArrange(iconIndex) Is Nothing Then Continue For
             If PictureBox_DevArrange(iconIndex).Tag Is Nothing Then Continue For
-            Dim targetPictureBox As PictureBox = CType(PictureBox_DevArrange(iconIndex), PictureBox)
             ' This is an exact match on field 0 of the tag, which is the arrange code. The first
             ' icon in index order wins.
-            If GetTargetSplitData(0, targetPictureBox.Tag.ToString, "|") = arrangeCode Then
+            If GetTargetSplitData(0, PictureBox_DevArrange(iconIndex).Tag.ToString, "|") = arrangeCode Then
                 ret = iconIndex
                 Exit For
             End If
