@@ -547,14 +547,7 @@ Partial Public Class DevArrange
         Params.Param(0) = enc
 
         ' 保存します
-        Select Case System.IO.Path.GetExtension(SaveFileDialog1.FileName).ToLowerInvariant()
-            Case ".png"
-                MyImage.Save(SaveFileDialog1.FileName, System.Drawing.Imaging.ImageFormat.Png)
-            Case ".tif", ".tiff"
-                MyImage.Save(SaveFileDialog1.FileName, System.Drawing.Imaging.ImageFormat.Tiff)
-            Case Else
-                MyImage.Save(SaveFileDialog1.FileName, jpgImageCodecInfo, Params)
-        End Select
+        SaveImageAs(MyImage, SaveFileDialog1.FileName, jpgImageCodecInfo, Params)
     End Sub
 
     Private Sub Pf_Print_Click(sender As Object, e As EventArgs) Handles Pf_Print.Click

@@ -567,14 +567,7 @@ Public Class DevStokDialogPreview
 
         ' The control is captured first, then MyImage is written to the chosen file.
         cDevStokFloorPreview.SaveControlImage(cDevStokFloorPreview.PictureBox_Split)
-        Select Case System.IO.Path.GetExtension(SaveFileDialog1.FileName).ToLowerInvariant()
-            Case ".png"
-                cDevStokFloorPreview.MyImage.Save(SaveFileDialog1.FileName, System.Drawing.Imaging.ImageFormat.Png)
-            Case ".tif", ".tiff"
-                cDevStokFloorPreview.MyImage.Save(SaveFileDialog1.FileName, System.Drawing.Imaging.ImageFormat.Tiff)
-            Case Else
-                cDevStokFloorPreview.MyImage.Save(SaveFileDialog1.FileName, jEncoder, myEncoderParameters)
-        End Select
+        SaveImageAs(cDevStokFloorPreview.MyImage, SaveFileDialog1.FileName, jEncoder, myEncoderParameters)
 
     End Sub
 

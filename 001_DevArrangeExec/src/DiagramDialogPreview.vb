@@ -533,14 +533,7 @@ Public Class DiagramDialogPreview
         ' This uses the preview that Pf_JpegOutput_Click opened. That preview is closed only after
         ' ShowDialog returns, so it is still open while this handler runs.
         cDevArrangeFloorPreview.SaveControlImage(cDevArrangeFloorPreview.PictureBox_Split)
-        Select Case System.IO.Path.GetExtension(SaveFileDialog1.FileName).ToLowerInvariant()
-            Case ".png"
-                cDevArrangeFloorPreview.MyImage.Save(SaveFileDialog1.FileName, System.Drawing.Imaging.ImageFormat.Png)
-            Case ".tif", ".tiff"
-                cDevArrangeFloorPreview.MyImage.Save(SaveFileDialog1.FileName, System.Drawing.Imaging.ImageFormat.Tiff)
-            Case Else
-                cDevArrangeFloorPreview.MyImage.Save(SaveFileDialog1.FileName, myImageCodecInfo, myEncoderParameters)
-        End Select
+        SaveImageAs(cDevArrangeFloorPreview.MyImage, SaveFileDialog1.FileName, myImageCodecInfo, myEncoderParameters)
 
     End Sub
 

@@ -56,6 +56,18 @@ Module FloorProc
         Return ""
     End Function
 
+    ''' <summary>画像を保存先の拡張子の形式で書く（.png は PNG、.tif・.tiff は TIFF、ほかは JPEG の符号器と設定で）</summary>
+    Public Sub SaveImageAs(ByVal img As Image, ByVal fileName As String, ByVal jpegCodec As System.Drawing.Imaging.ImageCodecInfo, ByVal jpegParams As System.Drawing.Imaging.EncoderParameters)
+        Select Case System.IO.Path.GetExtension(fileName).ToLowerInvariant()
+            Case ".png"
+                img.Save(fileName, System.Drawing.Imaging.ImageFormat.Png)
+            Case ".tif", ".tiff"
+                img.Save(fileName, System.Drawing.Imaging.ImageFormat.Tiff)
+            Case Else
+                img.Save(fileName, jpegCodec, jpegParams)
+        End Select
+    End Sub
+
     ''' <summary>画像ファイルを読み込む（ファイルは開いたままにせず、画像はメモリ上の写しから作る）</summary>
     Public Function CreateImage(ByVal filename As String) As Image
         Return Image.FromStream(New System.IO.MemoryStream(System.IO.File.ReadAllBytes(filename)))
