@@ -34,21 +34,23 @@ Partial Public Class DevArrangeTests
                   End Sub)
     End Sub
 
-    ' 端末配置で一覧の PC を図面へ置き、出たサブタイプの一覧から PC1 を選ぶと、機器区分（yobi15）は種別 PC で、
-    ' 棚卸管理のフロアにも種別の大きさ（40x32）で出る
+    ' 一覧の PC（Icon 99）を押して図面の (200, 150) まで動かして離す
+    Private Shared Sub DropTheListPC(d As DevArrangeExec.DevArrange)
+        Dim wList As Control = Icon(d, 99)
+        Cursor.Position = wList.PointToScreen(New Point(5, 5))
+        S.Raise(wList, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+        Cursor.Position = d.PointToScreen(New Point(200, 150))
+        S.Raise(wList, "OnMouseMove", New MouseEventArgs(MouseButtons.Left, 0, 5, 5, 0))
+        S.Raise(wList, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+    End Sub
+
+    ' 端末配置で一覧の PC を図面へ置くと、棚卸管理のフロアにも種別の大きさ（40x32）で出る
     <Fact>
     Public Sub AnIconPlacedInDevArrange_ShowsAtItsTypesSizeOnTheInventoryFloor()
         RunScreenOnFloor(Sub(d)
-                      Dim wList As Control = Icon(d, 99)
-                      Cursor.Position = wList.PointToScreen(New Point(5, 5))
-                      S.Raise(wList, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
-                      Cursor.Position = d.PointToScreen(New Point(200, 150))
-                      S.Raise(wList, "OnMouseMove", New MouseEventArgs(MouseButtons.Left, 0, 5, 5, 0))
-                      S.Raise(wList, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
-                      S.Raise(d.Controls.Find("Label_DeviceSub0", True)(0), "OnClick", EventArgs.Empty)
+                      DropTheListPC(d)
                       Dim wCode As String = Scalar("SELECT arrangecode FROM M01_DevArrange WHERE arrangecode <> '00000003' AND delflg = '0'")
                       Assert.NotEqual("", wCode)
-                      Assert.Equal("PC", Scalar("SELECT yobi15 FROM M01_DevArrange WHERE arrangecode = '" & wCode & "'"))
                       Using closer As New DialogCloser(DialogResult.OK)
                           cMenu.Pf_DevStokDialogPreview.PerformClick()
                           Dim wFloor As Label = cDevStokDialogPreview.flpDialogList.Controls.Cast(Of Control).SelectMany(Function(p) p.Controls.OfType(Of Label)).Single(Function(l) l.Text = "floor.jpg")
@@ -56,6 +58,16 @@ Partial Public Class DevArrangeTests
                       End Using
                       Dim wIcon As PictureBox = cDevStokFloorPreview.PictureBox_Split.Controls.OfType(Of PictureBox).Single(Function(p) p.Tag IsNot Nothing AndAlso p.Tag.ToString.StartsWith(wCode))
                       Assert.Equal(New Size(40, 32), wIcon.Size)
+                  End Sub)
+    End Sub
+
+    ' 置いた PC のサブタイプを出た一覧から PC1 と選んでも、機器区分（yobi15）は種別の PC
+    <Fact>
+    Public Sub ASubtypePickedAfterTheDrop_KeepsTheTypeAsTheDevicesClass()
+        RunScreenOnFloor(Sub(d)
+                      DropTheListPC(d)
+                      S.Raise(d.Controls.Find("Label_DeviceSub0", True)(0), "OnClick", EventArgs.Empty)
+                      Assert.Equal("PC", Scalar("SELECT yobi15 FROM M01_DevArrange WHERE arrangecode <> '00000003' AND delflg = '0'"))
                   End Sub, "UPDATE M90_Config SET yobi1 = '2' WHERE configname = 'DevIcon'",
                   "INSERT INTO M90_Config (configname, number, value, remarks, yobi3) VALUES ('DevIcon2', 1, 'PC', 'ノートPC', 'PC1')")
     End Sub
