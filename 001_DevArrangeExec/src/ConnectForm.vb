@@ -21,11 +21,10 @@ Public Class ConnectForm
         comboBox_speed.SelectedIndex = 7
         textBox_IP.Text = "0.0.0.0"
         textBox_port.Text = "10001"
-        ' This runs before the form is shown, so the dialog tries USB with the defaults above and
-        ' then closes whether or not it connected. The caller has to check iCommNo or
-        ' DialogResult.
+        ' This runs before the form is shown, so the dialog first tries USB with the defaults above.
+        ' A connection closes it with DialogResult OK; after a failure it stays open for the user's
+        ' own choice. The caller has to check iCommNo or DialogResult.
         button_OK.PerformClick()
-        Me.Close()
     End Sub
 
     Private Sub button_OK_Click(sender As Object, e As EventArgs) Handles button_OK.Click

@@ -111,10 +111,10 @@ Public Class StartTests
                     cDetailInput.Controls(0).Controls(1).Text = "受付のパソコン"
                     cDetailInput.Pf_Save.PerformClick()
                     Assert.Contains("端末名称：受付のパソコン", cDevArrange.ToolTip1.GetToolTip(wIcon))
-                    ' RFID接続：リーダーが無ければ接続できないと出る
+                    ' RFID接続：リーダーが無ければ接続できないと出て、選び直せるよう接続の画面は開いたまま
                     Using closer As New DialogCloser(DialogResult.OK)
                         cDevArrange.Pf_RFIDConnect.PerformClick()
-                        Assert.Single(closer.Texts)
+                        Assert.Equal({"Failed in connecting.", "Connect"}, closer.Texts)
                     End Using
                     ' 閉じると部署を探す画面（フロア図面選択）に戻る
                     cDevArrange.Pf_Close.PerformClick()
