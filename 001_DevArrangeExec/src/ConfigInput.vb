@@ -393,7 +393,11 @@ Public Class ConfigInput
         End If
         '
         If dgv.IsCurrentCellDirty Then
-            '
+            ' 数値の列（Set_Meisai の 2 番目、CDec で読む）は数値でなければ行を離れられない
+            If e.ColumnIndex + 1 = MeisaiCol_Pos(2) AndAlso Not IsNumeric(e.FormattedValue) Then
+                MsgBox("数値を入力してください。", vbOKOnly, "入力エラー")
+                e.Cancel = True
+            End If
         End If
         '
     End Sub
@@ -496,8 +500,8 @@ Public Class ConfigInput
         With Data_Config
             Select Case w_Itm
                 Case 1 : .M90_configname = iValue
-                ' CDec raises an exception on empty or non-numeric text, so the number column must
-                ' hold a valid number when the row is left.
+                ' CDec raises an exception on empty or non-numeric text; CellValidating keeps such
+                ' text out of the number column.
                 Case 2 : .M90_number = CDec(iValue)
                 Case 3 : .M90_value = iValue
                 Case 4 : .M90_remarks = iValue

@@ -305,6 +305,8 @@ Public Class DetailListInput
 #Region "キーが押された時にコピー＆ペーストを行う"
     Private Sub MeisaiGridView_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles MeisaiGridView.KeyPress
         Dim kAsc = Asc(e.KeyChar)
+        ' After the load or a header click no cell is current, and there is nothing to copy or paste.
+        If MeisaiGridView.CurrentCell Is Nothing Then Exit Sub
 
         ' KeyChar 3 is Ctrl+C and 22 is Ctrl+V. The copy itself is left to the grid's clipboard
         ' mode; here only the top-left of the selection is recorded.
@@ -376,8 +378,7 @@ Public Class DetailListInput
 
                         ' When the selection is wider than the first clipboard line, the loop runs
                         ' once per selected column instead. Every pass starts again at row1, and
-                        ' dcou, starting from 0, grows by one in the column bounds and the
-                        ' read-only test.
+                        ' dcou, starting from 0, grows by one, shifting the written columns.
                         If colend1 > lines(0).Split(ControlChars.Tab).Length Then
                             mchek2 = "On"                                   ' 横列数をレコード数にコピー
                             dcou = -1                                       ' 追記用に-1を設定
@@ -415,13 +416,13 @@ Public Class DetailListInput
                                     End If
                                     ' Read-only cells are skipped without validation.
                                     If MeisaiGridView.Columns(insertColIndex + icol + dcou).ReadOnly = False Then
-                                        colcheck = insertColIndex + icol
+                                        colcheck = insertColIndex + icol + dcou
                                         ' CheckText returns True on invalid input.
                                         If CheckText(cols(icol), colcheck, Err) Then
                                             MsgBox(Err, vbOKOnly, "入力エラー")
                                             Exit For
                                         Else
-                                            MeisaiGridView(insertColIndex + icol, insertRowIndex).Value = InitValue_Get(insertColIndex + icol, cols(icol))
+                                            MeisaiGridView(colcheck, insertRowIndex).Value = InitValue_Get(colcheck, cols(icol))
                                         End If
                                     End If
                                 Next
@@ -457,6 +458,7 @@ Public Class DetailListInput
             ' Clears every editable selected cell to its InitValue_Get default, then validates it,
             ' so clearing a 名称 column is rejected. On error nothing is saved.
             Case Keys.Delete, Keys.Back
+                If MeisaiGridView.CurrentCell Is Nothing Then Exit Select
                 '選択セルの左上位置を確定
                 startRowIndex = MeisaiGridView.CurrentCell.RowIndex
                 startColIndex = MeisaiGridView.CurrentCell.ColumnIndex

@@ -62,7 +62,7 @@ Public Class MaintenanceTests
     <Fact>
     Public Sub ConfigInput_SavesTheRowLeft_AndTheMaintenanceFormReloadsTheNames()
         Setup()
-        Using New DialogCloser(DialogResult.OK)
+        Using closer As New DialogCloser(DialogResult.OK)
             Dim wMnt As Maintenance = MainProc.cMaintenance
             wMnt.Cmb_Config.SelectedItem = "DevStokTotal"
             wMnt.Pf_ConfigInput.PerformClick()
@@ -84,6 +84,10 @@ Public Class MaintenanceTests
             Raise(wMnt, "OnActivated", EventArgs.Empty)
             Assert.Equal("Off", wMnt.Update_sw)
             Assert.Contains("DevStokTotal2", wMnt.Cmb_Config.Items.Cast(Of String))
+            ' 数値の列を空にして行を離れようとすると、数値を求めて保存しない
+            EditCell(wGrid, 1, 1, "", 2)
+            Assert.Equal({"数値を入力してください。"}, closer.Texts)
+            wGrid.CancelEdit()
         End Using
         CloseAll()
     End Sub
@@ -158,6 +162,9 @@ Public Class MaintenanceTests
             For i = 1 To 2
                 Raise(wGrid, "OnColumnHeaderMouseClick", New DataGridViewCellMouseEventArgs(3, -1, 0, 0, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)))
             Next
+            ' 見出しを押すと今のセルは無く、貼り付けと Delete は何もしない
+            Raise(wGrid, "OnKeyPress", New KeyPressEventArgs(ChrW(22)))
+            Raise(wGrid, "OnKeyUp", New KeyEventArgs(Keys.Delete))
             Assert.Equal({"資産番号", "機器名", "端末コード"}, wGrid.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells(1).Value.ToString).ToArray)
             ' プレビューは一覧1の位置の順に見出しを並べる
             wInput.Pf_Preview.PerformClick()
@@ -182,6 +189,12 @@ Public Class MaintenanceTests
             EditCell(wGrid, 3, 2, "2", 0)
             Assert.Single(closer.Texts)
             Assert.Equal("2", Value("SELECT yobi10 FROM M90_Config WHERE configname = 'DevArrangeName' AND number = 3"))
+            ' 1 列の貼り付けを幅と位置の 2 列の選択へ：どちらの列にも入る
+            Clipboard.SetText("2")
+            wGrid.CurrentCell = wGrid(3, 0)
+            wGrid(2, 0).Selected = True
+            Raise(wGrid, "OnKeyPress", New KeyPressEventArgs(ChrW(22)))
+            Assert.Equal({"2", "2"}, {"yobi2", "yobi10"}.Select(Function(f) Value("SELECT " & f & " FROM M90_Config WHERE configname = 'DevArrangeName' AND number = 1")))
         End Using
         CloseAll()
     End Sub
