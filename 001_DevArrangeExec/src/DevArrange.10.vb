@@ -223,10 +223,10 @@ Partial Public Class DevArrange
             End If
         End If
 
-        ' Select Case takes the first matching case. Only an empty wSyori reaches the hide call,
-        ' and the other values listed do nothing here.
+        ' An empty wSyori and "PictureBox_Split_MouseUp" hide the small labels before they are
+        ' drawn again below; the other values listed do nothing here.
         Select Case wSyori
-            Case "PictureBox_Split_MouseUp", "ContextMenuStrip6", "Pf_Undo", "Cmb_Dep"
+            Case "ContextMenuStrip6", "Pf_Undo", "Cmb_Dep"
             Case "", "PictureBox_Split_MouseUp"
                 DispNot_DepartSquareSmallLabel()
         End Select
