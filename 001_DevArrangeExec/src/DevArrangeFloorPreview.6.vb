@@ -162,7 +162,9 @@ Partial Public Class DevArrangeFloorPreview
     Private Sub PicShape_MouseDown(sender As Object, e As MouseEventArgs)
         Dim temp_pic = DirectCast(sender, PictureBox)
         ' The index is the number after "PicShape" in the control name, e.g. "PicShape12" gives
-        ' 12; Val gives 0 when there is none.
+        ' 12; Val gives 0 when there is none. The handles resize the ShapeTargetIndex shape, so
+        ' pressing another shape takes them away.
+        If ShapeHandleL.Visible AndAlso Val(temp_pic.Name.Replace("PicShape", "")) <> ShapeTargetIndex Then ShapeHandle_Init("Clear", -1)
         ShapeTargetIndex = Val(temp_pic.Name.Replace("PicShape", ""))
         With e
             Select Case .Button

@@ -289,6 +289,8 @@ Partial Public Class DevStokFloorPreview
     Private Sub PicShape_MouseDown(sender As Object, e As MouseEventArgs)
         Dim targetPictureBox As PictureBox
         targetPictureBox = CType(sender, PictureBox)
+        ' The handles resize the ShapeTargetIndex shape, so pressing another shape takes them away.
+        If ShapeHandleL.Visible AndAlso CInt(Val(targetPictureBox.Name.Replace("PicShape", ""))) <> ShapeTargetIndex Then ShapeHandle_Init("Clear")
         ' The ShapeArrange index is the number after "PicShape" in the box name. A name without a
         ' number gives index 0 through Val.
         ShapeTargetIndex = CInt(Val(targetPictureBox.Name.Replace("PicShape", "")))

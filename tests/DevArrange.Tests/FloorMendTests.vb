@@ -295,6 +295,13 @@ Partial Public Class FloorJobsTests
                 cShapeSelector.LstShape.SelectedItem = "Rectangle"
                 Dim box As PictureBox = AllControls(f).OfType(Of PictureBox).Last(Function(p) p.Name.StartsWith("PicShape"))
                 Assert.Equal({False, True}, {box.Region.IsVisible(box.Width \ 2, box.Height \ 2), box.Region.IsVisible(1, box.Height \ 2)})
+                ' 長方形を押すとハンドルが出て、星を右クリックすると消える（ハンドルは最後に押した図形の大きさを変える）
+                Raise(box, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 1, 5, 0))
+                Raise(box, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 1, 5, 0))
+                Dim handle As Control = AllControls(f).Single(Function(x) x.Name = "ShapeHandleR")
+                Assert.True(handle.Visible, f.Text)
+                Raise(star, "OnMouseDown", New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0))
+                Assert.False(handle.Visible, f.Text)
                 ' フロアを閉じると図形選択も閉じる
                 Dim chooser As ShapeSelector = cShapeSelector
                 button("Pf_Close").PerformClick()
