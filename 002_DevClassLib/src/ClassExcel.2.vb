@@ -210,6 +210,7 @@ Skip:
                         Dim sn As Integer
                         For sn = 1 To SheetsCnt
                         Next
+                        objSheet = objWorkBook.Sheets(1)
                     Case Else
                         objSheet = objWorkBook.Sheets(1)
                         objWorkBook.Sheets(1).cells.ClearContents

@@ -94,6 +94,9 @@ Public Class ExcelTests
             closer.Before = Sub(f) f.Controls.OfType(Of Button).FirstOrDefault(Function(b) b.Text = "Save")?.PerformClick()
             ' FacilityAssets.2.vb の Pf_Cnt と同じ引数
             Assert.Equal("OK", New ClassExcel().Excel_Print("FacilityAssetsCnt", "XslPath", "MS Gothic", 9, "", "", g, 2, 1, "", "1", 0, 0, 0, Nothing, 0, "", "＜PC＞", 0, 0, 1, 1, Nothing))
+            ' 資産管理詳細も一覧を書く
+            Assert.Equal("OK", New ClassExcel().Excel_Print("FacilityAssetsMeisai", "XslPath", "MS Gothic", 9, "", "", g, 2))
+            File.Delete(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", "XslOut", "資産管理詳細一覧1.xlsx"))
             ' DevArrangeAllList2.vb の Pf_Excel と同じ引数で、テンプレートの範囲（100行目）を越える99行
             Assert.Equal("OK", New ClassExcel().Excel_Print("StokMeisai", "XslPath", "MS Gothic", 9, "01", "01", Grid({"資産番号"}, Enumerable.Range(1, 99).Select(Function(i) {"S-" & i}).ToArray()), 2))
         End Using
